@@ -129,28 +129,28 @@ Partial Module BeamDesignHelpers
       SetDeadLoadBase = W
 
     End Function
-    Public Function SetAxialLoad(ByRef CurProject As SummaryTableBuilder.DesignSection, ByRef StageIndex As Integer) As Double
+    Public Function SetAxialLoad(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef StageIndex As Integer) As Double
       Select Case Ntype
         Case 0
           SetAxialLoad = 0
         Case 1
-          SetAxialLoad = CurProject.Supports2(Supportindex).AxialForces(StageIndex) * Npercent / 100
+          SetAxialLoad = designSection.Supports2(Supportindex).AxialForces(StageIndex) * Npercent / 100
         Case 2
           Return Nuser
       End Select
     End Function
 
 
-    Public Sub CalculateCapacity(ByRef CheckType As Integer, ByRef index As Integer, ByRef loadgroup As SteelCodes.SteelCode, ByRef MyConc As ConcreteCodeDefaults.ConcreteCode, ByRef MyConcSect As MaterialRoutines.Material(), ByRef Mysteel As MaterialRoutines.Material(), ByRef MyConcSectCalc As MaterialRoutines.Material(), ByRef UnitSystem As ProjectInfoHelper.ProjectInfo2, ByRef curproject As SummaryTableBuilder.DesignSection, ByRef LoadFactors As Double(), ByRef beams As List(Of WaleSectionModule.WaleSection), ByRef Mycivil4 As CountryLookup.ProjectModel)
+    Public Sub CalculateCapacity(ByRef CheckType As Integer, ByRef index As Integer, ByRef loadgroup As SteelCodes.SteelCode, ByRef MyConc As ConcreteCodeDefaults.ConcreteCode, ByRef MyConcSect As MaterialRoutines.Material(), ByRef Mysteel As MaterialRoutines.Material(), ByRef MyConcSectCalc As MaterialRoutines.Material(), ByRef UnitSystem As ProjectInfoHelper.ProjectInfo2, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadFactors As Double(), ByRef beams As List(Of WaleSectionModule.WaleSection), ByRef Mycivil4 As CountryLookup.ProjectModel)
       Dim fgFactore As String
       Dim fiFactore As String
       Dim msg As String
       Dim IsPureTension As Boolean
-      Dim StageFlags = New Boolean(curproject.GetNumberOfStages()) {}
+      Dim StageFlags = New Boolean(designSection.GetNumberOfStages()) {}
       For i = 0 To LoadFactors.GetUpperBound(0)
         'Set load factor
         Me.AxialValues(i) = LoadFactors(i)
-        If curproject.Walls(0).Stages(i).im = 1 Then
+        If designSection.Walls(0).Stages(i).im = 1 Then
           StageFlags(i) = True
         End If
       Next
@@ -170,10 +170,10 @@ Partial Module BeamDesignHelpers
           ElseIf beams(Me.Index).Type = 1 Then
             fgFactore = StressCheckHelpers.DisplayName
             If UnitConversions.ShowRevision = True Then fgFactore = StressCheckHelpers.DisplayName
-            Call Me.CalculateConcreteCap(beams(Me.Index), msg, MyConc, MyConcSect, MyConcSectCalc, UnitSystem, LoadFactors, curproject, fgFactore, fiFactore)
+            Call Me.CalculateConcreteCap(beams(Me.Index), msg, MyConc, MyConcSect, MyConcSectCalc, UnitSystem, LoadFactors, designSection, fgFactore, fiFactore)
           End If
         Case 2
-          Call Me.CalculateTimberCap(Mycivil4.Bearings(Me.Index), msg, TimberDesignModule.TimberDesignCodes(curproject.ConcCodeUlt), Mycivil4.StructuralMaterials, UnitSystem, LoadFactors, StageFlags)
+          Call Me.CalculateTimberCap(Mycivil4.Bearings(Me.Index), msg, TimberDesignModule.TimberDesignCodes(designSection.ConcCodeUlt), Mycivil4.StructuralMaterials, UnitSystem, LoadFactors, StageFlags)
       End Select
 
     End Sub

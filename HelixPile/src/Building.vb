@@ -310,7 +310,7 @@ Partial Module BuildingModel
         ''' <summary>
         ''' AddStage
         ''' </summary>
-        Public Sub AddStage(ByVal ForStageNumber As Integer, ByRef ProjectInfo As SummaryTableBuilder.DesignSection, ByRef LS As CountryLookup.ProjectModel)
+        Public Sub AddStage(ByVal ForStageNumber As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LS As CountryLookup.ProjectModel)
             ReDim Preserve IsActive(ForStageNumber)
 
             Dim i, j, K, exit1 As Object, I_upperbound, j_upperbound, k_upperbound As Integer
@@ -320,7 +320,7 @@ Partial Module BuildingModel
                 j_upperbound = Foot.GetUpperBound(1)
                 For i = 0 To I_upperbound
                     For j = 0 To j_upperbound
-                        Foot(i, j).Add_Stage(ProjectInfo)
+                        Foot(i, j).Add_Stage(designSection)
                     Next
                 Next
             Catch ex As Exception
@@ -398,7 +398,7 @@ Partial Module BuildingModel
             End Try
 
             Try
-                CopyStage(ForStageNumber - 1, ForStageNumber, ProjectInfo, LS)
+                CopyStage(ForStageNumber - 1, ForStageNumber, designSection, LS)
             Catch ex As Exception
             End Try
         End Sub
@@ -406,30 +406,30 @@ Partial Module BuildingModel
         ''' <summary>
         ''' Inserisce un intero stage all'interno di una struttura e riaggiorna tutti gli indici successivi
         ''' </summary>
-        Public Sub InsertStage(ByRef ForStageNumber As Integer, ByRef AfterStageNumber As Integer, ByRef ProjectInfo As SummaryTableBuilder.DesignSection, ByRef LS As CountryLookup.ProjectModel)
+        Public Sub InsertStage(ByRef ForStageNumber As Integer, ByRef AfterStageNumber As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LS As CountryLookup.ProjectModel)
 
             Dim i As Integer
 
             If ForStageNumber = AfterStageNumber Then
-                AddStage(AfterStageNumber + 1, ProjectInfo, LS)
+                AddStage(AfterStageNumber + 1, designSection, LS)
                 Exit Sub
             End If
 
-            AddStage(AfterStageNumber + 1, ProjectInfo, LS)
+            AddStage(AfterStageNumber + 1, designSection, LS)
 
             For i = AfterStageNumber To ForStageNumber + 1 Step -1
-                CopyStage(i - 1, i, ProjectInfo, LS)
+                CopyStage(i - 1, i, designSection, LS)
             Next
 
         End Sub
 
-        Public Sub InsertStage(ByVal ForStageNumber As Integer, ByRef ProjectInfo As SummaryTableBuilder.DesignSection, ByRef LS As CountryLookup.ProjectModel)
+        Public Sub InsertStage(ByVal ForStageNumber As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LS As CountryLookup.ProjectModel)
             Dim BaseUpperBound As Integer = IsActive.GetUpperBound(0), i As Integer
 
 
             Try
-                If IsActive.GetUpperBound(0) < ProjectInfo.GetNumberOfStages Then
-                    AddStage(BaseUpperBound + 1, ProjectInfo, LS)
+                If IsActive.GetUpperBound(0) < designSection.GetNumberOfStages Then
+                    AddStage(BaseUpperBound + 1, designSection, LS)
                 End If
             Catch ex As Exception
 
@@ -437,7 +437,7 @@ Partial Module BuildingModel
 
 
             For i = BaseUpperBound To ForStageNumber + 1
-                CopyStage(i - 1, i, ProjectInfo, LS)
+                CopyStage(i - 1, i, designSection, LS)
             Next
 
         End Sub

@@ -114,7 +114,7 @@ Partial Module CalculationModule
                 myProject.Path.IsOpen = True
             End If
         End Sub
-        Public Sub HandleWizardForBreakWaters2D(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef MyProjectInfo As CountryLookup.ProjectModel,
+        Public Sub HandleWizardForBreakWaters2D(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef MyProjectInfo As CountryLookup.ProjectModel,
                                                 ByRef MyBwdata As EmbankmentTemplateModule.EmbankmentTemplate)
 
 
@@ -127,13 +127,13 @@ Partial Module CalculationModule
             'check if there is initial stage Exist on Surface Line
             'else create one
 
-            If MyProject.Walls(0).Stages Is Nothing Then
+            If designSection.Walls(0).Stages Is Nothing Then
                 isMissing = True
-            ElseIf MyProject.Walls(0).Stages.Count = 0 Then
+            ElseIf designSection.Walls(0).Stages.Count = 0 Then
                 isMissing = True
-            ElseIf MyProject.Walls(0).Stages(0).LeftSurface Is Nothing Then
+            ElseIf designSection.Walls(0).Stages(0).LeftSurface Is Nothing Then
                 isMissing = True
-            ElseIf MyProject.Walls(0).Stages(0).LeftSurface.GetUpperBound(0) < 0 Then
+            ElseIf designSection.Walls(0).Stages(0).LeftSurface.GetUpperBound(0) < 0 Then
                 isMissing = True
             End If
             If isMissing Then
@@ -142,7 +142,7 @@ Partial Module CalculationModule
                 If MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).Stages IsNot Nothing AndAlso MyProjectInfo.DesignSections(SurfaceLineSectionIndex).GetNumberOfStages >= 0 Then
                     MyProjectInfo.DesignSections(SurfaceLineSectionIndex).Walls(0).Stages(0).Copy(myNewSurfaceLine, True, True, True, True)
                 Else
-                    myNewSurfaceLine.SetDefaultStageMethods(MyProject, 0, 0)
+                    myNewSurfaceLine.SetDefaultStageMethods(designSection, 0, 0)
                     myNewSurfaceLine.Name = "Initial Ground Level" & 0
                     myNewSurfaceLine.IsCalculated = False
                     myNewSurfaceLine.IsConstructed = False
@@ -161,12 +161,12 @@ Partial Module CalculationModule
                     isMissing = True
 
                 End If
-                MyProject.Walls(0).Stages.Add(myNewSurfaceLine)
+                designSection.Walls(0).Stages.Add(myNewSurfaceLine)
             End If
 
 
             'setup
-            Dim Initial_top_elevation = MyProject.Walls(0).Stages(0).GetSurfaceELleft
+            Dim Initial_top_elevation = designSection.Walls(0).Stages(0).GetSurfaceELleft
 
             If MyBwdata.SubGradeElevationMode = 1 Then Initial_top_elevation = MyBwdata.SubgradeElevation
             Dim mydimention = Math.Max(MyBwdata.TOP_EL, MyBwdata.WallTopEL) - Initial_top_elevation
@@ -184,11 +184,11 @@ Partial Module CalculationModule
 
             LeftEnd = Math.Round(LeftEnd, 0)
             If MyBwdata.SubGradeElevationMode = 0 Then
-                RightEnd = Math.Min(RightEnd, MyProject.ProjectInfo.Left)
-                LeftEnd = Math.Max(LeftEnd, MyProject.ProjectInfo.Right)
+                RightEnd = Math.Min(RightEnd, designSection.ProjectInfo.Left)
+                LeftEnd = Math.Max(LeftEnd, designSection.ProjectInfo.Right)
 
 
-                If MyBwdata.UseBreakWater Then LeftEnd = MyProject.ProjectInfo.Right
+                If MyBwdata.UseBreakWater Then LeftEnd = designSection.ProjectInfo.Right
 
 
             End If
@@ -258,7 +258,7 @@ Partial Module CalculationModule
             End If
 
             MyIntialtProject.RoundCoordinates(16, MyProjectInfo)
-            MyIntialtProject.Copy_DesignSection(MyProject, True, True, True, True, True, True, False, True, True, False, False, False, False, MyProjectInfo)
+            MyIntialtProject.Copy_DesignSection(designSection, True, True, True, True, True, True, False, True, True, False, False, False, False, MyProjectInfo)
 
         End Sub
         Public Sub HandleWizardForBreakWaters2D(ByRef MyPartnerSurfaceLineSection As Integer,

@@ -229,47 +229,47 @@ l0:
             End If
         End Sub
 
-        Public Sub HandleAddSurcharge(ByRef SR As VoiceCommands.ReasonData, ByRef myProject As SummaryTableBuilder.DesignSection, ByRef myStage As Integer, ByRef DocFile As CountryLookup.ProjectModel)
+        Public Sub HandleAddSurcharge(ByRef SR As VoiceCommands.ReasonData, ByRef section As SummaryTableBuilder.DesignSection, ByRef myStage As Integer, ByRef DocFile As CountryLookup.ProjectModel)
             Dim myX As Double
             Dim Radius As Double = BinaryResources.GetDouble(111)
             Dim Width As Double = BinaryResources.GetDouble(195)
             Dim Offset As Double = BinaryResources.GetDouble(11)
-            If myProject.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
-                Radius = System.Math.Round(myProject.Walls(BinaryResources.GetInt(1)).Parameters.ReferenceValue * BinaryResources.GetDouble(83), BinaryResources.GetInt(1))
+            If section.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
+                Radius = System.Math.Round(section.Walls(BinaryResources.GetInt(1)).Parameters.ReferenceValue * BinaryResources.GetDouble(83), BinaryResources.GetInt(1))
                 Width = BinaryResources.GetDouble(85)
                 Offset = BinaryResources.GetDouble(17)
             End If
 
             Dim mySide As Integer = BinaryResources.GetInt(1)
             If SR.SupportCodes.Contains(BinaryResources.GetInt(829)) Then mySide = BinaryResources.GetInt(0)
-            Dim DrivingSide As Integer = SoilSpringSetup.DrivingSideBasic(myProject, mySide, myStage)
+            Dim DrivingSide As Integer = SoilSpringSetup.DrivingSideBasic(section, mySide, myStage)
             Dim X2 As Double
             If mySide = 0 Then
                 If DrivingSide = -1 Then
-                    myX = myProject.Walls(BinaryResources.GetInt(1)).MyWall.X - Offset
+                    myX = section.Walls(BinaryResources.GetInt(1)).MyWall.X - Offset
                     X2 = myX - Width
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    X2 = myProject.Walls(BinaryResources.GetInt(1)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Offset
+                    X2 = section.Walls(BinaryResources.GetInt(1)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Offset
                     myX = X2 + Width
-                    If myProject.UseRightWall Then
-                        myX = Math.Min(myX, myProject.Walls(BinaryResources.GetInt(0)).MyWall.X)
+                    If section.UseRightWall Then
+                        myX = Math.Min(myX, section.Walls(BinaryResources.GetInt(0)).MyWall.X)
                     End If
                 End If
             ElseIf mySide = BinaryResources.GetInt(0) Then
                 If DrivingSide = -1 Then
-                    myX = myProject.Walls(BinaryResources.GetInt(0)).MyWall.X - Offset
+                    myX = section.Walls(BinaryResources.GetInt(0)).MyWall.X - Offset
                     X2 = myX - Width
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    X2 = myProject.Walls(BinaryResources.GetInt(0)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Offset
+                    X2 = section.Walls(BinaryResources.GetInt(0)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Offset
                     myX = X2 + Width
-                    myX = Math.Min(myX, myProject.ProjectInfo.Right)
+                    myX = Math.Min(myX, section.ProjectInfo.Right)
 
                 End If
             End If
 
-            Dim y1 As Double = SurfaceCalculations.Y_SurfaceGeneral(myStage, X2, myProject, DocFile)
-            Dim y2 As Double = SurfaceCalculations.Y_SurfaceGeneral(myStage, myX, myProject, DocFile)
-            AddNewSurfaceSurcharge(myProject.Surcharges, X2, y1, myX, y2, Radius, BinaryResources.GetDouble(8), myProject, myStage)
+            Dim y1 As Double = SurfaceCalculations.Y_SurfaceGeneral(myStage, X2, section, DocFile)
+            Dim y2 As Double = SurfaceCalculations.Y_SurfaceGeneral(myStage, myX, section, DocFile)
+            AddNewSurfaceSurcharge(section.Surcharges, X2, y1, myX, y2, Radius, BinaryResources.GetDouble(8), section, myStage)
         End Sub
 
 
@@ -328,50 +328,50 @@ l0:
             SummaryTableBuilder.ActivateSurcharge(surcharges(mysur), BinaryResources.GetInt(0), myStage, myCount)
         End Sub
 
-        Public Sub HandleAddWallSurcharge(ByRef SR As VoiceCommands.ReasonData, ByRef myProject As SummaryTableBuilder.DesignSection, ByRef myStage As Integer)
+        Public Sub HandleAddWallSurcharge(ByRef SR As VoiceCommands.ReasonData, ByRef section As SummaryTableBuilder.DesignSection, ByRef myStage As Integer)
             Dim myX As Double
             Dim Radius As Double = BinaryResources.GetDouble(709)
             Dim Width As Double = BinaryResources.GetDouble(16)
             Dim Offset As Double = BinaryResources.GetDouble(85)
             Dim IsUniQuad As Boolean = BinaryResources.GetInt(0)
             Dim Length As Double = BinaryResources.GetDouble(11)
-            If myProject.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
-                Radius = System.Math.Round(myProject.Walls(BinaryResources.GetInt(1)).Parameters.ReferenceValue * BinaryResources.GetDouble(102), BinaryResources.GetInt(1))
-                Width = System.Math.Round(myProject.Walls(BinaryResources.GetInt(1)).Parameters.ReferenceValue * BinaryResources.GetDouble(17), BinaryResources.GetInt(1))
+            If section.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
+                Radius = System.Math.Round(section.Walls(BinaryResources.GetInt(1)).Parameters.ReferenceValue * BinaryResources.GetDouble(102), BinaryResources.GetInt(1))
+                Width = System.Math.Round(section.Walls(BinaryResources.GetInt(1)).Parameters.ReferenceValue * BinaryResources.GetDouble(17), BinaryResources.GetInt(1))
                 Offset = BinaryResources.GetDouble(315)
             End If
 
 
             Dim mySide As Integer = BinaryResources.GetInt(1)
             If SR.SupportCodes.Contains(BinaryResources.GetInt(829)) Then mySide = BinaryResources.GetInt(0)
-            Dim DrivingSide As Integer = SoilSpringSetup.DrivingSideBasic(myProject, mySide, myStage) 'Typically use the driving side basic to set surc.offset side,qx....
+            Dim DrivingSide As Integer = SoilSpringSetup.DrivingSideBasic(section, mySide, myStage) 'Typically use the driving side basic to set surc.offset side,qx....
 
-            Dim H1 As Double = myProject.ReturnActiveWallTop(myProject.MyWall(mySide), myStage, mySide, BinaryResources.GetInt(0))
+            Dim H1 As Double = section.ReturnActiveWallTop(section.MyWall(mySide), myStage, mySide, BinaryResources.GetInt(0))
             Dim H2 As Double = H1 - Offset
 
             Dim H3 As Double = H2 - Offset
 
             If mySide = 0 Then
                 If DrivingSide = -1 Then
-                    myX = myProject.Walls(BinaryResources.GetInt(1)).MyWall.X
+                    myX = section.Walls(BinaryResources.GetInt(1)).MyWall.X
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    myX = myProject.Walls(BinaryResources.GetInt(1)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Length
+                    myX = section.Walls(BinaryResources.GetInt(1)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Length
                     Radius *= BinaryResources.GetDouble(3)
                     Width *= BinaryResources.GetDouble(3)
                 End If
             ElseIf mySide = BinaryResources.GetInt(0) Then
                 If DrivingSide = -1 Then
-                    myX = myProject.Walls(BinaryResources.GetInt(0)).MyWall.X
+                    myX = section.Walls(BinaryResources.GetInt(0)).MyWall.X
                 ElseIf DrivingSide = BinaryResources.GetInt(0) Then
-                    myX = myProject.Walls(BinaryResources.GetInt(0)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Length
+                    myX = section.Walls(BinaryResources.GetInt(0)).Stages(myStage).LeftSurface(BinaryResources.GetInt(1)).X + Length
                     Radius *= BinaryResources.GetDouble(3)
                     Width *= BinaryResources.GetDouble(3)
                 End If
             End If
 
-            AddNewWallSurcharge(myProject, myStage, myX, H1, myX, H2, BinaryResources.GetDouble(8), Radius, mySide)
+            AddNewWallSurcharge(section, myStage, myX, H1, myX, H2, BinaryResources.GetDouble(8), Radius, mySide)
 
-            If IsUniQuad Then AddNewWallSurcharge(myProject, myStage, myX, H2, myX, H3, BinaryResources.GetDouble(8), Width, mySide)
+            If IsUniQuad Then AddNewWallSurcharge(section, myStage, myX, H2, myX, H3, BinaryResources.GetDouble(8), Width, mySide)
 
         End Sub
 

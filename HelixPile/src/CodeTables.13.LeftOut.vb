@@ -11,7 +11,7 @@ Partial Module CodeTables
         '-------------------------------------
         'PUBLIC SUB DEFINITIONS
         '-------------------------------------
-        Public Sub GenerateSummaryTableAllStagesNHUltimate(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
+        Public Sub GenerateSummaryTableAllStagesNHUltimate(ByRef CompiledData(,) As String, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
             'Columns labels
             Dim i As Integer
             Dim cl As Integer
@@ -78,34 +78,34 @@ Partial Module CodeTables
             'load values
             For i = 0 To cl
                 k = i + 3
-                CompiledData(0, k) = ProjectID.Stages(i).Name
+                CompiledData(0, k) = designSection.Stages(i).Name
                 j = 1
-                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.PultGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 2
-                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.v(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.v(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 3
-                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.PultSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 If MaxCap = True Then
-                    If ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO > 0 Then
+                    If designSection.Anchors3(LoadingStage).Results.StageResults(i).PultGEO > 0 Then
                         j = 4
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 5
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).OelValue, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).OelValue, CountryLookup.Project3D.GeneralInfo.RatioDigits)
 
                         j = 6
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 7
-                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).ForceArray, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).ForceArray, CountryLookup.Project3D.GeneralInfo.RatioDigits)
                     End If
                 End If
 
             Next i
         End Sub
 
-        Public Sub GenerateSummaryTableAllStagesNH(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
+        Public Sub GenerateSummaryTableAllStagesNH(ByRef CompiledData(,) As String, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
             'Columns labels
             Dim i As Integer
             Dim cl As Integer
@@ -115,9 +115,9 @@ Partial Module CodeTables
             Dim MaxCap As Boolean
 
             cl = IsActive.GetUpperBound(0)
-            If Not ProjectID.Anchors3(LoadingStage).Results.StageResults Is Nothing Then
-                For i = 0 To ProjectID.Anchors3(LoadingStage).Pile.IsActive.GetUpperBound(0)
-                    If ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO > 0 Then
+            If Not designSection.Anchors3(LoadingStage).Results.StageResults Is Nothing Then
+                For i = 0 To designSection.Anchors3(LoadingStage).Pile.IsActive.GetUpperBound(0)
+                    If designSection.Anchors3(LoadingStage).Results.StageResults(i).PallGEO > 0 Then
                         MaxCap = True
                         MaxDimArray = 4
                         Exit For
@@ -175,40 +175,40 @@ Partial Module CodeTables
             'load values
             For i = 0 To cl
                 r = i + 3
-                CompiledData(0, r) = ProjectID.Stages(i).Name
+                CompiledData(0, r) = designSection.Stages(i).Name
 
                 'geotechnical  failure
                 j = 1
-                CompiledData(j, r) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.AxialPrimary(i), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(Math.Max(designSection.Anchors3(LoadingStage).MyLoads.AxialPrimary(i), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 2
-                CompiledData(j, r) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.AxialSecondary(i), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(Math.Abs(Math.Min(designSection.Anchors3(LoadingStage).MyLoads.AxialSecondary(i), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 3
-                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 j = 4
-                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.u(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.u(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 j = 5
-                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 If MaxCap = True Then
-                    If ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO > 0 Then
+                    If designSection.Anchors3(LoadingStage).Results.StageResults(i).PultGEO > 0 Then
                         j = 6
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 7
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).OelValue, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).OelValue, CountryLookup.Project3D.GeneralInfo.RatioDigits)
 
                         j = 8
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                         j = 9
-                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(i).ForceArray, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                        CompiledData(j, r) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(i).ForceArray, CountryLookup.Project3D.GeneralInfo.RatioDigits)
                     End If
                 End If
 
             Next i
         End Sub
 
-        Public Sub GenerateSummaryCriticalStage(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
+        Public Sub GenerateSummaryCriticalStage(ByRef CompiledData(,) As String, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
             'Columns labels
             Dim j As Integer
             Dim cl As Integer
@@ -225,84 +225,84 @@ Partial Module CodeTables
 
             CompiledData(j, 0) = "Hel. anch. segment"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from geotechnical failure)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalCompressionStage
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.CriticalCompressionStage
 
             j = 2
 
             CompiledData(j, 0) = "Hel. anch. segment"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from structural failure)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalTensionStage
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.CriticalTensionStage
 
             j = 3
 
             CompiledData(j, 0) = "Hel. anch. segment"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalCompressionStage
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.CriticalCompressionStage
 
             j = 4
 
             CompiledData(j, 0) = "Trans. load capacity"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from allowable deformation)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalTensionStage
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.CriticalTensionStage
 
             j = 5
 
             CompiledData(j, 0) = "Trans. load capacity"
             CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from lateral bearing capacities)"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.StressCheckMaxIndex
 
             j = j + 1
 
             CompiledData(j, 0) = "Check Structural capacity"
             CompiledData(j, 1) = "F.S"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.StressCheckMaxIndex
 
             j = j + 1
 
             CompiledData(j, 0) = "Check Structural capacity"
             CompiledData(j, 1) = "Deg"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.StressCheckMaxIndex
 
             j = j + 1
 
             CompiledData(j, 0) = "Check Structural capacity"
             CompiledData(j, 1) = "in"
-            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStructuralIndex
+            CompiledData(j, 2) = "Case " & designSection.Anchors3(LoadingStage).Results.CriticalStructuralIndex
 
 
-            Dim i As Integer = ProjectID.Anchors3(LoadingStage).Results.StressCheckMaxIndex
-            Dim MaxL As Integer = ProjectID.Anchors3(LoadingStage).Results.CriticalCompressionStage
-            Dim MaxLt As Integer = ProjectID.Anchors3(LoadingStage).Results.CriticalTensionStage
+            Dim i As Integer = designSection.Anchors3(LoadingStage).Results.StressCheckMaxIndex
+            Dim MaxL As Integer = designSection.Anchors3(LoadingStage).Results.CriticalCompressionStage
+            Dim MaxLt As Integer = designSection.Anchors3(LoadingStage).Results.CriticalTensionStage
 
             Dim k As Integer = 3
 
-            CompiledData(0, k) = ProjectID.Stages(i).Name
+            CompiledData(0, k) = designSection.Stages(i).Name
             j = 1
-            CompiledData(j, k) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.AxialPrimary(MaxL), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(Math.Max(designSection.Anchors3(LoadingStage).MyLoads.AxialPrimary(MaxL), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             j = 2
-            CompiledData(j, k) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.AxialSecondary(MaxLt), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(Math.Abs(Math.Min(designSection.Anchors3(LoadingStage).MyLoads.AxialSecondary(MaxLt), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             j = 3
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.PallGEO(MaxL), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
-            If (Not ProjectID.Anchors3(LoadingStage).Results.StageResults Is Nothing And ProjectID.Stages(MaxL).GeneralInfo.DefineCapFromSettlement) AndAlso (ProjectID.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO > 0 And ProjectID.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO < ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
+            If (Not designSection.Anchors3(LoadingStage).Results.StageResults Is Nothing And designSection.Stages(MaxL).GeneralInfo.DefineCapFromSettlement) AndAlso (designSection.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO > 0 And designSection.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO < designSection.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
                 CompiledData(3, 0) = "Hel. anch. settlement"
-                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.StageResults(MaxL).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
             End If
 
             j = 4
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.u(MaxLt), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.u(MaxLt), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
             j = 5
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
             j = j + 1
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StressCheckMax, 3)
+            CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.StressCheckMax, 3)
 
             j = j + 1
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.CriticalStructural, 3)
+            CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.CriticalStructural, 3)
 
             j = j + 1
-            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.CriticalCompression, 3)
+            CompiledData(j, k) = Math.Round(designSection.Anchors3(LoadingStage).Results.CriticalCompression, 3)
 
         End Sub
 

@@ -488,13 +488,13 @@ Partial Module CodeTables
             Me.CoordZ += dY
 
         End Sub
-        Public Overloads Function Return_DesignPileWeight(ByRef iPile As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef iDesign As Integer, ByRef FD As FormulaFormatting.FractionBuilder, ByRef DL_elev As Double)
+        Public Overloads Function Return_DesignPileWeight(ByRef iPile As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef iDesign As Integer, ByRef FD As FormulaFormatting.FractionBuilder, ByRef DL_elev As Double)
             Dim tUcase As New SoilCodeDefaults.SoilCodeSet
             Dim UcasesSUsedIndex As Integer
             tUcase.ResetCases(0)
-            UcasesSUsedIndex = project.Return_UserCodeIndex
-            Call project.Return_TempUserCode(iPile, UcasesSUsedIndex, tUcase)
-            Return Me.Return_DesignPileWeight(iPile, project, iDesign, FD, DL_elev, tUcase)
+            UcasesSUsedIndex = designSection.Return_UserCodeIndex
+            Call designSection.Return_TempUserCode(iPile, UcasesSUsedIndex, tUcase)
+            Return Me.Return_DesignPileWeight(iPile, designSection, iDesign, FD, DL_elev, tUcase)
         End Function
     End Class
 

@@ -2087,7 +2087,7 @@ Module PathDetection
             Path.AddLines(PTS)
             Path.CloseFigure()
         End Sub
-        Sub GenerateFromGroundWaterTable(ByRef g As Graphics, ByVal GWSimple As FlowBoundaryHelpers.AnalysisOptions, ByVal Stage As StageListHelpers.StageSettings, ByVal SN As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef FromSurface As Boolean, ByRef yer As Double, ByRef reg As Double, ByRef SectionNumber As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef NewProject As SummaryTableBuilder.DesignSection)
+        Sub GenerateFromGroundWaterTable(ByRef g As Graphics, ByVal GWSimple As FlowBoundaryHelpers.AnalysisOptions, ByVal Stage As StageListHelpers.StageSettings, ByVal SN As Integer, ByRef SC As GraphDrawing2.GraphSettings, ByRef tr As ProjectInfoHelper.ProjectInfo2, ByRef FromSurface As Boolean, ByRef yer As Double, ByRef reg As Double, ByRef SectionNumber As Integer, ByRef PY As Integer, ByRef DPath As PathShape, ByRef designSection As SummaryTableBuilder.DesignSection)
             Dim p1 As New Pen(Color.DimGray)
             Dim p2 As New SolidBrush(Color.LightBlue)
             Dim xScale As Double

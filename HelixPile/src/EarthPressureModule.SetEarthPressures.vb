@@ -494,7 +494,7 @@ Module EarthPressureModule
                                         ByRef LoadingIndex As Integer,
                                         ByRef ListOfWalls As StageListHelpers.StageSettings,
                                         ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                        ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                        ByRef designSection As SummaryTableBuilder.DesignSection,
                                         ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                         ByRef WorkStageIndex As Integer,
                                         ByRef DElFromDisp As Boolean,
@@ -505,8 +505,8 @@ Module EarthPressureModule
 
             Dim PHIR_MESexcavSurch As Double = Nothing
             Dim InfluenceZonePoints As New SlopeStability2.SlopeAnalysis
-            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MydeltaM1, LoadingIndex, MainProjectInfo, PHIR_MESexcavSurch, MESmanager)
-            CalculateStripSurcharge(selectedSurchargeLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, MainProjectInfo, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
+            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MydeltaM1, LoadingIndex, designSection, PHIR_MESexcavSurch, MESmanager)
+            CalculateStripSurcharge(selectedSurchargeLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, designSection, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
 
         End Sub
         Public Shared Sub CalculateStripSurcharge(ByRef selectedSurchargeLoad As SurchargeCalculations.Surcharge,
@@ -514,7 +514,7 @@ Module EarthPressureModule
                                           ByRef LoadingIndex As Integer,
                                           ByRef ListOfWalls As StageListHelpers.StageSettings,
                                           ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                          ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                          ByRef designSection As SummaryTableBuilder.DesignSection,
                                           ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                           ByRef WorkStageIndex As Integer,
                                           ByRef DElFromDisp As Boolean,
@@ -539,7 +539,7 @@ Module EarthPressureModule
                                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).BottomLevel,
                                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).LeftHead,
                                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).RightHead,
-                                                                     MainProjectInfo,
+                                                                     designSection,
                                                                      BlockEL,
                                                                      BlockELBase, JM_MaxHorDisp, MESmanager)
             If BlockH = BinaryResources.GetDouble(8) Then Exit Sub
@@ -568,7 +568,7 @@ Module EarthPressureModule
                                           ByRef LoadingIndex As Integer,
                                           ByRef ListOfWalls As StageListHelpers.StageSettings,
                                           ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                          ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                          ByRef designSection As SummaryTableBuilder.DesignSection,
                                           ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                           ByRef WorkStageIndex As Integer,
                                           ByRef DElFromDisp As Boolean,
@@ -580,15 +580,15 @@ Module EarthPressureModule
 
             Dim PHIR_MESexcavSurch As Double = Nothing
             Dim InfluenceZonePoints As New SlopeStability2.SlopeAnalysis
-            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MyKaMultFactor, LoadingIndex, MainProjectInfo, PHIR_MESexcavSurch, MESmanager)
-            CalculateStripSurcharge(selectedSurchargeLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, MainProjectInfo, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
+            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MyKaMultFactor, LoadingIndex, designSection, PHIR_MESexcavSurch, MESmanager)
+            CalculateStripSurcharge(selectedSurchargeLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, designSection, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
         End Sub
         Public Shared Sub CalculateLineLoad(ByRef selectedLineLoad As LineLoads.LineLoad,
                                     ByRef i_work As Integer,
                                     ByRef LoadingIndex As Integer,
                                     ByRef ListOfWalls As StageListHelpers.StageSettings,
                                     ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                    ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                    ByRef designSection As SummaryTableBuilder.DesignSection,
                                     ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                     ByRef WorkStageIndex As Integer,
                                     ByRef DElFromDisp As Boolean,
@@ -598,8 +598,8 @@ Module EarthPressureModule
 
             Dim InfluenceZonePoints As New SlopeStability2.SlopeAnalysis
             Dim PHIR_MESexcavSurch As Double = Nothing
-            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MydeltaM1, LoadingIndex, MainProjectInfo, PHIR_MESexcavSurch, MESmanager)
-            CalculateLineLoad(selectedLineLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, MainProjectInfo, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
+            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MydeltaM1, LoadingIndex, designSection, PHIR_MESexcavSurch, MESmanager)
+            CalculateLineLoad(selectedLineLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, designSection, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
 
         End Sub
         Public Shared Sub CalculateLineLoad(ByRef selectedLineLoad As LineLoads.LineLoad,
@@ -607,7 +607,7 @@ Module EarthPressureModule
                                    ByRef LoadingIndex As Integer,
                                    ByRef ListOfWalls As StageListHelpers.StageSettings,
                                    ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                   ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                   ByRef designSection As SummaryTableBuilder.DesignSection,
                                    ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                    ByRef WorkStageIndex As Integer,
                                    ByRef DElFromDisp As Boolean,
@@ -618,8 +618,8 @@ Module EarthPressureModule
 
             Dim InfluenceZonePoints As New SlopeStability2.SlopeAnalysis
             Dim PHIR_MESexcavSurch As Double = Nothing
-            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MyKaMultFactor, LoadingIndex, MainProjectInfo, PHIR_MESexcavSurch, MESmanager)
-            CalculateLineLoadFull(selectedLineLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, MainProjectInfo, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
+            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MyKaMultFactor, LoadingIndex, designSection, PHIR_MESexcavSurch, MESmanager)
+            CalculateLineLoadFull(selectedLineLoad, i_work, LoadingIndex, ListOfWalls, MydeltaM1, designSection, inProject, WorkStageIndex, DElFromDisp, Wall_MaxHorDisp, JM_MaxHorDisp, InfluenceZonePoints, MESmanager)
 
         End Sub
         Public Shared Sub CalculateLineLoad(ByRef selectedLineLoad As LineLoads.LineLoad,
@@ -627,7 +627,7 @@ Module EarthPressureModule
                                    ByRef LoadingIndex As Integer,
                                    ByRef ListOfWalls As StageListHelpers.StageSettings,
                                    ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                   ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                   ByRef designSection As SummaryTableBuilder.DesignSection,
                                    ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                    ByRef iChange As Integer,
                                    ByRef DElFromDisp As Boolean,
@@ -643,7 +643,7 @@ Module EarthPressureModule
             Dim WorkLineLoad As New SlopeStability2.SlopeAnalysis
             InfluenceZonePoints.Copy(InfluenceZonePoints, WorkLineLoad)
             InfluenceZonePoints.CopySlices(InfluenceZonePoints, WorkLineLoad)
-            WorkLineLoad.Qy_LineLoad(WorkStageIndex, selectedLineLoad, MainProjectInfo, InfluenceZonePoints, JM_MaxHorDisp, MESmanager)
+            WorkLineLoad.Qy_LineLoad(WorkStageIndex, selectedLineLoad, designSection, InfluenceZonePoints, JM_MaxHorDisp, MESmanager)
 
             LineLoadMax_X10 = WorkLineLoad.GetTotalQyLoad()
             If LineLoadMax_X10 = BinaryResources.GetDouble(8) Then Exit Sub
@@ -668,7 +668,7 @@ Module EarthPressureModule
                                    ByRef LoadingIndex As Integer,
                                    ByRef ListOfWalls As StageListHelpers.StageSettings,
                                    ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                   ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                   ByRef designSection As SummaryTableBuilder.DesignSection,
                                    ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                    ByRef iChange As Integer,
                                    ByRef DElFromDisp As Boolean,
@@ -687,7 +687,7 @@ Module EarthPressureModule
             Dim WorkLineLoad As New SlopeStability2.SlopeAnalysis
             InfluenceZonePoints.Copy(InfluenceZonePoints, WorkLineLoad)
             InfluenceZonePoints.CopySlices(InfluenceZonePoints, WorkLineLoad)
-            WorkLineLoad.Qy_LineLoad(WorkStageIndex, selectedLineLoad, MainProjectInfo, InfluenceZonePoints, JM_MaxHorDisp, MESmanager)
+            WorkLineLoad.Qy_LineLoad(WorkStageIndex, selectedLineLoad, designSection, InfluenceZonePoints, JM_MaxHorDisp, MESmanager)
 
             LineLoadMax_X10 = WorkLineLoad.GetTotalQyLoad()
             If LineLoadMax_X10 = BinaryResources.GetDouble(8) Then Exit Sub
@@ -712,7 +712,7 @@ Module EarthPressureModule
                                        ByRef LoadingIndex As Integer,
                                        ByRef ListOfWalls As StageListHelpers.StageSettings,
                                        ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                       ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                       ByRef designSection As SummaryTableBuilder.DesignSection,
                                        ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                        ByRef WorkStageIndex As Integer,
                                        ByRef DElFromDisp As Boolean,
@@ -724,7 +724,7 @@ Module EarthPressureModule
 
             Dim InfluenceZonePoints As New SlopeStability2.SlopeAnalysis
             Dim PHIR_MESexcavSurch As Double = Nothing
-            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MydeltaM1, LoadingIndex, MainProjectInfo, PHIR_MESexcavSurch, MESmanager)
+            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MydeltaM1, LoadingIndex, designSection, PHIR_MESexcavSurch, MESmanager)
 
             Dim LineLoad As Double
             Dim FArea As Double
@@ -738,7 +738,7 @@ Module EarthPressureModule
                                                      FRofGX,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).LeftX,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).RightX,
-                                                     MainProjectInfo,
+                                                     designSection,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).BottomLeftY,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).BottomLevel,
                                                      MESmanager)
@@ -765,7 +765,7 @@ Module EarthPressureModule
                                    ByRef LoadingIndex As Integer,
                                    ByRef ListOfWalls As StageListHelpers.StageSettings,
                                    ByRef MydeltaM1 As WallAnalysis.WallSolver,
-                                   ByRef MainProjectInfo As SummaryTableBuilder.DesignSection,
+                                   ByRef designSection As SummaryTableBuilder.DesignSection,
                                    ByRef inProject As SoilCodeDefaults.SoilCodeSet,
                                    ByRef WorkStageIndex As Integer,
                                    ByRef DElFromDisp As Boolean,
@@ -778,7 +778,7 @@ Module EarthPressureModule
 
             Dim InfluenceZonePoints As New SlopeStability2.SlopeAnalysis
             Dim PHIR_MESexcavSurch As Double = Nothing
-            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MyKaMultFactor, LoadingIndex, MainProjectInfo, PHIR_MESexcavSurch, MESmanager)
+            InfluenceZonePoints = SetInflunceZoneAsSlidingSurface(i_work, ListOfWalls, MyKaMultFactor, LoadingIndex, designSection, PHIR_MESexcavSurch, MESmanager)
             Dim LineLoad As Double
             Dim FArea As Double
             Dim DistFromTheWall_X10 As Double
@@ -791,7 +791,7 @@ Module EarthPressureModule
                                                      FRofGX,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).LeftX,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).RightX,
-                                                     MainProjectInfo,
+                                                     designSection,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).BottomLeftY,
                                                      InfluenceZonePoints.Slices(BinaryResources.GetInt(1)).BottomLevel,
                                                      MESmanager)

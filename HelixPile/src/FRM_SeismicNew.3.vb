@@ -3,7 +3,7 @@ Partial Public Class FRM_SeismicNew
 
 
 
-    Friend Sub New(stageIndex As Integer, showValues As Boolean, fromTable As Boolean, ProjectCopy As SummaryTableBuilder.DesignSection)
+    Friend Sub New(stageIndex As Integer, showValues As Boolean, fromTable As Boolean, section As SummaryTableBuilder.DesignSection)
         ' Этот вызов является обязательным для конструктора.
         InitializeComponent()
         InitFormLocale()
@@ -15,20 +15,20 @@ Partial Public Class FRM_SeismicNew
 
         ParametersGroup.Visible = False
 
-        If ProjectCopy.UseSprings = True Then
+        If section.UseSprings = True Then
             Me._useSprings = True
         Else
             Me._useSprings = False
         End If
 
-        Dim Curr_EQ As StageListHelpers.StageSettings = ProjectCopy.Stages(stageIndex)
+        Dim Curr_EQ As StageListHelpers.StageSettings = section.Stages(stageIndex)
 
-        Update_CalcForm(Curr_EQ, ProjectCopy)
+        Update_CalcForm(Curr_EQ, section)
 
         Me._counter4 = 1
 
         Me._stageIndex = stageIndex
-        Me.ItaManualTextBox.Text = CStr(ProjectCopy.Stages(stageIndex).EQ_Hwall)
+        Me.ItaManualTextBox.Text = CStr(section.Stages(stageIndex).EQ_Hwall)
 
         NoteLabel.Text = CountryLookup.Project3D.GeneralInfo.UnitPrefix + TextDecoder.Decode("Измените толщины грунтовых слоев с помощью сдвига линий границ", 58967)
         UnitLabel.Text = CountryLookup.Project3D.GeneralInfo.UnitPrefix + TextDecoder.Decode("Изменение исходных допущений предполагает пересчет решения", 62240)
@@ -44,7 +44,7 @@ Partial Public Class FRM_SeismicNew
 
         If GetValues = True Then
             Try
-                GetCalcData(stageIndex, showValues, fromTable, ProjectCopy)
+                GetCalcData(stageIndex, showValues, fromTable, section)
             Catch ex As Exception
 
             End Try
@@ -376,7 +376,7 @@ Partial Public Class FRM_SeismicNew
     ''' <summary>
     ''' Процедура записывает в переменные значения, характеризующие расчётные коэффициенты
     ''' </summary>
-    Private Sub GetCalcData(stageIndex As Integer, showValues As Boolean, fromTable As Boolean, ByRef ProjectCopy As SummaryTableBuilder.DesignSection)
+    Private Sub GetCalcData(stageIndex As Integer, showValues As Boolean, fromTable As Boolean, ByRef section As SummaryTableBuilder.DesignSection)
         ' stageIndex As Integer                                'Номер стадии расчёта
         Dim Flag As Integer
         Dim FlagToSet As Integer
@@ -388,66 +388,66 @@ Partial Public Class FRM_SeismicNew
             FlagToSet = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GetNumberOfStages
         End If
 
-        ProjectCopy.Stages(stageIndex).EQ_Use = OptionCheckBox.Checked
+        section.Stages(stageIndex).EQ_Use = OptionCheckBox.Checked
 
         If showValues = False Or fromTable = True Then
             For i As Integer = Flag To FlagToSet
 
-                ProjectCopy.Stages(i).EQ_ax = CDbl(AxResultBox.Text)
-                ProjectCopy.Stages(i).EQ_ay = CDbl(FirstValueBox.Text)
-                ProjectCopy.Stages(i).EQ_B = CDbl(CodeValueTextBox.Text)
-                ProjectCopy.Stages(i).EQ_aHbase = CDbl(BaseValueBox.Text)
-                ProjectCopy.Stages(i).EQ_DXallowDes = CDbl(DxBox.Text)
-                ProjectCopy.Stages(i).EQ_Gamma = CDbl(CoefficientBox.Text)
-                ProjectCopy.Stages(i).EQ_S = CDbl(ParameterFourBox.Text)
-                ProjectCopy.Stages(i).EQ_R = CDbl(OutputBox.Text)
-                ProjectCopy.Stages(i).EQ_aMax = CDbl(DisplacementXTextBox.Text)
-                ProjectCopy.Stages(i).EQ_vMax = CDbl(DisplacementYTextBox.Text)
-                ProjectCopy.Stages(i).EQ_VmaxByAmax = CDbl(DepthBox.Text)
+                section.Stages(i).EQ_ax = CDbl(AxResultBox.Text)
+                section.Stages(i).EQ_ay = CDbl(FirstValueBox.Text)
+                section.Stages(i).EQ_B = CDbl(CodeValueTextBox.Text)
+                section.Stages(i).EQ_aHbase = CDbl(BaseValueBox.Text)
+                section.Stages(i).EQ_DXallowDes = CDbl(DxBox.Text)
+                section.Stages(i).EQ_Gamma = CDbl(CoefficientBox.Text)
+                section.Stages(i).EQ_S = CDbl(ParameterFourBox.Text)
+                section.Stages(i).EQ_R = CDbl(OutputBox.Text)
+                section.Stages(i).EQ_aMax = CDbl(DisplacementXTextBox.Text)
+                section.Stages(i).EQ_vMax = CDbl(DisplacementYTextBox.Text)
+                section.Stages(i).EQ_VmaxByAmax = CDbl(DepthBox.Text)
 
 
                 Dim k As Integer = 0       ' k - вспомогательная переменная
 
-                ProjectCopy.Stages(i).EQ_Hexc = SoilOption.Checked
-                ProjectCopy.Stages(i).EQ_Method = FactorComboBox.SelectedIndex
+                section.Stages(i).EQ_Hexc = SoilOption.Checked
+                section.Stages(i).EQ_Method = FactorComboBox.SelectedIndex
 
-                ProjectCopy.Stages(i).MononobeFormulation = SecondaryComboBox.SelectedIndex
+                section.Stages(i).MononobeFormulation = SecondaryComboBox.SelectedIndex
 
-                ProjectCopy.Stages(i).EQ_Utop = CDbl(ValueBoxTwo.Text)
-                ProjectCopy.Stages(i).EQ_Ubot = CDbl(ValueBoxOne.Text)
-                ProjectCopy.Stages(i).EQ_Ztop = CDbl(ValueBoxFour.Text)
-                ProjectCopy.Stages(i).EQ_Zbot = CDbl(ValueBoxThree.Text)
+                section.Stages(i).EQ_Utop = CDbl(ValueBoxTwo.Text)
+                section.Stages(i).EQ_Ubot = CDbl(ValueBoxOne.Text)
+                section.Stages(i).EQ_Ztop = CDbl(ValueBoxFour.Text)
+                section.Stages(i).EQ_Zbot = CDbl(ValueBoxThree.Text)
 
-                ProjectCopy.Stages(i).EQ_UseCustomTrapezoid = UseCustomTrapezoidCheckBox.Checked
+                section.Stages(i).EQ_UseCustomTrapezoid = UseCustomTrapezoidCheckBox.Checked
 
-                ProjectCopy.Stages(i).EQ_TrapTopPercent = CDbl(TopTrapTextBox.Text)
+                section.Stages(i).EQ_TrapTopPercent = CDbl(TopTrapTextBox.Text)
 
-                ProjectCopy.Stages(i).EQ_IgnoreFreeWaterHydrodynamic = LockCheckBox.Checked
+                section.Stages(i).EQ_IgnoreFreeWaterHydrodynamic = LockCheckBox.Checked
 
-                ProjectCopy.Stages(i).EQ_Ru = CDbl(EqRuBox.Text)
+                section.Stages(i).EQ_Ru = CDbl(EqRuBox.Text)
 
                 If RigidOptionTwoRadio.Checked Then
-                    ProjectCopy.Stages(i).EQ_kFlag = 1
+                    section.Stages(i).EQ_kFlag = 1
                 ElseIf FirstOptionRadio.Checked Then
-                    ProjectCopy.Stages(i).EQ_kFlag = 0
+                    section.Stages(i).EQ_kFlag = 0
                 ElseIf AlluvialOption.Checked Then
-                    ProjectCopy.Stages(i).EQ_kFlag = -1
+                    section.Stages(i).EQ_kFlag = -1
                 End If
 
-                ProjectCopy.Stages(i).EQ_SoilType = SoilClassCombo.Text
-                ProjectCopy.Stages(i).EQ_UseCodeAx = UseCodeCheck.Checked
-                ProjectCopy.Stages(i).EQ_CodeIndex = CodeSelectionCombo.SelectedIndex
+                section.Stages(i).EQ_SoilType = SoilClassCombo.Text
+                section.Stages(i).EQ_UseCodeAx = UseCodeCheck.Checked
+                section.Stages(i).EQ_CodeIndex = CodeSelectionCombo.SelectedIndex
 
-                ProjectCopy.Stages(i).EQ_WallIsRigid = WallRigidRadio.Checked
+                section.Stages(i).EQ_WallIsRigid = WallRigidRadio.Checked
 
-                ProjectCopy.Stages(i).EQ_UseWallInertia = AutoCheck.Checked
-                ProjectCopy.Stages(i).EQ_St = CDbl(ParameterThreeBox.Text)
-                ProjectCopy.Stages(i).EQ_Hwall = CDbl(ItaManualTextBox.Text)
-                ProjectCopy.Stages(i).EQ_UseCustomHwall = ItaManualCheck.Checked
+                section.Stages(i).EQ_UseWallInertia = AutoCheck.Checked
+                section.Stages(i).EQ_St = CDbl(ParameterThreeBox.Text)
+                section.Stages(i).EQ_Hwall = CDbl(ItaManualTextBox.Text)
+                section.Stages(i).EQ_UseCustomHwall = ItaManualCheck.Checked
 
-                ProjectCopy.Stages(i).EQ_ITA_alpha = CDbl(ManualValueBox.Text)
-                ProjectCopy.Stages(i).EQ_ITA_beta = CDbl(ManualBox.Text)
-                ProjectCopy.Stages(i).EQ_ITA_Us = CDbl(ManualTextBox.Text)
+                section.Stages(i).EQ_ITA_alpha = CDbl(ManualValueBox.Text)
+                section.Stages(i).EQ_ITA_beta = CDbl(ManualBox.Text)
+                section.Stages(i).EQ_ITA_Us = CDbl(ManualTextBox.Text)
 
                 Dim r As Integer = 0
                 If UserDefinedRadio.Checked Then r = 0
@@ -455,10 +455,10 @@ Partial Public Class FRM_SeismicNew
                 If BuildingCodeRadio.Checked Then r = 1
                 If LiaoWhitmanRadio.Checked Then r = 2
                 If RichardsElmsRadio.Checked Then r = 3
-                ProjectCopy.Stages(i).EQ_Rmethod = r
+                section.Stages(i).EQ_Rmethod = r
 
-                ProjectCopy.Stages(i).EQ_Fo = CDbl(WidthTextBox.Text)
-                ProjectCopy.Stages(i).EQ_HydroDynamic_UsePressures = CustomCheckBox.Checked
+                section.Stages(i).EQ_Fo = CDbl(WidthTextBox.Text)
+                section.Stages(i).EQ_HydroDynamic_UsePressures = CustomCheckBox.Checked
             Next
         End If
     End Sub

@@ -2,7 +2,7 @@ Partial Module FlowBoundaryHelpers
 
 #Region "WaterFlow (2-D Finite Difference analysis)"
 
-    Public Function Water_between_two_points(ByRef CurrentProjectFile As SummaryTableBuilder.DesignSection,
+    Public Function Water_between_two_points(ByRef designSection As SummaryTableBuilder.DesignSection,
                                              ByRef BelowDL As Integer,
                                              ByRef Ybelow As Double,
                                              ByVal Y_at_TOP_of_zone As Double,
@@ -16,11 +16,11 @@ Partial Module FlowBoundaryHelpers
         Dim FbotArea As Double
         Dim FbotY, FtopY As Double
         Dim Lines As Integer = BinaryResources.GetInt(1)
-        YSURFACE = SurfaceCalculations.Y_SurfaceGeneral(BelowDL, Ybelow, CurrentProjectFile)
-        YTOPOFWATER = Water_EL(BelowDL, Ybelow, CurrentProjectFile, Lines)
+        YSURFACE = SurfaceCalculations.Y_SurfaceGeneral(BelowDL, Ybelow, designSection)
+        YTOPOFWATER = Water_EL(BelowDL, Ybelow, designSection, Lines)
 
         'get the water unit weight to calc the stress
-        Dim gamw As Double = CurrentProjectFile.Water.Height * CurrentProjectFile.ProjectInfo.Gap
+        Dim gamw As Double = designSection.Water.Height * designSection.ProjectInfo.Gap
 
         If Y_at_BOTTOM_of_zone < Y_at_TOP_of_zone Then
             Dim swap As Double
@@ -38,12 +38,12 @@ Partial Module FlowBoundaryHelpers
                     FORCE_PER_L = FtotalArea * (YTOPOFWATER - Y_at_TOP_of_zone) / BinaryResources.GetDouble(11)
                 ElseIf YSURFACE > YTOPOFWATER Then
                     FORCE_PER_L = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, YTOPOFWATER, BinaryResources.GetDouble(16),
-                                                              CurrentProjectFile, CurrentProjectFile.ProjectInfo, Y_coord_at_water_pressure_resultant)
+                                                              designSection, designSection.ProjectInfo, Y_coord_at_water_pressure_resultant)
                 Else
                     FbotF = (YTOPOFWATER - YSURFACE) * gamw * (YTOPOFWATER - YSURFACE) / BinaryResources.GetDouble(11)
                     FbotY = YSURFACE + (YTOPOFWATER - YSURFACE) / BinaryResources.GetDouble(43)
                     FtopF = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, YSURFACE, BinaryResources.GetDouble(16),
-                                                        CurrentProjectFile, CurrentProjectFile.ProjectInfo, FtopY)
+                                                        designSection, designSection.ProjectInfo, FtopY)
                     If FbotF + FtopF <> BinaryResources.GetDouble(8) Then
                         Y_coord_at_water_pressure_resultant = (FbotY * FbotF + FtopY * FtopF) / (FbotF + FtopF)
                         FORCE_PER_L = FbotF + FtopF
@@ -62,7 +62,7 @@ Partial Module FlowBoundaryHelpers
                                                                 Ybelow, Y_coord_at_water_pressure_resultant)
                 ElseIf YSURFACE > YTOPOFWATER Then
                     FORCE_PER_L = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, Y_at_BOTTOM_of_zone, BinaryResources.GetDouble(16),
-                                                              CurrentProjectFile, CurrentProjectFile.ProjectInfo, Y_coord_at_water_pressure_resultant)
+                                                              designSection, designSection.ProjectInfo, Y_coord_at_water_pressure_resultant)
                 Else
                     FbotArea = (YTOPOFWATER - Y_at_BOTTOM_of_zone) * gamw
                     FtopArea = (YTOPOFWATER - YSURFACE) * gamw
@@ -70,7 +70,7 @@ Partial Module FlowBoundaryHelpers
                     GeometryHelpers.Find_Centroid_TrapezoidVals(Ybelow, Y_at_BOTTOM_of_zone, Ybelow, FbotArea, YSURFACE, FtopArea,
                                                                 Ybelow, FbotY)
                     FtopF = Water_LineF_and_F_Elevation(BelowDL, Ybelow, Y_at_TOP_of_zone, YSURFACE, BinaryResources.GetDouble(16),
-                                                        CurrentProjectFile, CurrentProjectFile.ProjectInfo, FtopY)
+                                                        designSection, designSection.ProjectInfo, FtopY)
                     If FbotF + FtopF <> BinaryResources.GetDouble(8) Then
                         Y_coord_at_water_pressure_resultant = (FbotY * FbotF + FtopY * FtopF) / (FbotF + FtopF)
                         FORCE_PER_L = FbotF + FtopF
@@ -92,7 +92,7 @@ Partial Module FlowBoundaryHelpers
                                                 ByVal StepLength As Double,
                                                 ByRef UnitSystem As Integer,
                                                 ByRef tempProject As ProjectInfoHelper.ProjectInfo2,
-                                                ByRef CurrentProjectFile As SummaryTableBuilder.DesignSection,
+                                                ByRef designSection As SummaryTableBuilder.DesignSection,
                                                 ByRef Y_coord_at_water_pressure_resultant As Double) As Double
         'This module Finds the Resultant and it's coordinate for a segment.
         'It is called from the Water_between_two_points function.
@@ -118,7 +118,7 @@ Partial Module FlowBoundaryHelpers
 
             x = Xbelow
             y = Ybelow
-            WaterpressurePT1 = Water_UatXYZ(BelowDL, Options, Stage, Stage, x, y, BinaryResources.GetDouble(8), UnitSystem, tempProject, CurrentProjectFile)
+            WaterpressurePT1 = Water_UatXYZ(BelowDL, Options, Stage, Stage, x, y, BinaryResources.GetDouble(8), UnitSystem, tempProject, designSection)
             WaterpressurePTFIRST = WaterpressurePT1
             'SO GET INTEGRAL STRESSES
             If Xbelow = Xabove And If(Ybelow = Yabove, 1, 0) = BinaryResources.GetInt(1) Then
@@ -128,7 +128,7 @@ Partial Module FlowBoundaryHelpers
                 For i = BinaryResources.GetInt(0) To N Step BinaryResources.GetInt(0)
                     term2 = y + deltaz
                     WaterpressurePT2 = Water_UatXYZ(BelowDL, Options, Stage, Stage, term1, term2, BinaryResources.GetDouble(8), UnitSystem,
-                                                    tempProject, CurrentProjectFile)
+                                                    tempProject, designSection)
                     Sum = Sum + (WaterpressurePT2 + WaterpressurePT1) * Math.Abs(deltaz) / BinaryResources.GetDouble(11)
 
                     y = term2
@@ -140,7 +140,7 @@ Partial Module FlowBoundaryHelpers
                 For i = BinaryResources.GetInt(0) To N Step BinaryResources.GetInt(0)
                     term1 = x + SimpsonMULTIPLIER / N
                     WaterpressurePT2 = Water_UatXYZ(BelowDL, Options, Stage, Stage, term1, term2, BinaryResources.GetDouble(8), UnitSystem,
-                                                    tempProject, CurrentProjectFile)
+                                                    tempProject, designSection)
                     Sum = Sum + (WaterpressurePT2 + WaterpressurePT1) * deltaz / BinaryResources.GetDouble(11)
                     x = term1
                     WaterpressurePT1 = WaterpressurePT2
@@ -152,7 +152,7 @@ Partial Module FlowBoundaryHelpers
                     term1 = Xbelow + i * SimpsonMULTIPLIER / N
                     term2 = Ybelow + slope * (term1 - Xbelow)
                     WaterpressurePT2 = Water_UatXYZ(BelowDL, Options, Stage, Stage, term1, term2, BinaryResources.GetDouble(8), UnitSystem,
-                                                    tempProject, CurrentProjectFile)
+                                                    tempProject, designSection)
                     Sum = Sum + (WaterpressurePT2 + WaterpressurePT1) * deltaz / BinaryResources.GetDouble(11)
                     x = term1
                     y = term2
@@ -172,10 +172,10 @@ Partial Module FlowBoundaryHelpers
         Return Sum
     End Function
 
-    Public Function Water_LineF_and_F_Elevation(ByVal BelowDL As Integer, ByVal Ybelow As Double, ByVal Xbelow As Double, ByVal YAboveGIVEN As Double, ByVal StepLength As Double, ByRef CurrentProjectFile As SummaryTableBuilder.DesignSection, ByRef tempProject As ProjectInfoHelper.ProjectInfo2, ByRef Y_coord_at_water_pressure_resultant As Double) As Double
-        Return Water_LineF_and_F_Elevation(BelowDL, CurrentProjectFile.Stages(BelowDL).WaterData, CurrentProjectFile.Stages(BelowDL),
+    Public Function Water_LineF_and_F_Elevation(ByVal BelowDL As Integer, ByVal Ybelow As Double, ByVal Xbelow As Double, ByVal YAboveGIVEN As Double, ByVal StepLength As Double, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef tempProject As ProjectInfoHelper.ProjectInfo2, ByRef Y_coord_at_water_pressure_resultant As Double) As Double
+        Return Water_LineF_and_F_Elevation(BelowDL, designSection.Stages(BelowDL).WaterData, designSection.Stages(BelowDL),
                                            Ybelow, Xbelow, Ybelow, YAboveGIVEN, StepLength,
-                                           CurrentProjectFile.ProjectInfo.UnitSystem, CurrentProjectFile.ProjectInfo, CurrentProjectFile,
+                                           designSection.ProjectInfo.UnitSystem, designSection.ProjectInfo, designSection,
                                            Y_coord_at_water_pressure_resultant)
     End Function
 

@@ -2,9 +2,9 @@ Partial Module FlowBoundaryHelpers
 
 #Region "Methods"
 
-    Public Sub Calculate_WaterPressures_2WALLS(ByVal g_i_WallIndex As Integer, ByRef g_SCP As WallAnalysis.WallSolver, ByRef ActiveWall As StageListHelpers.StageSettings, ByRef PassiveWall As StageListHelpers.StageSettings, ByRef ActiveNumericSCP As AnalysisOptions, ByRef PassiveNumericSCP As AnalysisOptions, ByVal AddedSurcharge As BoringHelpers.Boring, ByVal WallIndex As Integer, ByVal UnitSystem As ProjectInfoHelper.ProjectInfo2, ByRef FEM_Data As List(Of EarthPressure.SoilLayer2), ByRef SPT_Ncorr As SoilCodeDefaults.SoilCodeSet, ByRef Project_Settings As SummaryTableBuilder.DesignSection, ByRef IsLastIteration As Boolean, ByVal Is_Seismic As Boolean, ByRef GUI_Progress As FileUtilities.LogFile, ByRef Temp_LEM_Data As CountryLookup.ProjectModel)
+    Public Sub Calculate_WaterPressures_2WALLS(ByVal g_i_WallIndex As Integer, ByRef g_SCP As WallAnalysis.WallSolver, ByRef ActiveWall As StageListHelpers.StageSettings, ByRef PassiveWall As StageListHelpers.StageSettings, ByRef ActiveNumericSCP As AnalysisOptions, ByRef PassiveNumericSCP As AnalysisOptions, ByVal AddedSurcharge As BoringHelpers.Boring, ByVal WallIndex As Integer, ByVal UnitSystem As ProjectInfoHelper.ProjectInfo2, ByRef FEM_Data As List(Of EarthPressure.SoilLayer2), ByRef SPT_Ncorr As SoilCodeDefaults.SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef IsLastIteration As Boolean, ByVal Is_Seismic As Boolean, ByRef GUI_Progress As FileUtilities.LogFile, ByRef Temp_LEM_Data As CountryLookup.ProjectModel)
 
-        Dim ProjInfo As GraphDrawing2.GraphSettings = Project_Settings.GroundProfile
+        Dim ProjInfo As GraphDrawing2.GraphSettings = section.GroundProfile
         With ProjInfo
             .Xmax = UnitSystem.Right
             .Xmin = UnitSystem.Left
@@ -15,7 +15,7 @@ Partial Module FlowBoundaryHelpers
         ActiveWall.WaterElevationCenter = BinaryResources.GetDouble(8)
         PassiveWall.WaterElevationCenter = BinaryResources.GetDouble(8)
 
-        Dim g_i_UnitSystem As Integer = Project_Settings.Geometry.UnitSystem
+        Dim g_i_UnitSystem As Integer = section.Geometry.UnitSystem
 
         Dim UsedWaterCalculationMethod_Index As Integer
 
@@ -40,7 +40,7 @@ Partial Module FlowBoundaryHelpers
                 End If
                 ActiveWall.MyXML.Add_SimpleText("Method : " & ActiveWall.Name)
 
-                Water_Hydrostatic(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, Project_Settings, GUI_Progress)
+                Water_Hydrostatic(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, section, GUI_Progress)
 
             Case Is = 1 'SF
 
@@ -57,49 +57,49 @@ Partial Module FlowBoundaryHelpers
                     AddedSurcharge.CopyTo(ActiveWallOuterBoring, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
                     AddedSurcharge.CopyTo(PassiveWallOuterBoring, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
 
-                    If Project_Settings.UseCustomLineMode Then
+                    If section.UseCustomLineMode Then
                         Dim ActiveLineIndex As Integer = BinaryResources.GetInt(1)
-                        Project_Settings.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(ActiveLineIndex, g_SCP.RES.x, Project_Settings, ActiveWallOuterBoring, FEM_Data, Temp_LEM_Data)
+                        section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(ActiveLineIndex, g_SCP.RES.x, section, ActiveWallOuterBoring, FEM_Data, Temp_LEM_Data)
                         Dim PassiveLineIndex As Integer = BinaryResources.GetInt(1)
-                        Project_Settings.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(PassiveLineIndex, ActiveWall.RightSurface(BinaryResources.GetInt(1)).X, Project_Settings, PassiveWallOuterBoring, FEM_Data, Temp_LEM_Data)
+                        section.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(PassiveLineIndex, ActiveWall.RightSurface(BinaryResources.GetInt(1)).X, section, PassiveWallOuterBoring, FEM_Data, Temp_LEM_Data)
                     End If
 
-                    If Project_Settings.SoilZones.Count > BinaryResources.GetInt(1) Then
-                        SoilModel.SoilZone.AdjustBoringForZones(ActiveWallOuterBoring, g_i_WallIndex, g_SCP.RES.x, FEM_Data, Project_Settings.SoilZones)
-                        SoilModel.SoilZone.AdjustBoringForZones(PassiveWallOuterBoring, g_i_WallIndex, ActiveWall.RightSurface(BinaryResources.GetInt(1)).X, FEM_Data, Project_Settings.SoilZones)
+                    If section.SoilZones.Count > BinaryResources.GetInt(1) Then
+                        SoilModel.SoilZone.AdjustBoringForZones(ActiveWallOuterBoring, g_i_WallIndex, g_SCP.RES.x, FEM_Data, section.SoilZones)
+                        SoilModel.SoilZone.AdjustBoringForZones(PassiveWallOuterBoring, g_i_WallIndex, ActiveWall.RightSurface(BinaryResources.GetInt(1)).X, FEM_Data, section.SoilZones)
                     End If
 
-                    Water_SimpleFlow(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, ActiveWallOuterBoring, FEM_Data, Project_Settings.ProjectInfo, Project_Settings.Walls(BinaryResources.GetInt(1)).GroundWater, GUI_Progress, PassiveWallOuterBoring)
+                    Water_SimpleFlow(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, ActiveWallOuterBoring, FEM_Data, section.ProjectInfo, section.Walls(BinaryResources.GetInt(1)).GroundWater, GUI_Progress, PassiveWallOuterBoring)
 
                 Else
 
                     ActiveWall.MyXML.Add_SimpleText("NO UPPER BORING-->Calculation of HYDROSTATIC Pressures")
-                    Water_Hydrostatic(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, Project_Settings, GUI_Progress)
+                    Water_Hydrostatic(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, section, GUI_Progress)
 
                 End If
 
             Case Is = 2 ' FINITE DIFFERENCE
 
-                If Project_Settings.GetNumberOfWalls() = BinaryResources.GetInt(0) Then
+                If section.GetNumberOfWalls() = BinaryResources.GetInt(0) Then
 
                     If GUI_Progress IsNot Nothing Then
                         GUI_Progress.WriteMSG(TextDecoder.Decode("", 63016))
                     End If
                     ActiveWall.MyXML.Add_SimpleText("Method : " & ActiveWall.Name)
-                    Dim pv As Object = CallByName(Project_Settings.GetWallSection(WallIndex, Temp_LEM_Data), TextDecoder.Decode("", 62704), CallType.Get)
+                    Dim pv As Object = CallByName(section.GetWallSection(WallIndex, Temp_LEM_Data), TextDecoder.Decode("", 62704), CallType.Get)
                     If pv <> BinaryResources.GetInt(18) Then
 
                         If WallIndex = 0 Then
-                            Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
-                            Calculate_GWT_SoilStresses_2WALLS(ActiveWall.ReferenceFactors, ActiveNumericSCP, PassiveNumericSCP, g_i_WallIndex, ActiveWall, PassiveWall, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data)
+                            Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, section, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
+                            Calculate_GWT_SoilStresses_2WALLS(ActiveWall.ReferenceFactors, ActiveNumericSCP, PassiveNumericSCP, g_i_WallIndex, ActiveWall, PassiveWall, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, section, SPT_Ncorr, Temp_LEM_Data)
                         End If
 
                     Else
 
                         If pv = BinaryResources.GetInt(18) Then
                             If WallIndex = 0 Then
-                                Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
-                                Calculate_GWT_SoilStresses_2WALLS(ActiveWall.ReferenceFactors, ActiveNumericSCP, PassiveNumericSCP, g_i_WallIndex, ActiveWall, PassiveWall, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data)
+                                Solve_FiniteDifferenceFlow_2WALLS(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, PassiveWall, ActiveNumericSCP, PassiveNumericSCP, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, section, AddedSurcharge, IsLastIteration, Is_Seismic, Temp_LEM_Data)
+                                Calculate_GWT_SoilStresses_2WALLS(ActiveWall.ReferenceFactors, ActiveNumericSCP, PassiveNumericSCP, g_i_WallIndex, ActiveWall, PassiveWall, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, section, SPT_Ncorr, Temp_LEM_Data)
                             End If
                         End If
                     End If
@@ -110,8 +110,8 @@ Partial Module FlowBoundaryHelpers
                     End If
                     ActiveWall.MyXML.Add_SimpleText("Method : " & ActiveWall.Name)
                     If WallIndex = 0 Then
-                        GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWalls(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
-                        GroundWaterSolver.SeepageSolver.Calculate_GWT_SoilStresses_MultWALLS(ActiveWall.ReferenceFactors, g_i_WallIndex, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data, Nothing)
+                        GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWalls(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, section, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
+                        GroundWaterSolver.SeepageSolver.Calculate_GWT_SoilStresses_MultWALLS(ActiveWall.ReferenceFactors, g_i_WallIndex, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, section, SPT_Ncorr, Temp_LEM_Data, Nothing)
 
                     End If
 
@@ -121,7 +121,7 @@ Partial Module FlowBoundaryHelpers
 
                     Try
 
-                        Calculate_GWT_SurchargeStresses(ActiveWall.ReferenceFactors, ActiveNumericSCP, g_i_WallIndex, ActiveWall, AddedSurcharge, g_SCP, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Project_Settings.Walls(BinaryResources.GetInt(1)).MyWall, CType(Project_Settings.GetWallSection(BinaryResources.GetInt(1), Temp_LEM_Data), WallDesign.Wall), Temp_LEM_Data)
+                        Calculate_GWT_SurchargeStresses(ActiveWall.ReferenceFactors, ActiveNumericSCP, g_i_WallIndex, ActiveWall, AddedSurcharge, g_SCP, UnitSystem.UnitSystem, FEM_Data, section, SPT_Ncorr, section.Walls(BinaryResources.GetInt(1)).MyWall, CType(section.GetWallSection(BinaryResources.GetInt(1), Temp_LEM_Data), WallDesign.Wall), Temp_LEM_Data)
 
                     Catch ex As Exception
 
@@ -129,7 +129,7 @@ Partial Module FlowBoundaryHelpers
 
                     Try
 
-                        Calculate_GWT_FShyd(ActiveWall.ReferenceFactors, g_i_WallIndex, Project_Settings, UnitSystem.UnitSystem, SPT_Ncorr, Temp_LEM_Data)
+                        Calculate_GWT_FShyd(ActiveWall.ReferenceFactors, g_i_WallIndex, section, UnitSystem.UnitSystem, SPT_Ncorr, Temp_LEM_Data)
 
                     Catch ex As Exception
 
@@ -145,8 +145,8 @@ Partial Module FlowBoundaryHelpers
                 ActiveWall.MyXML.Add_SimpleText("Method : " & ActiveWall.Name)
 
                 If WallIndex = 0 Then
-                    GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWallsTransientFlow(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, Project_Settings, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
-                    GroundWaterSolver.SeepageSolver.Calculate_GWT_SoilStresses_MultWALLS(ActiveWall.ReferenceFactors, g_i_WallIndex, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, Project_Settings, SPT_Ncorr, Temp_LEM_Data, ActiveWall)
+                    GroundWaterSolver.SeepageSolver.Solve_FiniteDifferenceFlowMultipleWallsTransientFlow(g_i_WallIndex, WaterFlowSuggestedIterations(AddedSurcharge, FEM_Data, Math.Max(ActiveWall.WaterData.Z, ActiveWall.WaterData.PrimaryValue)), ActiveWall, ProjInfo, UnitSystem.UnitSystem, FEM_Data, SPT_Ncorr, section, AddedSurcharge, IsLastIteration, Temp_LEM_Data)
+                    GroundWaterSolver.SeepageSolver.Calculate_GWT_SoilStresses_MultWALLS(ActiveWall.ReferenceFactors, g_i_WallIndex, AddedSurcharge, UnitSystem.UnitSystem, FEM_Data, section, SPT_Ncorr, Temp_LEM_Data, ActiveWall)
                 End If
 
             Case Is = 3 'USER
@@ -160,7 +160,7 @@ Partial Module FlowBoundaryHelpers
 
             Case Is = 4
 
-                Water_Balanced1D(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, Project_Settings, GUI_Progress)
+                Water_Balanced1D(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, section, GUI_Progress)
 
             Case Is = 5
 
@@ -169,13 +169,13 @@ Partial Module FlowBoundaryHelpers
                 If GUI_Progress IsNot Nothing Then
                     GUI_Progress.WriteMSG(TextDecoder.Decode("", 59998))
                 End If
-                Water_Balanced1D_WithWallThickness(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, Project_Settings, GUI_Progress)
+                Water_Balanced1D_WithWallThickness(g_i_WallIndex, g_SCP, ActiveWall, ActiveNumericSCP, section, GUI_Progress)
 
         End Select
 
         Try
 
-            HydraulicGradient_Calculate(g_SCP, g_i_WallIndex, ActiveNumericSCP, UnitSystem, Project_Settings.Walls(WallIndex).MyWall, ActiveWall, Project_Settings)
+            HydraulicGradient_Calculate(g_SCP, g_i_WallIndex, ActiveNumericSCP, UnitSystem, section.Walls(WallIndex).MyWall, ActiveWall, section)
 
         Catch ex As Exception
 

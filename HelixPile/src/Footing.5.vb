@@ -10,8 +10,8 @@ Partial Module FootingModule
         Public Const RenderAll As Integer = 0
         Public Const DecimalPlaces As Integer = 1
 
-        Public Sub DrawReportSideView(ByRef pagenum As Integer, ByRef DrawingArea As Graphics, ByRef Width As Integer, ByRef Height As Integer, ByRef LateralLoadFactor As Double, ByRef VTop As Double, ByRef Project As SummaryTableBuilder.DesignSection, ByRef ShowLoadCases() As Boolean, ByVal ShowNodeLabels As Boolean)
-            Dim ProjInfo As ProjectInfoHelper.ProjectInfo2 = Project.ProjectInfo
+        Public Sub DrawReportSideView(ByRef pagenum As Integer, ByRef DrawingArea As Graphics, ByRef Width As Integer, ByRef Height As Integer, ByRef LateralLoadFactor As Double, ByRef VTop As Double, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ShowLoadCases() As Boolean, ByVal ShowNodeLabels As Boolean)
+            Dim ProjInfo As ProjectInfoHelper.ProjectInfo2 = designSection.ProjectInfo
             Dim MM As GraphDrawing2.GraphSettings
             Dim intersects As New List(Of Double)
             Dim xmin, xmax As Double
@@ -39,7 +39,7 @@ Partial Module FootingModule
                 MM.DrawCurve = BinaryResources.GetInt(0) <> 0
                 TopMargin = Nothing
                 LeftMargin = Nothing
-                Draw(DrawingArea, MM, pagenum, LeftMargin, TopMargin, ProjInfo, BinaryResources.GetInt(0) <> 0, LateralLoadFactor, VTop, BinaryResources.GetInt(0) <> 0, Project)
+                Draw(DrawingArea, MM, pagenum, LeftMargin, TopMargin, ProjInfo, BinaryResources.GetInt(0) <> 0, LateralLoadFactor, VTop, BinaryResources.GetInt(0) <> 0, designSection)
                 If IsActive(pagenum) Then
                     DrawPiles = BinaryResources.GetInt(0) <> 0
                     Dim pslist As New List(Of GraphDrawing2.GraphSettings)
@@ -52,7 +52,7 @@ Partial Module FootingModule
                     If ShowNodeLabels = True Then distancefromleftmargin = BinaryResources.GetInt(0)
                     LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCapBase(DrawingArea, pagenum, ShowLoadCases, MM, LeftMargin, TopMargin, MaximumWidth, MaximumHeight, Me, pslist, ptlist, LateralLoadFactor, VTop, distancefromleftmargin)
                     If ShowLoadCases(BinaryResources.GetInt(72)) And DrawPiles Then
-                        Dim scale As Double = LateralPileDrawing.DrawingSettings.DetermineLoadDrawingScale(Project, pagenum, MM)
+                        Dim scale As Double = LateralPileDrawing.DrawingSettings.DetermineLoadDrawingScale(designSection, pagenum, MM)
                         LateralPileDrawing.DrawingSettings.DrawAxialLoadReaction(DrawingArea, pagenum, MM, LeftMargin, TopMargin, Me, scale, LateralLoadFactor, VTop)
                     End If
 

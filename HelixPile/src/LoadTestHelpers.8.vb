@@ -87,18 +87,18 @@ Partial Module LoadTestHelpers
         Return newSections
     End Function
 
-    Private Sub ConfigurePilotDesignSectionFixed(ByRef MyProject As SummaryTableBuilder.DesignSection,
+    Private Sub ConfigurePilotDesignSectionFixed(ByRef designSection As SummaryTableBuilder.DesignSection,
                                         ByVal pileRecord As ImportContext,
                                         ByVal Pile As MOD_PileClass.Pile,
                                         ByVal Z_Design As Double, ByRef MyBoring As CountryLookup.ProjectModel)
         Try
 
-            MyProject.Name = String.Format("由PILOT文件导入的设计剖面:{0}", Pile.MyPile.Name)
-            MyProject.ProjectInfo.Name = MyProject.Name
-            MyProject.ResetStages(0)
-            MyProject.Anchors3 = New List(Of MOD_PileClass.Pile)
-            MyProject.Anchors3.Add(Pile)
-            With MyProject
+            designSection.Name = String.Format("由PILOT文件导入的设计剖面:{0}", Pile.MyPile.Name)
+            designSection.ProjectInfo.Name = designSection.Name
+            designSection.ResetStages(0)
+            designSection.Anchors3 = New List(Of MOD_PileClass.Pile)
+            designSection.Anchors3.Add(Pile)
+            With designSection
                 For jj As Integer = 0 To .GetNumberOfWalls
                     .Walls(jj).GroundWater.Height = BinaryResources.GetDouble(1737)
                 Next
@@ -109,22 +109,22 @@ Partial Module LoadTestHelpers
             Pile.MyPile.Z += Z_Design
 
 
-            With MyProject.ProjectInfo
+            With designSection.ProjectInfo
                 .Top = Pile.MyPile.Z + BinaryResources.GetDouble(288)
                 .Bottom = Pile.MyPile.Z - Pile.MyPile.Lfix - Pile.MyPile.Lfree - BinaryResources.GetDouble(85)
                 .Right = BinaryResources.GetDouble(96)
                 .Left = BinaryResources.GetDouble(381)
                 .UnitSystem = 1
-                ResetProjectInfo(MyProject.ProjectInfo, 1)
-                MyProject.Geometry.UnitSystem = 1
-                ResetProjectInfo(MyProject.Geometry, 1)
+                ResetProjectInfo(designSection.ProjectInfo, 1)
+                designSection.Geometry.UnitSystem = 1
+                ResetProjectInfo(designSection.Geometry, 1)
             End With
 
-            MyProject.Stages(0).LeftSurface = New GraphDrawing2.DataPoint(1) {}
-            MyProject.Stages(0).LeftSurface(0).X = MyProject.ProjectInfo.Left
-            MyProject.Stages(0).LeftSurface(1).X = MyProject.ProjectInfo.Right
-            MyProject.Stages(0).LeftSurface(0).Y = orgtopZ
-            MyProject.Stages(0).LeftSurface(1).Y = orgtopZ
+            designSection.Stages(0).LeftSurface = New GraphDrawing2.DataPoint(1) {}
+            designSection.Stages(0).LeftSurface(0).X = designSection.ProjectInfo.Left
+            designSection.Stages(0).LeftSurface(1).X = designSection.ProjectInfo.Right
+            designSection.Stages(0).LeftSurface(0).Y = orgtopZ
+            designSection.Stages(0).LeftSurface(1).Y = orgtopZ
 
             Dim pileLength As Double = pileRecord.Length
             If pileLength > BinaryResources.GetDouble(8) Then
@@ -134,48 +134,48 @@ Partial Module LoadTestHelpers
                 End If
             End If
 
-            MyProject.Stages(0).WaterData.Z = orgtopZ - BinaryResources.GetDouble(96)
-            MyProject.Stages(0).WaterData.Mode = 1
+            designSection.Stages(0).WaterData.Z = orgtopZ - BinaryResources.GetDouble(96)
+            designSection.Stages(0).WaterData.Mode = 1
 
             Dim groundwaterDepth As Double
-            If MyBoring.Borings(MyProject.BoringIndex).DepthWaterTable IsNot Nothing AndAlso Double.TryParse(CStr(MyBoring.Borings(MyProject.BoringIndex).DepthWaterTable), groundwaterDepth) Then
-                MyProject.Stages(0).WaterData.Z = Math.Round(orgtopZ - groundwaterDepth, 3)
+            If MyBoring.Borings(designSection.BoringIndex).DepthWaterTable IsNot Nothing AndAlso Double.TryParse(CStr(MyBoring.Borings(designSection.BoringIndex).DepthWaterTable), groundwaterDepth) Then
+                designSection.Stages(0).WaterData.Z = Math.Round(orgtopZ - groundwaterDepth, 3)
             End If
 
-            MyProject.Stages(0).GeneralInfo.PerformDepthAnalysis = False
-            MyProject.Stages(0).GeneralInfo.PerformSettlementAnalysis = True
-            MyProject.Stages(0).GeneralInfo.BearingCapEquation = 1
-            MyProject.Stages(0).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
-            MyProject.Stages(0).GeneralInfo.MaxDepth = BinaryResources.GetDouble(198)
-            MyProject.Stages(0).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(17)
-            MyProject.Stages(0).GeneralInfo.DFRC = If(Pile.MyPile.PileInstallMethod = 2, BinaryResources.GetInt(54), BinaryResources.GetInt(45))
+            designSection.Stages(0).GeneralInfo.PerformDepthAnalysis = False
+            designSection.Stages(0).GeneralInfo.PerformSettlementAnalysis = True
+            designSection.Stages(0).GeneralInfo.BearingCapEquation = 1
+            designSection.Stages(0).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
+            designSection.Stages(0).GeneralInfo.MaxDepth = BinaryResources.GetDouble(198)
+            designSection.Stages(0).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(17)
+            designSection.Stages(0).GeneralInfo.DFRC = If(Pile.MyPile.PileInstallMethod = 2, BinaryResources.GetInt(54), BinaryResources.GetInt(45))
 
-            MyProject.ConcCodeIndex = BinaryResources.GetInt(71)
-            MyProject.SteelCodeIndex = BinaryResources.GetInt(82)
+            designSection.ConcCodeIndex = BinaryResources.GetInt(71)
+            designSection.SteelCodeIndex = BinaryResources.GetInt(82)
 
-            MyProject.MySteelCode = MyProject.SteelCodeIndex
-            MyProject.MySupportConcCodeALL = MyProject.ConcCodeIndex
-            MyProject.UseCustomLineMode = False
-            MyProject.SurfaceLines = New List(Of SurfaceLineModule.SurfaceLine)
-            MyProject.ApplyAxialGeoSuggestedSettings()
+            designSection.MySteelCode = designSection.SteelCodeIndex
+            designSection.MySupportConcCodeALL = designSection.ConcCodeIndex
+            designSection.UseCustomLineMode = False
+            designSection.SurfaceLines = New List(Of SurfaceLineModule.SurfaceLine)
+            designSection.ApplyAxialGeoSuggestedSettings()
 
             Dim loadvalue As Double = BinaryResources.GetDouble(195)
             If pileRecord.Rows > 0 Then
                 loadvalue = pileRecord.Rows * 2
             End If
 
-            MyProject.Anchors3(0).ResetLoad(0, loadvalue, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
-            MyProject.GroundProfile.Xmin = MyProject.ProjectInfo.Left
-            MyProject.GroundProfile.Xmax = MyProject.ProjectInfo.Right
-            MyProject.GroundProfile.Ymax = MyProject.ProjectInfo.Top
-            MyProject.GroundProfile.Ymin = MyProject.ProjectInfo.Bottom
-            MyProject.Geometry = MyProject.ProjectInfo
+            designSection.Anchors3(0).ResetLoad(0, loadvalue, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+            designSection.GroundProfile.Xmin = designSection.ProjectInfo.Left
+            designSection.GroundProfile.Xmax = designSection.ProjectInfo.Right
+            designSection.GroundProfile.Ymax = designSection.ProjectInfo.Top
+            designSection.GroundProfile.Ymin = designSection.ProjectInfo.Bottom
+            designSection.Geometry = designSection.ProjectInfo
         Catch ex As Exception
             Console.WriteLine(String.Format("配置设计剖面时出错: {0}", ex.Message))
         End Try
     End Sub
 
-    Private Sub LinkPilotLoadTestsToFoundationFixed(ByRef MyProject As SummaryTableBuilder.DesignSection, ByVal pileRecord As ImportContext, ByRef MyBoring As CountryLookup.ProjectModel)
+    Private Sub LinkPilotLoadTestsToFoundationFixed(ByRef designSection As SummaryTableBuilder.DesignSection, ByVal pileRecord As ImportContext, ByRef MyBoring As CountryLookup.ProjectModel)
         Try
             Dim relatedTests As List(Of DataPoint) = pileRecord.Samples
 
@@ -197,21 +197,21 @@ Partial Module LoadTestHelpers
                 End If
 
                 If bestCompressionIndex >= 0 Then
-                    MyProject.Stages(0).LoadTestIndex = bestCompressionIndex
-                    MyProject.Stages(0).Name = String.Format("({0})", MyBoring.LoadTestRecords(bestCompressionIndex).Name)
-                    MyProject.Name += String.Format("-{0}", MyBoring.LoadTestRecords(bestCompressionIndex).Name)
+                    designSection.Stages(0).LoadTestIndex = bestCompressionIndex
+                    designSection.Stages(0).Name = String.Format("({0})", MyBoring.LoadTestRecords(bestCompressionIndex).Name)
+                    designSection.Name += String.Format("-{0}", MyBoring.LoadTestRecords(bestCompressionIndex).Name)
 
-                    MyProject.Stages(0).GeneralInfo.PerformSettlementAnalysis = True
-                    MyProject.Stages(0).GeneralInfo.PerformDepthAnalysis = False
-                    MyProject.Stages(0).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
-                    MyProject.Stages(0).GeneralInfo.MaxDepth = BinaryResources.GetDouble(195)
-                    MyProject.Stages(0).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(1)
-                    MyProject.Stages(0).GeneralInfo.Settlement_Ymax = MyBoring.LoadTestRecords(bestCompressionIndex).ReturnMaxY(BinaryResources.GetDouble(60))
+                    designSection.Stages(0).GeneralInfo.PerformSettlementAnalysis = True
+                    designSection.Stages(0).GeneralInfo.PerformDepthAnalysis = False
+                    designSection.Stages(0).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
+                    designSection.Stages(0).GeneralInfo.MaxDepth = BinaryResources.GetDouble(195)
+                    designSection.Stages(0).GeneralInfo.DeltaDepth = BinaryResources.GetDouble(1)
+                    designSection.Stages(0).GeneralInfo.Settlement_Ymax = MyBoring.LoadTestRecords(bestCompressionIndex).ReturnMaxY(BinaryResources.GetDouble(60))
 
-                    Console.WriteLine(String.Format("阶段1使用荷载试验 {0}: {1}", bestCompressionIndex, MyProject.Name))
+                    Console.WriteLine(String.Format("阶段1使用荷载试验 {0}: {1}", bestCompressionIndex, designSection.Name))
                 Else
                     Console.WriteLine(String.Format("警告: 桩 {0} 没有匹配的抗压荷载试验", pileRecord.ID))
-                    MyProject.Stages(0).LoadTestIndex = -1
+                    designSection.Stages(0).LoadTestIndex = -1
                 End If
 
                 If MyBoring.LoadTestRecords IsNot Nothing AndAlso MyBoring.LoadTestRecords.Length > 1 Then
@@ -229,15 +229,15 @@ Partial Module LoadTestHelpers
 
                     For jj As Integer = 0 To additionalCompressionIndices.Count - 1
                         Dim stageIndex As Integer = jj + 1
-                        MyProject.AddStage(MyProject.Stages(), stageIndex)
+                        designSection.AddStage(designSection.Stages(), stageIndex)
 
-                        MyProject.Stages(stageIndex).LoadTestIndex = additionalCompressionIndices(jj)
-                        MyProject.Stages(stageIndex).Name = String.Format("({0})", MyBoring.LoadTestRecords(additionalCompressionIndices(jj)).Name)
+                        designSection.Stages(stageIndex).LoadTestIndex = additionalCompressionIndices(jj)
+                        designSection.Stages(stageIndex).Name = String.Format("({0})", MyBoring.LoadTestRecords(additionalCompressionIndices(jj)).Name)
 
 
-                        MyProject.Stages(stageIndex).GeneralInfo.PerformSettlementAnalysis = True
-                        MyProject.Stages(stageIndex).GeneralInfo.PerformDepthAnalysis = False
-                        MyProject.Stages(stageIndex).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
+                        designSection.Stages(stageIndex).GeneralInfo.PerformSettlementAnalysis = True
+                        designSection.Stages(stageIndex).GeneralInfo.PerformDepthAnalysis = False
+                        designSection.Stages(stageIndex).GeneralInfo.Settlement_Ymax = BinaryResources.GetDouble(60)
 
                         Console.WriteLine(String.Format("阶段{0}使用荷载试验 {1}", stageIndex, additionalCompressionIndices(jj)))
                     Next
@@ -245,14 +245,14 @@ Partial Module LoadTestHelpers
                 End If
 
                 ''apply tensioin tests check if any groups 
-                If MyProject.Anchors3.Count > 0 Then
-                    MyProject.Anchors3(0).MyLoads.MyLoads(0).IsSameAllStages = False
-                    For ii As Integer = 0 To MyProject.GetNumberOfStages
-                        If MyProject.Stages(ii).LoadTestIndex >= 0 AndAlso MyProject.Stages(ii).LoadTestIndex <= MyBoring.LoadTestRecords.GetUpperBound(0) Then
-                            If MyBoring.LoadTestRecords(MyProject.Stages(ii).LoadTestIndex).IsTensionTest Then
-                                MyProject.Anchors3(0).MyLoads.MyLoads(0).VAL(ii).FZ = BinaryResources.GetDouble(3)
+                If designSection.Anchors3.Count > 0 Then
+                    designSection.Anchors3(0).MyLoads.MyLoads(0).IsSameAllStages = False
+                    For ii As Integer = 0 To designSection.GetNumberOfStages
+                        If designSection.Stages(ii).LoadTestIndex >= 0 AndAlso designSection.Stages(ii).LoadTestIndex <= MyBoring.LoadTestRecords.GetUpperBound(0) Then
+                            If MyBoring.LoadTestRecords(designSection.Stages(ii).LoadTestIndex).IsTensionTest Then
+                                designSection.Anchors3(0).MyLoads.MyLoads(0).VAL(ii).FZ = BinaryResources.GetDouble(3)
                             Else
-                                MyProject.Anchors3(0).MyLoads.MyLoads(0).VAL(ii).FZ = BinaryResources.GetDouble(9)
+                                designSection.Anchors3(0).MyLoads.MyLoads(0).VAL(ii).FZ = BinaryResources.GetDouble(9)
                             End If
                         End If
 
@@ -273,16 +273,16 @@ Partial Module LoadTestHelpers
                     Next
 
                     If additionalLateraladditionalCompressionIndices.Count > 0 Then
-                        Dim projectwiththisPileType As Integer = MyProject.GetNumberOfStages
+                        Dim projectwiththisPileType As Integer = designSection.GetNumberOfStages
 
                         For ii As Integer = 0 To additionalLateraladditionalCompressionIndices.Count - 1
                             Dim stageIndex As Integer = projectwiththisPileType + ii + 1
 
-                            If stageIndex > MyProject.GetNumberOfStages Then
-                                MyProject.AddStage(MyProject.Stages(), stageIndex)
+                            If stageIndex > designSection.GetNumberOfStages Then
+                                designSection.AddStage(designSection.Stages(), stageIndex)
                             End If
-                            MyProject.Stages(stageIndex).fz = additionalLateraladditionalCompressionIndices(ii)
-                            MyProject.Stages(stageIndex).Name = String.Format("{0}", MyBoring.LoadTestRecords(additionalLateraladditionalCompressionIndices(ii)).Name)
+                            designSection.Stages(stageIndex).fz = additionalLateraladditionalCompressionIndices(ii)
+                            designSection.Stages(stageIndex).Name = String.Format("{0}", MyBoring.LoadTestRecords(additionalLateraladditionalCompressionIndices(ii)).Name)
 
                             Console.WriteLine(String.Format("阶段{0}使用水平荷载试验 {1}", additionalLateraladditionalCompressionIndices(ii), stageIndex))
                         Next
@@ -292,11 +292,11 @@ Partial Module LoadTestHelpers
                 End If
             Else
                 Console.WriteLine(String.Format("桩 {0} 没有关联的荷载试验", pileRecord.ID))
-                MyProject.Stages(0).LoadTestIndex = -1
+                designSection.Stages(0).LoadTestIndex = -1
             End If
         Catch ex As Exception
             Console.WriteLine(String.Format("关联桩 {0} 荷载试验时出错: {1}", pileRecord.ID, ex.Message))
-            MyProject.Stages(0).LoadTestIndex = -1
+            designSection.Stages(0).LoadTestIndex = -1
         End Try
     End Sub
 

@@ -25,7 +25,7 @@ Partial Module MOD_Helical
         End Function
         Public BottomEnd As PathDetection.PathShape
         Public Count As Integer
-        Public Sub GenerateSummaryCorrosionLosses(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStageCorrosion As MOD_HelicalPileResults.HelicalPileResults) 'helical 
+        Public Sub GenerateSummaryCorrosionLosses(ByRef CompiledData(,) As String, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LoadingStageCorrosion As MOD_HelicalPileResults.HelicalPileResults) 'helical 
             'Columns labels
             Dim i As Integer
             Dim cl As Integer
@@ -72,11 +72,11 @@ Partial Module MOD_Helical
             'load values
             For i = 0 To cl
                 k = i + 2
-                CompiledData(0, k) = ProjectID.Stages(i).Name
+                CompiledData(0, k) = designSection.Stages(i).Name
 
-                If ProjectID.Stages(i).GeneralInfo.ExamineDesignLife And IsActive(i) Then
+                If designSection.Stages(i).GeneralInfo.ExamineDesignLife And IsActive(i) Then
                     'write design life
-                    CompiledData(1, k) = ProjectID.Stages(i).GeneralInfo.TimeDesign
+                    CompiledData(1, k) = designSection.Stages(i).GeneralInfo.TimeDesign
                     CompiledData(2, k) = Math.Round(LoadingStageCorrosion.TlossSteel(i), 2) 'Cum head of steel loss
                     CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
                     CompiledData(4, k) = Math.Round(Math.Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).Tp, 20000), 2) 'estimate the loss in ultimate strength

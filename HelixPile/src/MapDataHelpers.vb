@@ -814,25 +814,25 @@ Friend Module MapDataHelpers
             Dim SinLatitude As Double = Math.Sin(mElLocalvar.X * Math.PI / 180)
             SinLatitude = Math.Min(Math.Max(SinLatitude, -0.9999), 0.9999)
 
-            Dim mouttiVector As GraphDrawing2.DataPoint
-            mouttiVector.X = WorldSize * (0.5 + mElLocalvar.Y / 360)
-            mouttiVector.Y = WorldSize * (0.5 - Math.Log((1 + SinLatitude) / (1 - SinLatitude)) / (4 * Math.PI))
+            Dim worldPoint As GraphDrawing2.DataPoint
+            worldPoint.X = WorldSize * (0.5 + mElLocalvar.Y / 360)
+            worldPoint.Y = WorldSize * (0.5 - Math.Log((1 + SinLatitude) / (1 - SinLatitude)) / (4 * Math.PI))
 
-            Return mouttiVector
+            Return worldPoint
 
         End Function
 
 
         Function XYToLngLat(ByVal mElLocalvar As GraphDrawing2.DataPoint, ByRef Ku As Double) As GraphDrawing2.DataPoint
 
-            Dim Lngu As Double = (360 * ((mElLocalvar.X / Ku) - 0.5))
-            Dim expogle As Double = Math.Exp(4 * Math.PI * (0.5 - mElLocalvar.Y / Ku))
-            Dim larg1 As Double = (expogle - 1) / (expogle + 1)
-            Dim latitudeDeg As Double = 180 * Math.Asin(larg1) / Math.PI
+            Dim longitudeDeg As Double = (360 * ((mElLocalvar.X / Ku) - 0.5))
+            Dim expTerm As Double = Math.Exp(4 * Math.PI * (0.5 - mElLocalvar.Y / Ku))
+            Dim sinLatitude As Double = (expTerm - 1) / (expTerm + 1)
+            Dim latitudeDeg As Double = 180 * Math.Asin(sinLatitude) / Math.PI
 
             Dim Op As GraphDrawing2.DataPoint
             Op.X = latitudeDeg
-            Op.Y = Lngu
+            Op.Y = longitudeDeg
 
             Return Op
 
@@ -921,18 +921,18 @@ Friend Module MapDataHelpers
 
         Shared Function LongitudeToLength(ByRef DeltaLat As Double, ByRef gu As ProjectInfoHelper.ProjectInfo2, ByRef Lat As Double) As Double
 
-            Dim laf As Double
+            Dim latRad As Double
             Dim Long2Nm As Double
             Dim ANS As Double
 
             ' taking the absolute value of latitude - since I do not know which direction I am going in longitude
             Dim latr As Double = Math.Abs(Lat)
-            laf = GeometryHelpers.ToRadians(latr)
+            latRad = GeometryHelpers.ToRadians(latr)
 
-            Long2Nm = 315560 * laf ^ 3 - 3268200 * laf ^ 2 - 6378 * laf + 6378137
+            Long2Nm = 315560 * latRad ^ 3 - 3268200 * latRad ^ 2 - 6378 * latRad + 6378137
 
-            If laf > Math.PI / 4 Then
-                Long2Nm = 559540 * laf ^ 3 - 3459830 * laf ^ 2 - 6400 * laf + 6378137
+            If latRad > Math.PI / 4 Then
+                Long2Nm = 559540 * latRad ^ 3 - 3459830 * latRad ^ 2 - 6400 * latRad + 6378137
             End If
 
             ANS = Long2Nm * DeltaLat * Math.PI / 180

@@ -310,8 +310,8 @@ Partial Module MathReport
     Private Function GetEncoder(ByVal format As System.Drawing.Imaging.ImageFormat) As System.Drawing.Imaging.ImageCodecInfo
         Dim imageEncoders As System.Drawing.Imaging.ImageCodecInfo()
         imageEncoders = System.Drawing.Imaging.ImageCodecInfo.GetImageDecoders()
-        For Each imee As System.Drawing.Imaging.ImageCodecInfo In imageEncoders
-            If imee.FormatID = format.Guid Then Return imee
+        For Each codec As System.Drawing.Imaging.ImageCodecInfo In imageEncoders
+            If codec.FormatID = format.Guid Then Return codec
         Next
         Return Nothing
     End Function

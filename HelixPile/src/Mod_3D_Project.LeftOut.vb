@@ -237,37 +237,37 @@ Partial Module MOD_3D_Project
             MapRef = New MapDataHelpers.MapData
 
 
-            For Each dmjs As Xml.XmlNode In wn
+            For Each childNode As Xml.XmlNode In wn
 
                 ' Matching is on LocalName only, so element order does not matter, namespace
                 ' prefixes are ignored, and unknown elements are skipped without error.
-                Select Case dmjs.LocalName
+                Select Case childNode.LocalName
 
 
                     Case "StoneColumnSections"
-                        StoneColumnCalculator.StoneColumn.ReadXMLlist(dmjs.ChildNodes, StoneColumnSections)
+                        StoneColumnCalculator.StoneColumn.ReadXMLlist(childNode.ChildNodes, StoneColumnSections)
 
                     Case "GeoTextiles"
-                        ReinforcementLists.GeoTextile.ReadXMLlist(dmjs.ChildNodes, GeoTextiles)
+                        ReinforcementLists.GeoTextile.ReadXMLlist(childNode.ChildNodes, GeoTextiles)
 
                     Case "LoadImports"
-                        MOD_ExternalLoadImporter.ExternalLoadImporter.ReadXMLlist(dmjs.ChildNodes, LoadImports)
+                        MOD_ExternalLoadImporter.ExternalLoadImporter.ReadXMLlist(childNode.ChildNodes, LoadImports)
 
 
                     Case "PileFinConfigs"
-                        MOD_PileFins.PileFinConfiguration.ReadListXML(dmjs.ChildNodes, PileFinConfigs)
+                        MOD_PileFins.PileFinConfiguration.ReadListXML(childNode.ChildNodes, PileFinConfigs)
 
                     Case "SuProfiles"
-                        ProfileStore.Profile.ReadXMLlist(dmjs.ChildNodes, SuProfiles)
+                        ProfileStore.Profile.ReadXMLlist(childNode.ChildNodes, SuProfiles)
 
 
                     Case "MapRef"
-                        MapRef.ReadXML(dmjs)
+                        MapRef.ReadXML(childNode)
 
                     Case "ReadCanadianSteelMemberDatabase"
                         ' Loading replaces the program-wide setting of MOD_SteelBeams, as noted in
                         ' WriteToXML.
-                        UnitConversions.ReadCanadianSteelMemberDatabase = dmjs.InnerText
+                        UnitConversions.ReadCanadianSteelMemberDatabase = childNode.InnerText
 
                 End Select
 

@@ -64,17 +64,17 @@ Friend Class Pile
             Me.PileCaps(Me.PileCaps.Count - 1).Length2 = BinaryResources.GetDouble(8)
             b += 1
         Loop While b <= 1
-        Dim tyu As New MOD_PileClass.Pile
-        CountryLookup.DesignSections(0).Anchors3(0).Copy(tyu, False, False)
-        tyu.MyPile.Index = 0
-        tyu.MyPile.GeneralType = 0
-        tyu.MyPile.Li(0).Li = BinaryResources.GetFloat(20)
-        tyu.MyPile.Li(0).Lf = BinaryResources.GetFloat(14)
-        tyu.MyPile.Li(0).dL = BinaryResources.GetFloat(14)
-        tyu.MyPile.Li(0).NonHelicalIndex = 0
-        tyu.MyPile.Lfix = BinaryResources.GetDouble(690)
-        tyu.MyPile.Lfree = BinaryResources.GetDouble(9)
-        Me.PileCap = CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), tyu.MyPile)
+        Dim templatePile As New MOD_PileClass.Pile
+        CountryLookup.DesignSections(0).Anchors3(0).Copy(templatePile, False, False)
+        templatePile.MyPile.Index = 0
+        templatePile.MyPile.GeneralType = 0
+        templatePile.MyPile.Li(0).Li = BinaryResources.GetFloat(20)
+        templatePile.MyPile.Li(0).Lf = BinaryResources.GetFloat(14)
+        templatePile.MyPile.Li(0).dL = BinaryResources.GetFloat(14)
+        templatePile.MyPile.Li(0).NonHelicalIndex = 0
+        templatePile.MyPile.Lfix = BinaryResources.GetDouble(690)
+        templatePile.MyPile.Lfree = BinaryResources.GetDouble(9)
+        Me.PileCap = CountryLookup.DesignSections(0).GenRectPileCapFixedDimensions(3, 3, BinaryResources.GetDouble(101), BinaryResources.GetDouble(101), templatePile.MyPile)
         Me.PileCap.Thickness = BinaryResources.GetDouble(17)
     End Sub
     Sub New(ByVal startpt As pointLornetia, ByVal id As Integer)

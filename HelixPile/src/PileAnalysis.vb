@@ -95,7 +95,7 @@ Module PileAnalysis
     ' Ultimate axial capacity of a pile (support) of a pier-type wall: skin friction along its
     ' embedded length below the ground at Ytop (times SkinFactor), plus the tip resistance in
     ' compression. The pile runs from its head (Elevation) Lfree along its angle from the horizontal.
-    Public Function PILE_FindAxialCapacity(ByVal StageIndex As Integer, ByRef Pile As SoilReinforcement.Support, ByVal Ytop As Double, ByRef Boring As BoringHelpers.Boring, ByRef Wall As WallAnalysis.RetainingWall, ByRef Stage As StageListHelpers.StageSettings, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByVal Segments As Integer, ByRef Project As SummaryTableBuilder.DesignSection, ByVal LimitSkinFriction As Boolean, ByVal SkinFactor As Double, ByVal Compression As Boolean, ByVal Units As Integer, ByRef XSec As WallStressCalculator.WallData, ByRef Settings As PileSettings, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Log As FileUtilities.LogFile, ByRef Model As CountryLookup.ProjectModel) As Double
+    Public Function PILE_FindAxialCapacity(ByVal StageIndex As Integer, ByRef Pile As SoilReinforcement.Support, ByVal Ytop As Double, ByRef Boring As BoringHelpers.Boring, ByRef Wall As WallAnalysis.RetainingWall, ByRef Stage As StageListHelpers.StageSettings, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByVal Segments As Integer, ByRef Section As SummaryTableBuilder.DesignSection, ByVal LimitSkinFriction As Boolean, ByVal SkinFactor As Double, ByVal Compression As Boolean, ByVal Units As Integer, ByRef XSec As WallStressCalculator.WallData, ByRef Settings As PileSettings, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Log As FileUtilities.LogFile, ByRef Model As CountryLookup.ProjectModel) As Double
             Dim Ix, D, b, E As Double
             WallStressCalculator.GetPileSizeFromSupport(Pile, Ix, D, b, E, Units, Model)
             Dim sinA As Double = Math.Abs(Math.Sin(Pile.Angle * Math.PI / 180.0))
@@ -115,7 +115,7 @@ Module PileAnalysis
     ' Coefficient of horizontal subgrade reaction (force/length^3) along the vertical line at X from
     ' Ytop down to Ybot: the soils' kReese averaged over the thickness of each layer on the line.
     ' Reference is not used here.
-    Public Function Find_SubgradeModulusAlongVerticalLine(ByVal StageIndex As Integer, ByRef Project As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Boring As BoringHelpers.Boring, ByRef Stage As StageListHelpers.StageSettings, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double, ByVal Ytop As Double, ByVal Ybot As Double, ByRef Wall As WallAnalysis.RetainingWall, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByVal Reference As Double, ByVal D As Double, ByVal Units As Integer, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Model As CountryLookup.ProjectModel) As Double
+    Public Function Find_SubgradeModulusAlongVerticalLine(ByVal StageIndex As Integer, ByRef Section As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Boring As BoringHelpers.Boring, ByRef Stage As StageListHelpers.StageSettings, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByVal X As Double, ByVal Ytop As Double, ByVal Ybot As Double, ByRef Wall As WallAnalysis.RetainingWall, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByVal Reference As Double, ByVal D As Double, ByVal Units As Integer, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Model As CountryLookup.ProjectModel) As Double
         Dim sum As Double, h As Double
         For Each seg As Double() In LayerSegments(Boring, Ytop, Ybot)
             Dim soil As EarthPressure.SoilLayer2 = Soils(Boring.Layers(CInt(seg(0))).SoilTypeIndex)
@@ -158,25 +158,25 @@ Module PileAnalysis
 
     ' Structural stress ratio of a pile: (|N|/A + |M|/S) over the allowable stress, Fy times the
     ' steel code's allowable-stress factor (SteelCode.Strength, as the wall checks take Fb).
-    Public Function PileStressCheck_STR(ByVal StageIndex As Integer, ByRef Pile As SoilReinforcement.Support, ByVal Moment As Double, ByVal Axial As Double, ByRef Project As SummaryTableBuilder.DesignSection, ByVal Units As Integer, ByVal StoreResult As Boolean, ByVal SupportIndex As Integer, ByRef Model As CountryLookup.ProjectModel) As Double
+    Public Function PileStressCheck_STR(ByVal StageIndex As Integer, ByRef Pile As SoilReinforcement.Support, ByVal Moment As Double, ByVal Axial As Double, ByRef Section As SummaryTableBuilder.DesignSection, ByVal Units As Integer, ByVal StoreResult As Boolean, ByVal SupportIndex As Integer, ByRef Model As CountryLookup.ProjectModel) As Double
         Dim A, S, Fall As Double
-        PileSectionStress(Pile, Project, Units, Model, A, S, Fall)
+        PileSectionStress(Pile, Section, Units, Model, A, S, Fall)
         If A <= 0 OrElse S <= 0 OrElse Fall <= 0 Then Return 0
         Return (Math.Abs(Axial) / A + Math.Abs(Moment) / S) / Fall
     End Function
 
     ' Allowable moment of a pile under its axial force: what the allowable stress leaves after N/A,
     ' times the section modulus.
-    Public Function PileStressCheck_FindMallow(ByVal StageIndex As Integer, ByRef Pile As SoilReinforcement.Support, ByRef Sections As List(Of StrutFunctions.StrutSection), ByVal Moment As Double, ByVal Axial As Double, ByRef Project As SummaryTableBuilder.DesignSection, ByVal Units As Integer, ByVal SupportIndex As Integer, ByRef Model As CountryLookup.ProjectModel) As Double
+    Public Function PileStressCheck_FindMallow(ByVal StageIndex As Integer, ByRef Pile As SoilReinforcement.Support, ByRef Sections As List(Of StrutFunctions.StrutSection), ByVal Moment As Double, ByVal Axial As Double, ByRef Section As SummaryTableBuilder.DesignSection, ByVal Units As Integer, ByVal SupportIndex As Integer, ByRef Model As CountryLookup.ProjectModel) As Double
         Dim A, S, Fall As Double
-        PileSectionStress(Pile, Project, Units, Model, A, S, Fall)
+        PileSectionStress(Pile, Section, Units, Model, A, S, Fall)
         If A <= 0 OrElse S <= 0 Then Return 0
         Return Math.Max(Fall - Math.Abs(Axial) / A, 0) * S
     End Function
 
     ' Area, section modulus and allowable stress of a pile section in the analysis units, scaled as
     ' GetPileSizeFromSupport scales its dimensions.
-    Private Sub PileSectionStress(ByRef Pile As SoilReinforcement.Support, ByRef Project As SummaryTableBuilder.DesignSection, ByVal Units As Integer, ByRef Model As CountryLookup.ProjectModel, ByRef A As Double, ByRef S As Double, ByRef Fall As Double)
+    Private Sub PileSectionStress(ByRef Pile As SoilReinforcement.Support, ByRef Section As SummaryTableBuilder.DesignSection, ByVal Units As Integer, ByRef Model As CountryLookup.ProjectModel, ByRef A As Double, ByRef S As Double, ByRef Fall As Double)
         Dim Ix, D, b, E As Double
         WallStressCalculator.GetPileSizeFromSupport(Pile, Ix, D, b, E, Units, Model)
         Dim Z As Double = BinaryResources.GetDouble(95)
@@ -184,7 +184,7 @@ Module PileAnalysis
         Dim sec As SteelBeamXml.SteelBeamSection = Model.Corners(Pile.Index).BeamData
         A = sec.A / (Z * Z)
         S = If(D > 0, Ix / (D / 2.0), 0)
-        Fall = sec.Fy * Z * Z * SteelCodes.CodeRecords(Project.MySteelCode).Strength
+        Fall = sec.Fy * Z * Z * SteelCodes.CodeRecords(Section.MySteelCode).Strength
     End Sub
 
     ' The parts of the boring's layers between elevations yTop and yBot, top down: (layer index,

@@ -4,15 +4,15 @@ Partial Friend Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal boringData As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As MOD_HelicalPileResults.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileAllow As MOD_HelicalPileResults.HelicalPileResults, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
+        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal boringData As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As MOD_HelicalPileResults.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef pile As MOD_Helical.Helical_Pile, ByRef analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileAllow As MOD_HelicalPileResults.HelicalPileResults, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
             Dim detailedOutput As Integer = BinaryResources.GetInt(1)
-            If project.ModelType = BinaryResources.GetInt(0) Then
-                SetStressPointBasicProperties(pile_step_number, boringData, converganceSubStep, project.ProjectInfo.UnitSystem, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
+            If designSection.ModelType = BinaryResources.GetInt(0) Then
+                SetStressPointBasicProperties(pile_step_number, boringData, converganceSubStep, designSection.ProjectInfo.UnitSystem, soilLayers, soilCodes, designSection, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
             Else
-                SetStressPointBasicProperties(pile_step_number, boringData, converganceSubStep, project.ProjectInfo.UnitSystem, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
+                SetStressPointBasicProperties(pile_step_number, boringData, converganceSubStep, designSection.ProjectInfo.UnitSystem, soilLayers, soilCodes, designSection, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
             End If
             If pile.PileInstallMethod = BinaryResources.GetInt(2) Or pile.PileInstallMethod = BinaryResources.GetInt(0) Or pile.PileInstallMethod = BinaryResources.GetInt(16) Then
-                DrilledPile_AdjustSideForBonds(pile_step_number, boringData, converganceSubStep, project.ProjectInfo.UnitSystem, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, analysisSettings, pile)
+                DrilledPile_AdjustSideForBonds(pile_step_number, boringData, converganceSubStep, designSection.ProjectInfo.UnitSystem, soilLayers, soilCodes, designSection, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, analysisSettings, pile)
             End If
             Dim Consider_FSshaft As Boolean = BinaryResources.GetInt(1) <> 0
 
@@ -24,18 +24,18 @@ Partial Friend Module PileAnalysisModule4
                 End If
             End If
 
-            CalculateStressPointDesignShearNH(pns, pile_step_number, boringData, converganceSubStep, soilLayers, soilCodes, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, report, pile, analysisSettings, pileAllow, IncloudQp, Consider_FSshaft, BinaryResources.GetInt(1) <> 0)
+            CalculateStressPointDesignShearNH(pns, pile_step_number, boringData, converganceSubStep, soilLayers, soilCodes, designSection, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, report, pile, analysisSettings, pileAllow, IncloudQp, Consider_FSshaft, BinaryResources.GetInt(1) <> 0)
 
 
             If pile.GeneralType = 0 Then
                 If PileCanBePlugged(pile) And pile.PileTipPlugCondition = BinaryResources.GetInt(3) Then
                     If pile.PileInstallMethod = BinaryResources.GetInt(3) Then
-                        AdjustTipResistanceForDrivenOpenPilesAuto(pns, pile_step_number, boringData, converganceSubStep, soilLayers, soilCodes, project, BinaryResources.GetInt(1) <> 0, IsVesic, IsMeyerhof, Unit, stressPt, report, pile, analysisSettings, pileAllow, BinaryResources.GetInt(0) <> 0)
+                        AdjustTipResistanceForDrivenOpenPilesAuto(pns, pile_step_number, boringData, converganceSubStep, soilLayers, soilCodes, designSection, BinaryResources.GetInt(1) <> 0, IsVesic, IsMeyerhof, Unit, stressPt, report, pile, analysisSettings, pileAllow, BinaryResources.GetInt(0) <> 0)
                     End If
                 End If
             End If
 
-            Dim ShaftGEO As Double = Return_ShaftGEoNH(project, stressPt, pile)
+            Dim ShaftGEO As Double = Return_ShaftGEoNH(designSection, stressPt, pile)
             pileAllow.FXshaftGEO_ULT(pile_step_number) = ShaftGEO
             '1)___________ultimate____________________
             If pile.GeneralType = BinaryResources.GetInt(3) Then
@@ -180,12 +180,12 @@ Partial Friend Module PileAnalysisModule4
                 pileAllow.FS_GEO(pile_step_number) = Qcpf
             End If
             ''Pile Weight
-            pile.PileWeight = PileWeight_NH(pile_step_number, BinaryResources.GetInt(1), project.ProjectInfo, pile, pileAllow, pns)
+            pile.PileWeight = PileWeight_NH(pile_step_number, BinaryResources.GetInt(1), designSection.ProjectInfo, pile, pileAllow, pns)
             If analysisSettings.IncludePileWeight > BinaryResources.GetInt(1) Then
                 report.Add_SimpleText(TextDecoder.Decode("", 59371))
                 Dim Lp_favor As Double = QsF
 
-                If project.Stages(pile_step_number).SoilCode_Use Or project.Stages(pile_step_number).UseMultipleCodes Then
+                If designSection.Stages(pile_step_number).SoilCode_Use Or designSection.Stages(pile_step_number).UseMultipleCodes Then
                     Dim LP As Double = soilCodes.Cases(BinaryResources.GetInt(1)).F_LP
                     Lp_favor = soilCodes.Cases(BinaryResources.GetInt(1)).F_LPfavor
 
@@ -196,7 +196,7 @@ Partial Friend Module PileAnalysisModule4
                 End If
 
 
-                report.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.PileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
+                report.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.PileWeight, designSection.ProjectInfo.FractionDigits)), designSection.ProjectInfo.ForceUnit)
                 pileAllow.PultGEOtension(pile_step_number) += pile.PileWeight
                 report.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PultGEOtension(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
                 pileAllow.PallGEOtension(pile_step_number) += pile.PileWeight / Lp_favor

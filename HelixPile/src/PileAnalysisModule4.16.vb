@@ -198,14 +198,14 @@ Partial Friend Module PileAnalysisModule4
                                     z.fr(i) = GetDouble(8)
                                 Case 2 ' FHWA-IF-99-015 1999
                                     IsRockBond = CBool(GetInt(0))
-                                    Dim rok As New PileCapacityMethods.PileCapacity
+                                    Dim capacityMethods As New PileCapacityMethods.PileCapacity
                                     Dim Qu As Double = z.SL(i).RockQu
-                                    Dim QSIDEfactor As Double = rok.FHWA_Rock_Fsn(Qu, analysisSettings.DrilledPile_Cfactor_Rock, CountryLookup.Project3D.GeneralInfo, z.SL(i).RQD, z.SL(i).Rock_JointsOpen)
+                                    Dim QSIDEfactor As Double = capacityMethods.FHWA_Rock_Fsn(Qu, analysisSettings.DrilledPile_Cfactor_Rock, CountryLookup.Project3D.GeneralInfo, z.SL(i).RQD, z.SL(i).Rock_JointsOpen)
                                     z.c(i) = QSIDEfactor
                                     z.fr(i) = GetDouble(8)
                                 Case 3 ' RECO tool
                                     IsRockBond = CBool(GetInt(0))
-                                    Dim rok As New PileCapacityMethods.PileCapacity
+                                    Dim capacityMethods As New PileCapacityMethods.PileCapacity
                                     Dim Qu As Double = z.SL(i).RockQu
                                     Dim fRecon As Double
                                     Dim Kfc As Double = CountryLookup.Concrete(GetInt(1)).Fc
@@ -214,7 +214,7 @@ Partial Friend Module PileAnalysisModule4
                                         If tempNH IsNot Nothing Then Kfc = CountryLookup.Concrete(tempNH.ConcMatIndex).Fc
                                     Catch ex As Exception
                                     End Try
-                                    fRecon = rok.FHWA_1999_RockQside(z.SL(i).RQD, Qu, Kfc, z.SL(i).Rock_JointsOpen, CountryLookup.Project3D.GeneralInfo)
+                                    fRecon = capacityMethods.FHWA_1999_RockQside(z.SL(i).RQD, Qu, Kfc, z.SL(i).Rock_JointsOpen, CountryLookup.Project3D.GeneralInfo)
                                     z.c(i) = fRecon
                                     z.fr(i) = GetDouble(8)
                                 Case 4 ' SALMAN 2024

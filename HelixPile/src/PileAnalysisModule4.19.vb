@@ -1,15 +1,15 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
-        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef Project As SummaryTableBuilder.DesignSection, ByRef OE As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StepKeeper As String, ByRef Anchor As MOD_Helical.Helical_Anchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef Dpile As MOD_Helical.Helical_Pile)
+        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef OE As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef StepKeeper As String, ByRef Anchor As MOD_Helical.Helical_Anchor, ByRef report As FormulaFormatting.FractionBuilder, ByRef Dpile As MOD_Helical.Helical_Pile)
             Dim DFRMultiplier, FrictionFactor, InitialZets As Double
             Dim CovA, CovB, TanDFr, TanDFrTanWFr, OneDimStressPtDistancefromStart, SurfaceY As Double
             Dim IsSteel As Boolean
-            If Project.ProjectInfo.UnitSystem = 1 Then
+            If designSection.ProjectInfo.UnitSystem = 1 Then
                 InitialZets = BinaryResources.GetDouble(235)
             Else
-                InitialZets = Project.ProjectInfo.Offset
-                If Project.ProjectInfo.UnitSystem = BinaryResources.GetInt(16) Then
-                    InitialZets = Project.ProjectInfo.Offset * BinaryResources.GetDouble(236)
+                InitialZets = designSection.ProjectInfo.Offset
+                If designSection.ProjectInfo.UnitSystem = BinaryResources.GetInt(16) Then
+                    InitialZets = designSection.ProjectInfo.Offset * BinaryResources.GetDouble(236)
                 End If
             End If
             FrictionFactor = OE.Return_Friction_Factor
@@ -107,7 +107,7 @@ Partial Module PileAnalysisModule4
                 report.Add_TwoParameterAdd(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 63565), GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 57793) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 62966), TextDecoder.Decode("", 59898), TextDecoder.Decode("", 62109))
             End If
             For i1 = 0 To loa
-                SurfaceY = SurfaceCalculations.Y_SurfaceGeneral(Index, stressPoint.X(i1), Project)
+                SurfaceY = SurfaceCalculations.Y_SurfaceGeneral(Index, stressPoint.X(i1), designSection)
                 If stressPoint.Z(i1) <= SurfaceY Then
                     OneDimStressPtDistancefromStart = PileAnalysisModule4.StressPointDistanceFromStart(i1, stressPoint)
                     Exit For
@@ -129,7 +129,7 @@ Partial Module PileAnalysisModule4
                         Exit For
                     End If
                 Next
-                LayerIDist = OneDimStressPtDistancefromStart / (stressPoint.D_Shaft(i) * Project.ProjectInfo.Span)
+                LayerIDist = OneDimStressPtDistancefromStart / (stressPoint.D_Shaft(i) * designSection.ProjectInfo.Span)
                 If CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
                     Layer1 = 3
                 ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Li.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
@@ -187,7 +187,7 @@ Partial Module PileAnalysisModule4
                             TanDFrTanWFr = BinaryResources.GetDouble(9)
                         End If
                     Case BinaryResources.GetInt(18)
-                        If Project.SPTindex >= 0 Then
+                        If designSection.SPTindex >= 0 Then
                             If stressPoint.SL(i).FrictionAngle > BinaryResources.GetDouble(8) Then
                                 If stressPoint.SL(i).SoilType = 0 Or stressPoint.SL(i).SoilType = 3 Or stressPoint.SL(i).SoilType = 2 Then
                                     TanDFr = BinaryResources.GetDouble(9)

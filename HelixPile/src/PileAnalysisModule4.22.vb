@@ -29,16 +29,16 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function Return_ShaftGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
+        Public Function Return_ShaftGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
-            Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            Dim dps As Double = anchor.Dp * designSection.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * designSection.ProjectInfo.Span 'Af at point
             Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
             If anchor.SectionType <> 0 Then
-                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
+                Af_top = anchor.PerimeterUser * designSection.ProjectInfo.Span
             End If
             Dim IGNORE_LENGTH As Boolean = True
             If uSHAFT.ShaftIsGrouted Then
@@ -67,7 +67,7 @@ Partial Module PileAnalysisModule4
             If IGNORE_LENGTH Then
                 'CALCULATE SURFACE AREAS 
                 If uSHAFT.ShaftIsGrouted Then
-                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
                     Af_bot = dps * BinaryResources.GetDouble(10) 'Af at point
                 ElseIf anchor.SectionType <> 0 Then
                     Af_bot = Af_top
@@ -84,10 +84,10 @@ Partial Module PileAnalysisModule4
                 'CALCULATE SURFACE AREAS 
                 Dim PtopCurrent As Double = 0.0, finconfig As PileFinModule.PileFinConfiguration = Nothing
                 If CheckPfin >= BinaryResources.GetInt(1) Then finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
-                Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, uPROJECT, uSHAFT, finconfig)
+                Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, designSection, uSHAFT, finconfig)
                 'do for stress points after fix length
                 For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, finconfig)
+                    PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, designSection, uSHAFT, finconfig)
                     surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                     Qbot = PtopCurrent
                     Stotal += surfAreaPerLength
@@ -105,23 +105,23 @@ Partial Module PileAnalysisModule4
         ''' Shaft surface area up to a given distance from the start of the pile
         ''' </summary>
         ''' <param name="anchor"></param>
-        ''' <param name="uPROJECT"></param>
+        ''' <param name="designSection"></param>
         ''' <param name="Pz"></param>
         ''' <param name="uSHAFT"></param>
         ''' <param name="MaxLength"></param>
         ''' <param name="FinningCalculationsOn"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function Return_ShaftGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
+        Public Function Return_ShaftGEO(ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef uSHAFT As MOD_Helical.Helical_Pile, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
             Dim Stotal As Double = 0
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
-            Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            Dim dps As Double = anchor.Dp * designSection.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * designSection.ProjectInfo.Span 'Af at point
             Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
             If anchor.SectionType <> 0 Then
-                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
+                Af_top = anchor.PerimeterUser * designSection.ProjectInfo.Span
             End If
             Dim IGNORE_LENGTH As Boolean = True
             If uSHAFT.ShaftIsGrouted AndAlso uSHAFT.ShaftGroutLimitLength Then IGNORE_LENGTH = False
@@ -146,7 +146,7 @@ Partial Module PileAnalysisModule4
             If IGNORE_LENGTH Then
                 'CALCULATE SURFACE AREAS 
                 If uSHAFT.ShaftIsGrouted Then
-                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
                     Af_bot = dps * BinaryResources.GetDouble(10) 'Af at point
                 ElseIf anchor.SectionType <> 0 Then
                     Af_bot = Af_top
@@ -164,21 +164,21 @@ Partial Module PileAnalysisModule4
                 'CALCULATE SURFACE AREAS 
                 Dim PtopCurrent As Double, Qbot As Double
                 If finconfig Is Nothing Then
-                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, uPROJECT, uSHAFT, Nothing)
+                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, designSection, uSHAFT, Nothing)
                     'do for stress points after fix length
                     For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
-                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, Nothing)
+                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, designSection, uSHAFT, Nothing)
                         surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                         Qbot = PtopCurrent
                         Stotal += surfAreaPerLength
                     Next
                 Else
-                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, uPROJECT, uSHAFT, finconfig)
+                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), anchor, designSection, uSHAFT, finconfig)
                     'do for stress points after fix length
                     For i = i0 + BinaryResources.GetInt(0) To Pz.X.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
                         If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
-                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, finconfig)
+                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, anchor, designSection, uSHAFT, finconfig)
                         surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.tf_shaft(i) + Pz.tf_shaft(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
                         Qbot = PtopCurrent
                         Stotal += surfAreaPerLength
@@ -201,29 +201,29 @@ Partial Module PileAnalysisModule4
         ''' <param name="i"></param>
         ''' <param name="anchor"></param>
         ''' <param name="uSHAFT"></param>
-        ''' <param name="uPROJECT"></param>
+        ''' <param name="designSection"></param>
         ''' <returns></returns>
         ''' <remarks>
         ''' </remarks>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled
+            Dim dps As Double = anchor.Dp * designSection.ProjectInfo.Span 'Dp scaled
             Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
 
             If ExtRC = True Then
                 If anchor.HasExternalRC = True Then
                     If soz <= uSHAFT.Lexternal Then
-                        dps = Math.Max(dps, anchor.RC.Height * uPROJECT.ProjectInfo.Span)
+                        dps = Math.Max(dps, anchor.RC.Height * designSection.ProjectInfo.Span)
                     End If
                 End If
             End If
 
             If anchor.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
-                    dps = Math.Max(dps, anchor.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, anchor.ExternalPipe.Dp * designSection.ProjectInfo.Span)
                 End If
             End If
 
@@ -231,10 +231,10 @@ Partial Module PileAnalysisModule4
                 If uSHAFT.ShaftGroutLimitLength = True Then
                     Dim LimitL As Double = uSHAFT.Lfix + uSHAFT.Lfree - uSHAFT.ShaftGrout_Offset
                     If soz <= LimitL Then
-                        dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                        dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
                     End If
                 Else
-                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
 
                 End If
             End If
@@ -245,8 +245,8 @@ Partial Module PileAnalysisModule4
                     Dim L = uSHAFT.GetLength
                     Dim pinStart As Double = anchor.MyFin.GetLstart(L, BinaryResources.GetInt(8))
                     If pinStart >= BinaryResources.GetInt(8) Then
-                        If soz >= pinStart And soz <= pinStart + FinConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
-                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, anchor.MyFin.Offset, False)
+                        If soz >= pinStart And soz <= pinStart + FinConfig.GetLength(designSection.ProjectInfo.Span) Then
+                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, designSection.ProjectInfo.Scale, anchor.MyFin.Offset, False)
                             Dim PEXT As Double = FinConfig.ReturnPerimeterFull(dps, pwe)
                             Dim Pfins As Double = FinConfig.ReturnPerimeterArroundFins(dps, pwe)
 
@@ -299,23 +299,23 @@ Partial Module PileAnalysisModule4
             Return dif
 
         End Function
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef i As Integer, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
 
 
             '-----------------------------------------------------------
             'INICIALITSE
-            Dim dps As Double = anchor.Dp * uPROJECT.ProjectInfo.Span 'Dp scaled  
-            Dim Af_top As Double = anchor.Dp * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            Dim dps As Double = anchor.Dp * designSection.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = anchor.Dp * BinaryResources.GetDouble(10) * designSection.ProjectInfo.Span 'Af at point
             If anchor.SectionType <> 0 Then
-                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
+                Af_top = anchor.PerimeterUser * designSection.ProjectInfo.Span
             End If
             Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
             If uSHAFT.ShaftIsGrouted = True Then
                 If uSHAFT.ShaftGroutLimitLength = False Then
-                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
                     If anchor.SectionType <> 0 Then
                         If anchor.Dp >= uSHAFT.ShaftGroutDiameter Then
-                            Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
+                            Af_top = anchor.PerimeterUser * designSection.ProjectInfo.Span
                         End If
                     Else
                         Af_top = dps * BinaryResources.GetDouble(10)
@@ -325,10 +325,10 @@ Partial Module PileAnalysisModule4
 
                     Dim LimitL As Double = uSHAFT.Lfix + uSHAFT.Lfree - uSHAFT.ShaftGrout_Offset
                     If soz <= LimitL Then
-                        dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                        dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
                         If anchor.SectionType <> 0 Then
                             If anchor.Dp >= uSHAFT.ShaftGroutDiameter Then
-                                Af_top = anchor.PerimeterUser * uPROJECT.ProjectInfo.Span
+                                Af_top = anchor.PerimeterUser * designSection.ProjectInfo.Span
                             Else
                                 Af_top = dps * BinaryResources.GetDouble(10)
                             End If
@@ -342,14 +342,14 @@ Partial Module PileAnalysisModule4
             If anchor.HasExternalPipe = True Then
                 If soz <= uSHAFT.Lexternal Then
                     dps = anchor.ExternalPipe.Dp
-                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * anchor.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * anchor.ExternalPipe.Dp * designSection.ProjectInfo.Span)
                 End If
             End If
 
             If anchor.HasExternalRC = True Then
                 If soz <= uSHAFT.Lexternal Then
                     dps = anchor.RC.Height
-                    Af_top = anchor.RC.Height * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span
+                    Af_top = anchor.RC.Height * BinaryResources.GetDouble(10) * designSection.ProjectInfo.Span
                 End If
             End If
 
@@ -357,14 +357,14 @@ Partial Module PileAnalysisModule4
                 If finConfig IsNot Nothing Then
 
 
-                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * designSection.ProjectInfo.Span)
 
 
                     Dim LshaftGeo = uSHAFT.GetLength
                     Dim pinStart As Double = anchor.MyFin.GetLstart(LshaftGeo, BinaryResources.GetInt(8))
                     If pinStart >= BinaryResources.GetInt(8) Then
-                        If soz >= pinStart And soz <= pinStart + finConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
-                            Dim pwe As Double = finConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, pinStart, False)
+                        If soz >= pinStart And soz <= pinStart + finConfig.GetLength(designSection.ProjectInfo.Span) Then
+                            Dim pwe As Double = finConfig.ReturnFinAtDepth(soz, designSection.ProjectInfo.Scale, pinStart, False)
                             If pwe > BinaryResources.GetDouble(8) Then
 
                                 Dim PEXT As Double = finConfig.ReturnPerimeterFull(dps, pwe)
@@ -662,9 +662,9 @@ Partial Module PileAnalysisModule4
         ''' <param name="Pz"></param>
         ''' <param name="anchor"></param>
         ''' <param name="uSHAFT"></param>
-        ''' <param name="uPROJECT"></param>
+        ''' <param name="designSection"></param>
         ''' <remarks></remarks>
-        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
+        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As MOD_HelicalPileResults.StressPoint, ByRef anchor As MOD_Helical.Helical_Anchor, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef uSHAFT As MOD_Helical.Helical_Pile, ExtRC As Boolean, FinningCalculationsOn As Boolean)
             Dim i0 As Integer = Pz.X.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
 
             Dim Finconfig As PileFinModule.PileFinConfiguration = Nothing
@@ -675,7 +675,7 @@ Partial Module PileAnalysisModule4
 
             If Finconfig Is Nothing Then
                 For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
-                    Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                    Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, designSection, uSHAFT, ExtRC, Nothing) * designSection.ProjectInfo.Scale
                     Pz.D_FINS(i) = BinaryResources.GetDouble(8)
                     Pz.xWidth(i) = Pz.D_Shaft(i)
                     Pz.yWidth(i) = Pz.D_Shaft(i)
@@ -683,13 +683,13 @@ Partial Module PileAnalysisModule4
             Else
                 Dim ShaftLength = uSHAFT.GetLength
                 Dim pinStart As Double = anchor.MyFin.GetLstart(ShaftLength, BinaryResources.GetDouble(8))
-                Dim pinEN As Double = pinStart + Finconfig.GetLength(uPROJECT.ProjectInfo.Span)
+                Dim pinEN As Double = pinStart + Finconfig.GetLength(designSection.ProjectInfo.Span)
                 If pinStart >= BinaryResources.GetDouble(8) Then
 
 
                     For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
                         Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
-                        Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                        Pz.D_Shaft(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, designSection, uSHAFT, ExtRC, Nothing) * designSection.ProjectInfo.Scale
                         Pz.D_FINS(i) = BinaryResources.GetDouble(8)
                         If soz < pinStart Or Not soz < pinEN Then
                             Pz.xWidth(i) = Pz.D_Shaft(i)
@@ -699,9 +699,9 @@ Partial Module PileAnalysisModule4
 
                             Pz.xWidth(i) = Pz.D_Shaft(i)
                             Pz.yWidth(i) = Pz.D_Shaft(i)
-                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, anchor, uPROJECT.ProjectInfo, Pz.D_Shaft(i), ShaftLength)
-                            Dim I_V As Double = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, uPROJECT, uSHAFT, ExtRC, Finconfig)
-                            Pz.D_FINS(i) = I_V * uPROJECT.ProjectInfo.Scale
+                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, anchor, designSection.ProjectInfo, Pz.D_Shaft(i), ShaftLength)
+                            Dim I_V As Double = Return_ShaftGroutDiameterAtPoint(Pz, i, anchor, designSection, uSHAFT, ExtRC, Finconfig)
+                            Pz.D_FINS(i) = I_V * designSection.ProjectInfo.Scale
                             If Finconfig.NPLATES = BinaryResources.GetInt(3) Then
                                 Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.D_Shaft(i)
                                 Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(anchor.MyFin.THETA_DEG)))

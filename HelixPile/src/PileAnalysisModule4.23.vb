@@ -17,13 +17,13 @@ Partial Module PileAnalysisModule4
         ''' Reurn Sum of CYLINDR CIRCUMFERENCE for GEO capacity. The Cylinder diameter is determined by element diameter
         ''' </summary>
         ''' <param name="ModelPileInfo"></param>
-        ''' <param name="ProjectGeneralInfo"></param>
+        ''' <param name="designSection"></param>
         ''' <param name="PileResults"></param>
         ''' <returns></returns>
         ''' <remarks>Although PileResults parameter logically should NOT be "Ref", 
         ''' I am forced to use it because calculation time over float is too long</remarks>
         Public Function Return_CylinderGEO(ByRef ModelPileInfo As MOD_Helical.Helical_Anchor,
-                                               ByRef ProjectGeneralInfo As SummaryTableBuilder.DesignSection,
+                                               ByRef designSection As SummaryTableBuilder.DesignSection,
                                                ByRef PileResults As MOD_HelicalPileResults.StressPoint,
                                                ByRef pileModel As MOD_Helical.Helical_Pile) As Double
 
@@ -47,7 +47,7 @@ Partial Module PileAnalysisModule4
             n = pileModel.MyPlates.GetUpperBound(0)
             If n <> 0 Then
                 If pileModel.MyPlates(n).IsVirtualPlate = True Then
-                    If Sqrt((pileModel.MyPlates(n).X - pileModel.MyPlates(n - 1).X) ^ 2 + (pileModel.MyPlates(n).Z - pileModel.MyPlates(n - 1).Z) ^ 2 + (pileModel.MyPlates(n).Y - pileModel.MyPlates(n - 1).Y) ^ 2) > pileModel.MyPlates(n).D * 5 * ProjectGeneralInfo.ProjectInfo.x Then
+                    If Sqrt((pileModel.MyPlates(n).X - pileModel.MyPlates(n - 1).X) ^ 2 + (pileModel.MyPlates(n).Z - pileModel.MyPlates(n - 1).Z) ^ 2 + (pileModel.MyPlates(n).Y - pileModel.MyPlates(n - 1).Y) ^ 2) > pileModel.MyPlates(n).D * 5 * designSection.ProjectInfo.x Then
                         n = n - 1
                     End If
                 End If
@@ -59,23 +59,23 @@ Partial Module PileAnalysisModule4
                 ReDim L(n)
                 ReDim De(n)
 
-                DBase = ModelPileInfo.Dp * ProjectGeneralInfo.ProjectInfo.x
+                DBase = ModelPileInfo.Dp * designSection.ProjectInfo.x
                 Dgrout = 0
                 DexternalPipe = 0
                 If ModelPileInfo.HasExternalPipe Then
-                    DexternalPipe = ModelPileInfo.ExternalPipe.Dp * ProjectGeneralInfo.ProjectInfo.x
+                    DexternalPipe = ModelPileInfo.ExternalPipe.Dp * designSection.ProjectInfo.x
                 End If
                 If pileModel.ShaftIsGrouted Then
-                    Dgrout = Max(DBase, pileModel.ShaftGroutDiameter * ProjectGeneralInfo.ProjectInfo.x)
+                    Dgrout = Max(DBase, pileModel.ShaftGroutDiameter * designSection.ProjectInfo.x)
                 End If
                 If ModelPileInfo.HasExternalRC Then
-                    Dgrout = ModelPileInfo.RC.Height * ProjectGeneralInfo.ProjectInfo.x
+                    Dgrout = ModelPileInfo.RC.Height * designSection.ProjectInfo.x
                 End If
 
                 For kkk = n To 0 Step -1
                     i = n - kkk
                     L(i) = Sqrt((PileResults.X(0) - pileModel.MyPlates(kkk).X) ^ 2 + (PileResults.Z(0) - pileModel.MyPlates(kkk).Z) ^ 2 + (PileResults.Y(0) - pileModel.MyPlates(kkk).Y) ^ 2)
-                    De(i) = pileModel.MyPlates(kkk).D * ProjectGeneralInfo.ProjectInfo.x
+                    De(i) = pileModel.MyPlates(kkk).D * designSection.ProjectInfo.x
 
                     ' **************************************************************************************************
                     Select Case pileModel.MyPlates(kkk).Shape
@@ -83,10 +83,10 @@ Partial Module PileAnalysisModule4
                             De(i) = 4 * De(i) / PI
 
                         Case 2 'Rectangular
-                            De(i) = (2 * De(i) + 2 * pileModel.MyPlates(kkk).B * ProjectGeneralInfo.ProjectInfo.x) / PI
+                            De(i) = (2 * De(i) + 2 * pileModel.MyPlates(kkk).B * designSection.ProjectInfo.x) / PI
 
                         Case 3
-                            De(i) = 2 * (pileModel.MyPlates(kkk).Bext + 0.917 * (pileModel.MyPlates(kkk).B + pileModel.MyPlates(kkk).Bext) * ProjectGeneralInfo.ProjectInfo.x) / PI
+                            De(i) = 2 * (pileModel.MyPlates(kkk).Bext + 0.917 * (pileModel.MyPlates(kkk).B + pileModel.MyPlates(kkk).Bext) * designSection.ProjectInfo.x) / PI
 
                     End Select
                 Next
@@ -132,15 +132,15 @@ Partial Module PileAnalysisModule4
 
                     End If
 
-                    PileResults.D_Cylinder(i) = PexExt(i) * ProjectGeneralInfo.ProjectInfo.z
+                    PileResults.D_Cylinder(i) = PexExt(i) * designSection.ProjectInfo.z
                 Next i
 
                 Pex(0) = 0.0
                 Pex(k) = pileModel.Lfix + pileModel.Lfree
                 PexExt(k) = Max(De(n), DBase)
-                PileResults.D_Cylinder(k) = PexExt(k) * ProjectGeneralInfo.ProjectInfo.z
+                PileResults.D_Cylinder(k) = PexExt(k) * designSection.ProjectInfo.z
 
-                Dim Stic() As Double = New Double(k) {}
+                Dim sideFriction() As Double = New Double(k) {}
                 Dim pex2() As Double = New Double(k) {}
 
                 pex2(0) = 0.0
@@ -150,10 +150,10 @@ Partial Module PileAnalysisModule4
                 Next
 
                 For i = 0 To k
-                    Stic(i) = PexExt(i) * PileResults.tf_cylinder(i) * PI * Abs(Cos(pex2(i)))
+                    sideFriction(i) = PexExt(i) * PileResults.tf_cylinder(i) * PI * Abs(Cos(pex2(i)))
                 Next
 
-                Return_CylinderGEO = GeometryHelpers.Integral_Array(Pex, Stic, L(0), L(n))
+                Return_CylinderGEO = GeometryHelpers.Integral_Array(Pex, sideFriction, L(0), L(n))
             End If
 
         End Function

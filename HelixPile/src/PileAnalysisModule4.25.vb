@@ -5,7 +5,7 @@ Partial Module PileAnalysisModule4
         'SOIL STUFF
         '----------------------------------------------------------------------
 
-        Public Function SetTipPlate_StrengthsStoneC(ByRef project As CountryLookup.ProjectModel, ByVal s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef tiebackData As Calculations.Tieback, ByRef HELcriticalPile As MOD_Helical.Helical_Pile, ByRef boringData As BoringHelpers.Boring, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByVal stepIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef cd As SoilCodeDefaults.SoilCodeSet, ByRef _ProjectInfo As SummaryTableBuilder.DesignSection, ByRef qTip As Double, ByRef shaftValue As Double, ByRef theta As Double, ByRef checkLayers As Boolean, ByRef checkTension As Boolean, ByRef ff As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef cc As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal NcFactor As Double = 1) As Double
+        Public Function SetTipPlate_StrengthsStoneC(ByRef project As CountryLookup.ProjectModel, ByVal s As Integer, ByRef stageInfo As StageListHelpers.StageSettings, ByRef tiebackData As Calculations.Tieback, ByRef HELcriticalPile As MOD_Helical.Helical_Pile, ByRef boringData As BoringHelpers.Boring, ByRef analysisOpts As FlowBoundaryHelpers.AnalysisOptions, ByVal stepIndex As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef cd As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef qTip As Double, ByRef shaftValue As Double, ByRef theta As Double, ByRef checkLayers As Boolean, ByRef checkTension As Boolean, ByRef ff As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef cc As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal NcFactor As Double = 1) As Double
             Dim TanPhi As Double
             Dim alph As Double
             Dim tip As Double
@@ -36,7 +36,7 @@ Partial Module PileAnalysisModule4
 
             cc.MyTipPlate.D = CountryLookup.Project3D.StoneColumnSections(HELcriticalPile.Li(HELcriticalPile.Li.Count - BinaryResources.GetInt(0)).NonHelicalIndex).Diameter
             cc.MyTipPlate.Ah = BinaryResources.GetDouble(10) * Math.Pow(cc.MyTipPlate.D, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
-            cc.MyTipPlate.D *= _ProjectInfo.ProjectInfo.z
+            cc.MyTipPlate.D *= designSection.ProjectInfo.z
 
             If HELcriticalPile.MyTipPlate Is Nothing Then HELcriticalPile.MyTipPlate = New MOD_Helical.HelicPlatePositioned
             HELcriticalPile.MyTipPlate.D = cc.MyTipPlate.D
@@ -48,9 +48,9 @@ Partial Module PileAnalysisModule4
             HELcriticalPile.PileInstallMethod = BinaryResources.GetInt(0)
             If ff.IncludeTipResistance = True Then
 
-                cc.MyTipPlate.CAPGEOULT(s) = CalculatePlateCapGEO_ULT(cc.MyTipPlate, s, stageInfo, analysisOpts, boringData, soilLayers, cd, _ProjectInfo, checkLayers, HELcriticalPile, Nothing, cc.MyTipPlate.MyXML(s), TextDecoder.Decode("", 60048), ff, HELcriticalPile, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(0), project)
+                cc.MyTipPlate.CAPGEOULT(s) = CalculatePlateCapGEO_ULT(cc.MyTipPlate, s, stageInfo, analysisOpts, boringData, soilLayers, cd, designSection, checkLayers, HELcriticalPile, Nothing, cc.MyTipPlate.MyXML(s), TextDecoder.Decode("", 60048), ff, HELcriticalPile, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(0), project)
                 If cd.IsActive6 = True Then
-                    Dim NrIndex As Integer = _ProjectInfo.Return_SoilCodePileType(s, _ProjectInfo, HELcriticalPile.PileInstallMethod)
+                    Dim NrIndex As Integer = designSection.Return_SoilCodePileType(s, designSection, HELcriticalPile.PileInstallMethod)
                     q1 = BinaryResources.GetDouble(9) / cd.Reinforcements(NrIndex).Return_TipResist(cc.MyTipPlate.MySL(s).SoilType, NrIndex)
                     cc.MyTipPlate.MyXML(s).Add_SimpleEqual(TextDecoder.Decode("", 58940) & GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 60942), Math.Round(q1, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62393) & cc.MyTipPlate.MySL(s).Name)
                 End If

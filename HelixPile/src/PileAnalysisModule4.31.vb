@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal OveralName As Boolean)
+        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As MOD_Helical.Helical_Anchor, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByVal OveralName As Boolean)
             Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
             Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
@@ -44,9 +44,9 @@ Partial Module PileAnalysisModule4
 
 
             'SET ALSO THE SHAFT FRICTION MOBILIZATION
-            Dim PER As Double = BinaryResources.GetDouble(10) * CalcDiameter * MyProject.ProjectInfo.Span
+            Dim PER As Double = BinaryResources.GetDouble(10) * CalcDiameter * designSection.ProjectInfo.Span
             If pile.ShaftIsGrouted = False And myProPile.SectionType > 0 Then
-                PER = myProPile.PerimeterUser * MyProject.ProjectInfo.Span
+                PER = myProPile.PerimeterUser * designSection.ProjectInfo.Span
             End If
             TotalStressPointAlongPile = pileResults.StressPoints(UID).Z.GetUpperBound(0)
 
@@ -78,19 +78,19 @@ Partial Module PileAnalysisModule4
                 If POS(CountNowDebugger).POS > PileResponses(lastElementFEM).POS Then
                     PP = 0.0#
                     If SkipStrainSoftened = True Then
-                        Dim CalculatedPER1 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k - 1, myProPile, MyProject, pile, Nothing)
-                        Dim CalculatedPER2 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k, myProPile, MyProject, pile, Nothing)
+                        Dim CalculatedPER1 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k - 1, myProPile, designSection, pile, Nothing)
+                        Dim CalculatedPER2 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k, myProPile, designSection, pile, Nothing)
                         PER = BinaryResources.GetDouble(17) * (CalculatedPER1 + CalculatedPER2)
                     End If
                     PP = IntegrateStressPointsShaftFriction(pileResults.StressPoints(UID), k - 1, k, PER, PatY)
                     FF2 += PP
                 Else
                     If SkipStrainSoftened = True Then
-                        Dim CalculatedPER1 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k - 1, myProPile, MyProject, pile, Nothing)
-                        Dim CalculatedPER2 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k, myProPile, MyProject, pile, Nothing)
+                        Dim CalculatedPER1 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k - 1, myProPile, designSection, pile, Nothing)
+                        Dim CalculatedPER2 As Double = Return_ShaftGroutPerimeterAtPoint(pileResults.StressPoints(UID), k, myProPile, designSection, pile, Nothing)
                         PER = BinaryResources.GetDouble(17) * (CalculatedPER1 + CalculatedPER2)
                     End If
-                    PP = IntegrateStressPointsCylinderFriction(pileResults.StressPoints(UID), k - 1, k, PatY, MyProject.ProjectInfo)
+                    PP = IntegrateStressPointsCylinderFriction(pileResults.StressPoints(UID), k - 1, k, PatY, designSection.ProjectInfo)
                     LastTIP = True
                     Ff2_Nak += PP
                 End If
@@ -104,32 +104,32 @@ Partial Module PileAnalysisModule4
 
                     If LastTIP = False Then
                         If pile.ShaftIsGrouted = True And pile.ShaftGroutLimitLength = True Then
-                            Dim CalculatedPER2 As Double = Return_ShaftGroutDiameterAtPoint(pileResults.StressPoints(UID), k, myProPile, MyProject, pile, OveralName, Nothing)
-                            Dim grPerRatio As Double = CalculatedPER2 / MyProject.ProjectInfo.Span
-                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                            Dim CalculatedPER2 As Double = Return_ShaftGroutDiameterAtPoint(pileResults.StressPoints(UID), k, myProPile, designSection, pile, OveralName, Nothing)
+                            Dim grPerRatio As Double = CalculatedPER2 / designSection.ProjectInfo.Span
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, designSection.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
                              pileResults.StressPoints(UID).SL(k).Model, pileResults.StressPoints(UID).SL(k).UseStrainSoftening, pileResults.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
                         Else
-                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP,
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, designSection.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
                              pileResults.StressPoints(UID).SL(k).Model, pileResults.StressPoints(UID).SL(k).UseStrainSoftening, pileResults.StressPoints(UID).SL(k), CalcDiameter, Settlement, pile)
                         End If
                     Else
                         Dim L As Double = pileResults.StressPoints(UID).D_Cylinder(CountNowDebugger)
-                        Dim perr As Double = BinaryResources.GetDouble(10) * L * MyProject.ProjectInfo.Span
-                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP,
+                        Dim perr As Double = BinaryResources.GetDouble(10) * L * designSection.ProjectInfo.Span
+                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, designSection.ProjectInfo, pile.MyPlates(0).D, strainSoftening_EXP,
                              Strain_Softening_ResidualAlaRandolfMurphy,
                              pileResults.StressPoints(UID).SL(k).Model, pileResults.StressPoints(UID).SL(k).UseStrainSoftening, pileResults.StressPoints(UID).SL(k), L, Settlement, pile)
                     End If
                 End If
                 If PatY > 0.0# Then
                     DistanceFromStart = StressPointDistanceFromPileStart(pile, pileResults.StressPoints(UID), k - 1)
-                    InelasticFFs(CountNowDebugger) = Kaxial_Shaft(UID, myProPile, PatY, Settlement, MyProject.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, DistanceFromStart, pile, pileResults)
+                    InelasticFFs(CountNowDebugger) = Kaxial_Shaft(UID, myProPile, PatY, Settlement, designSection.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, DistanceFromStart, pile, pileResults)
                 End If
             Next k
 
 
             'SET SHAFT TENSION PYRESPONSE
-            Dim tExtractFriction As Double = Kaxial_Shaft(UID, myProPile, pile.Lfree, Settlement, MyProject.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, pile.Lfree - 1.0#, pile, pileResults)
+            Dim tExtractFriction As Double = Kaxial_Shaft(UID, myProPile, pile.Lfree, Settlement, designSection.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, pile.Lfree - 1.0#, pile, pileResults)
 
             If lastElementFEM > 0 Then
                 NumBEctorDiameters = PileResponses(lastElementFEM).y.GetUpperBound(0)
@@ -200,7 +200,7 @@ Partial Module PileAnalysisModule4
             Next k
         End Sub
 
-        Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel)
+        Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef UID As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults, ByRef project As CountryLookup.ProjectModel)
             Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
             Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
@@ -251,7 +251,7 @@ Partial Module PileAnalysisModule4
             ElseIf pileResults.MyTipPlate.MySL(UID).SoilType = BinaryResources.GetInt(16) Then
                 STT2 = BinaryResources.GetDouble(308)
             Else
-                If pileResults.PultGEO(UID) > BinaryResources.GetDouble(2742) * UnitConversions.DetermineUnitConvertorForce(2, MyProject.ProjectInfo.UnitSystem) Then
+                If pileResults.PultGEO(UID) > BinaryResources.GetDouble(2742) * UnitConversions.DetermineUnitConvertorForce(2, designSection.ProjectInfo.UnitSystem) Then
                     STT2 = BinaryResources.GetDouble(485)
                 End If
             End If
@@ -289,7 +289,7 @@ Partial Module PileAnalysisModule4
                     Dim qz As Double = pileResults.StressPoints(UID).D_Shaft(k)
                     qz = Math.Max(qz, pileResults.StressPoints(UID).D_FINS(k))
                     Dim grPerRatio As Double = qz
-                    Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                    Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, designSection.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
                         pileResults.StressPoints(UID).SL(k).Model, pileResults.StressPoints(UID).SL(k).UseStrainSoftening, pileResults.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
                 End If
                 POS(CountNowDebugger).POS = Math.Sqrt((pileResults.StressPoints(UID).X(k - 1) - PP_Point) ^ 2 + (pileResults.StressPoints(UID).Z(k - 1) - QQ_BASE) ^ 2 + (pileResults.StressPoints(UID).Y(k - 1) - RR_BASE) ^ 2)
@@ -299,9 +299,9 @@ Partial Module PileAnalysisModule4
                     Call StressPointDistanceFromPileStart(pile, pileResults.StressPoints(UID), k - 1)
                     If pile.Li(pileResults.StressPoints(UID).NHsectionID(k - 1)).IsTampered = True Then
                         Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pileResults.StressPoints(UID).NHsectionID(k - 1)).Count(pileResults.StressPoints(UID).percentageL(k - 1), pile.Li(pileResults.StressPoints(UID).NHsectionID(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pileResults.StressPoints(UID).NHsectionID(k - 1)).Count
-                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pileResults.StressPoints(UID).NHsectionID(k - 1)), project, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pileResults.StressPoints(UID).NHsectionID(k - 1)), project, PatY, designSection.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
                     Else
-                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pileResults.StressPoints(UID).NHsectionID(k - 1)), project, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pileResults.StressPoints(UID).NHsectionID(k - 1)), project, PatY, designSection.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
                     End If
                 End If
             Next k
@@ -324,7 +324,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef UID As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As MOD_Helical.Helical_Pile, ByRef Settlement As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef pileResults As MOD_HelicalPileResults.HelicalPileResults)
             Dim QQ_BASE As Double = pile.Z - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
             Dim PP_Point As Double = pile.X - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
             Dim RR_BASE As Double = pile.Y - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
@@ -398,7 +398,7 @@ Partial Module PileAnalysisModule4
                     Dim qz As Double = pileResults.StressPoints(UID).D_Shaft(k)
                     qz = Math.Max(qz, pileResults.StressPoints(UID).D_FINS(k))
                     Dim grPerRatio As Double = qz
-                    Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                    Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, designSection.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
                         pileResults.StressPoints(UID).SL(k).Model, pileResults.StressPoints(UID).SL(k).UseStrainSoftening, pileResults.StressPoints(UID).SL(k), grPerRatio, Settlement, pile)
                 End If
                 POS(CountNowDebugger).POS = Math.Sqrt((pileResults.StressPoints(UID).X(k - 1) - PP_Point) ^ 2 + (pileResults.StressPoints(UID).Z(k - 1) - QQ_BASE) ^ 2 + (pileResults.StressPoints(UID).Y(k - 1) - RR_BASE) ^ 2)

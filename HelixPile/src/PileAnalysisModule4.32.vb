@@ -51,7 +51,7 @@ Partial Friend Module PileAnalysisModule4
         End Function
 
 
-        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As MOD_Helical.Helical_Anchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
+        Public Sub PerformSettlementAnalysis_PlateMode(ByRef i As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef opt As SoilCodeDefaults.SoilCodeSet, ByRef boringData As BoringHelpers.Boring, ByRef LatDisp As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef pile As MOD_Helical.Helical_Anchor, ByRef PassLoad_Vs_Disp_Vs_Length As Boolean, ByRef pier As MOD_Helical.Helical_Pile, ByRef Settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef R As MOD_HelicalPileResults.HelicalPileResults, UseFriction As Boolean)
 
             Dim Zpoint_Shaft = pier.Z - (pier.Lfree + pier.Lfix) * System.Math.Sin(pier.Angle * Math.PI / 180)
             Dim Xpoint_Shaft = pier.X - (pier.Lfree + pier.Lfix) * System.Math.Cos(pier.Angle * Math.PI / 180)
@@ -131,8 +131,8 @@ Partial Friend Module PileAnalysisModule4
             Dim Dp As Double = pile.Dp
             If pier.ShaftIsGrouted Then Dp = pier.ShaftGroutDiameter
 
-            Dim CircumferenceAppliedToShaftFriction = Math.PI * Dp * project.ProjectInfo.Span
-            If pile.SectionType <> eCSType.Massive_Section Then CircumferenceAppliedToShaftFriction = pile.PerimeterUser * project.ProjectInfo.Span 'cylinder section
+            Dim CircumferenceAppliedToShaftFriction = Math.PI * Dp * designSection.ProjectInfo.Span
+            If pile.SectionType <> eCSType.Massive_Section Then CircumferenceAppliedToShaftFriction = pile.PerimeterUser * designSection.ProjectInfo.Span 'cylinder section
 
 
 
@@ -165,8 +165,8 @@ Partial Friend Module PileAnalysisModule4
                 Dim IntegratedStress_i As Double = 0
 
                 If GroutL Then
-                    CircumferenceAppliedToShaft_iMINUS1 = Return_ShaftGroutPerimeterAtPoint(R.StressPoints(i), ii - 1, pile, project, pier, Nothing)
-                    CircumferenceAppliedToShaft_i = Return_ShaftGroutPerimeterAtPoint(R.StressPoints(i), ii, pile, project, pier, Nothing)
+                    CircumferenceAppliedToShaft_iMINUS1 = Return_ShaftGroutPerimeterAtPoint(R.StressPoints(i), ii - 1, pile, designSection, pier, Nothing)
+                    CircumferenceAppliedToShaft_i = Return_ShaftGroutPerimeterAtPoint(R.StressPoints(i), ii, pile, designSection, pier, Nothing)
                     CircumferenceAppliedToShaftFriction = BinaryResources.GetDouble(17) * (CircumferenceAppliedToShaft_iMINUS1 + CircumferenceAppliedToShaft_i)
                 End If
 
@@ -178,17 +178,17 @@ Partial Friend Module PileAnalysisModule4
                 If IntegratedStress_i > 0 Then
 
                     If GroutL Then
-                        Dim Dia_i As Double = Return_ShaftGroutDiameterAtPoint(R.StressPoints(i), ii, pile, project, pier, UseFriction, Nothing)
+                        Dim Dia_i As Double = Return_ShaftGroutDiameterAtPoint(R.StressPoints(i), ii, pile, designSection, pier, UseFriction, Nothing)
                         Dia_i = Math.Max(Dia_i, R.StressPoints(i).D_Shaft(ii))
 
-                        Dim DIA_Factor As Double = Dia_i / project.ProjectInfo.Span
+                        Dim DIA_Factor As Double = Dia_i / designSection.ProjectInfo.Span
 
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, DIA_Factor, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
-                                                    project.ProjectInfo, pier.MyPlates(0).D, posUP, GmaxFACTOR,
+                                                    designSection.ProjectInfo, pier.MyPlates(0).D, posUP, GmaxFACTOR,
                                                     R.StressPoints(i).SL(ii).Model, R.StressPoints(i).SL(ii).UseStrainSoftening, R.StressPoints(i).SL(ii), DIA_Factor, Settings, pier)
                     Else
                         SetPYresponse_ShaftFriction(FricD(cnt), SoilModulus, CircumferenceAppliedToShaftFriction, Dp, kS, IntegratedStress_i, IntegratedStress_iMINUS1,
-                                                    project.ProjectInfo, pier.MyPlates(0).D, posUP, GmaxFACTOR,
+                                                    designSection.ProjectInfo, pier.MyPlates(0).D, posUP, GmaxFACTOR,
                                                     R.StressPoints(i).SL(ii).Model, R.StressPoints(i).SL(ii).UseStrainSoftening, R.StressPoints(i).SL(ii), Dp, Settings, pier)
                     End If
                 End If
@@ -198,7 +198,7 @@ Partial Friend Module PileAnalysisModule4
                     'axial shaft end bearing load (Tension + Compression)
                     Dim DistPile2RuF = Math.Sqrt(((pier.X - R.StressPoints(i).X(ii - 1)) ^ 2) + ((pier.Z - R.StressPoints(i).Z(ii - 1)) ^ 2))   'Settlement in plate mode is computed based on this
 
-                    STR_Dens(cnt) = Kaxial_Shaft(i, pile, IntegratedStress_iMINUS1, Settings, project.ProjectInfo,
+                    STR_Dens(cnt) = Kaxial_Shaft(i, pile, IntegratedStress_iMINUS1, Settings, designSection.ProjectInfo,
                                                   Settings.Settlement_IncludeCorrosion, True,
                                                   DistPile2RuF, pier, R)
 
@@ -207,7 +207,7 @@ Partial Friend Module PileAnalysisModule4
             Next
 
             'cap. bearing
-            Dim S_Cap As Double = Kaxial_Shaft(i, pile, pier.Lfree, Settings, project.ProjectInfo, Settings.Settlement_IncludeCorrosion, True, pier.Lfree - BinaryResources.GetDouble(9), pier, R)
+            Dim S_Cap As Double = Kaxial_Shaft(i, pile, pier.Lfree, Settings, designSection.ProjectInfo, Settings.Settlement_IncludeCorrosion, True, pier.Lfree - BinaryResources.GetDouble(9), pier, R)
             'Compile and assign the Y input dataset for this effect
             Dim arr_Y() As Double
             SetYinputForPYresponse(Fed, FricD, BinaryResources.GetInt(21), arr_Y)

@@ -4,7 +4,7 @@ Partial Module PileAnalysisModule4
         '###################################################### PILES AND PILE GROUPS ########################################
         Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef loadIndex As Integer,
                                                                     ByRef pile As MOD_Helical.Helical_Pile,
-                                                                    ByRef project As SummaryTableBuilder.DesignSection,
+                                                                    ByRef designSection As SummaryTableBuilder.DesignSection,
                                                                     ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                     ByRef stressPoint As MOD_HelicalPileResults.StressPoint,
                                                                     ByRef settings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
@@ -28,19 +28,19 @@ Partial Module PileAnalysisModule4
                         Dim sectionCount As Integer = CountryLookup.NonHelicalSections.Count
                         For sectionIndex = 1 To sectionCount Step 1
                             If model.NonHelicalSections(sectionIndex - 1).SECTION_TYPE = 2 Or model.NonHelicalSections(sectionIndex - 1).SECTION_TYPE = 15 Then
-                                model.NonHelicalSections(sectionIndex - 1).RCAreaCalculations(project.ConcCodeIndex)
+                                model.NonHelicalSections(sectionIndex - 1).RCAreaCalculations(designSection.ConcCodeIndex)
                             End If
                         Next
-                        SetMPlsForNonHelicalSections(project, model)
+                        SetMPlsForNonHelicalSections(designSection, model)
                     End If
 
-                    If Me.Deflections Is Nothing Then SetMPlsForNonHelicalSections(project, model)
+                    If Me.Deflections Is Nothing Then SetMPlsForNonHelicalSections(designSection, model)
 
                     For i1 = 0 To upperBound
                         reports(i1) = New FormulaFormatting.FractionBuilder
                     Next
 
-                    CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(loadIndex, pile, project, anchors, reports, stressPoint,
+                    CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(loadIndex, pile, designSection, anchors, reports, stressPoint,
                                                                      settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, settings, model)
 
                     If settings.PileSTRcode >= 0 Then
@@ -51,7 +51,7 @@ Partial Module PileAnalysisModule4
 
                         analysis.MyXML(loadIndex).Add_SimpleText("Structural Capacities Axial Check for " & BuildingCodeTables.Standards(settings.PileSTRcode).CodeName)
                         Dim r As New FormulaFormatting.FractionBuilder
-                        AxialCapacityWithPileSTRcode_NH(pile, loadIndex, Ypilecode, BuildingCodeTables.Standards(settings.PileSTRcode), project.ProjectInfo, r, False, analysis, settings, model)
+                        AxialCapacityWithPileSTRcode_NH(pile, loadIndex, Ypilecode, BuildingCodeTables.Standards(settings.PileSTRcode), designSection.ProjectInfo, r, False, analysis, settings, model)
                     End If
 
                     If settings.UseMobAxialForSTRcheckAxial = True Then
@@ -74,14 +74,14 @@ Partial Module PileAnalysisModule4
                     If recalculate And EnableAdvancedChecks = False Then
                         For extraIndex = 0 To model.ExtraSettings.GetUpperBound(0)
                             If model.ExtraSettings(extraIndex).HasExternalRC = True Then
-                                model.ExtraSettings(extraIndex).ParametrizationConcreteDetailedSection(project.ConcCodeIndex)
+                                model.ExtraSettings(extraIndex).ParametrizationConcreteDetailedSection(designSection.ConcCodeIndex)
                             End If
                         Next
                     End If
 
                     For a1 = 0 To upperBound
                         reports(a1) = New FormulaFormatting.FractionBuilder
-                        CalculateStructuralCapacityWithCodesStressPoint(loadIndex, pile, project, anchors, reports(a1), stressPoint, a1, loadGroup, analysis)
+                        CalculateStructuralCapacityWithCodesStressPoint(loadIndex, pile, designSection, anchors, reports(a1), stressPoint, a1, loadGroup, analysis)
                     Next
                 Case 2 'in case we want to check only capacities of the piles
                     analysis.MyXML(loadIndex).Add_SimpleText("Check only axial capacity - That means the LOADGROUPS are in terms of pile axial capacity...")
@@ -109,7 +109,7 @@ Partial Module PileAnalysisModule4
         End Sub
         Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef loadIndex As Integer,
                                                                    ByRef pile As MOD_Helical.Helical_Pile,
-                                                                   ByRef project As SummaryTableBuilder.DesignSection,
+                                                                   ByRef designSection As SummaryTableBuilder.DesignSection,
                                                                    ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                    ByRef report As FormulaFormatting.FractionBuilder,
                                                                    ByRef stressPoint As MOD_HelicalPileResults.StressPoint,
@@ -151,13 +151,13 @@ Partial Module PileAnalysisModule4
 
             Dim safetyFactor As Double = BinaryResources.GetDouble(9)
 
-            If SteelCodes.CodeRecords(project.SteelCodeIndex).IsEnabled And project.Stages(loadIndex).UseWallFS = True Then
-                safetyFactor = project.Stages(loadIndex).FS_STR_Wall
+            If SteelCodes.CodeRecords(designSection.SteelCodeIndex).IsEnabled And designSection.Stages(loadIndex).UseWallFS = True Then
+                safetyFactor = designSection.Stages(loadIndex).FS_STR_Wall
                 MultiplyBeamLoadsByFactor(beamLoad, safetyFactor)
                 report.Add_SimpleEqual("Safety_Factor_STR", "=", Math.Round(safetyFactor, 2), "(=1/STRcap ) Safety factor Reduced equal to Zero due to wall friction")
             End If
 
-            PassBeamCheckOptions(checkData, loadIndex, project, analysis)
+            PassBeamCheckOptions(checkData, loadIndex, designSection, analysis)
 
             Dim useUnbraced As Boolean = False
             If anchors(pile.Index).HasExternalPipe And pile.UnbracedMainShaftDoNotUse Then
@@ -198,10 +198,10 @@ Partial Module PileAnalysisModule4
                 'find critical values
                 Dim NA As Double
 
-                beamChecker.Analyze_SteelBeamComb(beamSection, beamLoad, checkData, checkLog, SteelCodes.CodeRecords(project.SteelCodeIndex), project.ProjectInfo.UnitSystem, 0, False, report, project.ProjectInfo)
+                beamChecker.Analyze_SteelBeamComb(beamSection, beamLoad, checkData, checkLog, SteelCodes.CodeRecords(designSection.SteelCodeIndex), designSection.ProjectInfo.UnitSystem, 0, False, report, designSection.ProjectInfo)
                 NA = checkData.StressCheck
 
-                stressPoint.PYpileRES(pointIndex).McapXX = beamChecker.Mall_SteelBeam(beamSection, SteelCodes.CodeRecords(project.SteelCodeIndex), checkData, beamLoad.AxialForce, project.ProjectInfo.UnitSystem, beamLoad.MomentX, beamLoad.MomentY, False, 0, report, beamLoad.ShearX, project.ProjectInfo, beamLoad.ShearY)
+                stressPoint.PYpileRES(pointIndex).McapXX = beamChecker.Mall_SteelBeam(beamSection, SteelCodes.CodeRecords(designSection.SteelCodeIndex), checkData, beamLoad.AxialForce, designSection.ProjectInfo.UnitSystem, beamLoad.MomentX, beamLoad.MomentY, False, 0, report, beamLoad.ShearX, designSection.ProjectInfo, beamLoad.ShearY)
                 If pile.IsHelical = True Then checkData.TorsionalDemand = checkData.SlendernessRatio
 
                 stressPoint.PYpileRES(pointIndex).McapYY = checkData.TorsionalDemand
@@ -230,13 +230,13 @@ Partial Module PileAnalysisModule4
 
             Dim NASTR As Double = BinaryResources.GetDouble(8)
             Dim NASTRshear As Double = BinaryResources.GetDouble(8)
-            CheckStressPointForConcreteSection(loadIndex, beamLoad, stressPoint, pointIndex, project, report, anchors(pile.Index).RC, anchors(pile.Index).DetailedSection, anchors(pile.Index).DetailedSectionYY, NASTR, NASTRshear, analysis)
+            CheckStressPointForConcreteSection(loadIndex, beamLoad, stressPoint, pointIndex, designSection, report, anchors(pile.Index).RC, anchors(pile.Index).DetailedSection, anchors(pile.Index).DetailedSectionYY, NASTR, NASTRshear, analysis)
 
         End Sub
 
         Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef loadIndex As Integer,
                                                                             ByRef pile As MOD_Helical.Helical_Pile,
-                                                                            ByRef project As SummaryTableBuilder.DesignSection,
+                                                                            ByRef designSection As SummaryTableBuilder.DesignSection,
                                                                             ByRef anchors() As MOD_Helical.Helical_Anchor,
                                                                             ByRef reports() As FormulaFormatting.FractionBuilder,
                                                                             ByRef stressPoint As MOD_HelicalPileResults.StressPoint,
@@ -248,12 +248,12 @@ Partial Module PileAnalysisModule4
             For i1 As Integer = 0 To stressPoint.X.GetUpperBound(0)
                 reports(i1) = New FormulaFormatting.FractionBuilder
 
-                CalculateStructuralCapacityWithCodesStressPointNH(loadIndex, pile, project, anchors, reports(i1), stressPoint, i1, settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, False, Deflections, Moments, model)
+                CalculateStructuralCapacityWithCodesStressPointNH(loadIndex, pile, designSection, anchors, reports(i1), stressPoint, i1, settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, False, Deflections, Moments, model)
             Next
         End Sub
 
 
-        Public Sub SetMPlsForNonHelicalSections(ByRef project As SummaryTableBuilder.DesignSection,
+        Public Sub SetMPlsForNonHelicalSections(ByRef designSection As SummaryTableBuilder.DesignSection,
                                                 ByRef model As CountryLookup.ProjectModel)
             Dim lastIndex As Integer = CountryLookup.NonHelicalSections.Count - 1
             ReDim Deflections(0 To lastIndex)
@@ -261,7 +261,7 @@ Partial Module PileAnalysisModule4
 
             Dim shearCalc As New ShearDesign.ShearCalculator
             'Set the MAT FACTOR for the Pl.Mpls calculations:
-            Dim concreteCode As ConcreteCodeDefaults.ConcreteCode = SlabDesign.MaterialCodes(project.ConcCodeIndex)
+            Dim concreteCode As ConcreteCodeDefaults.ConcreteCode = SlabDesign.MaterialCodes(designSection.ConcCodeIndex)
             Dim PHImat As Integer
             If concreteCode.IsACI = True Then
                 PHImat = 3
@@ -279,7 +279,7 @@ Partial Module PileAnalysisModule4
 
                         section.SetReinforcementLayerAreas()
 
-                        shearCalc.CompositeSectionSetMplMpls(section, concreteCode, New FormulaFormatting.FractionBuilder, Nothing, False, False, BinaryResources.GetDouble(8), False, project.ProjectInfo, False, Deflections(sectionIndex), Moments(sectionIndex), phiFactor, model.RebarSteel, model.Concrete, model)
+                        shearCalc.CompositeSectionSetMplMpls(section, concreteCode, New FormulaFormatting.FractionBuilder, Nothing, False, False, BinaryResources.GetDouble(8), False, designSection.ProjectInfo, False, Deflections(sectionIndex), Moments(sectionIndex), phiFactor, model.RebarSteel, model.Concrete, model)
                     End If
                 End If
             Next

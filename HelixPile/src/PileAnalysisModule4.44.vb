@@ -2,7 +2,7 @@ Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
 #Region "Adjust Stress Design Shear"
-        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             Dim capacityFormula As New CapacityFormulas.ShaftCapacity()
             Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(stressPoint.NHsectionID(0)), TextDecoder.Decode("", 57438), CallType.Get))
@@ -15,19 +15,19 @@ Partial Friend Module PileAnalysisModule4
                 End If
             Next
 
-            WorkingBoundary *= CProject.ProjectInfo.x
+            WorkingBoundary *= designSection.ProjectInfo.x
 
             For s As Integer = 0 To stressPoint.SL.GetUpperBound(0)
                 If stressPoint.SL(s).qC >= BinaryResources.GetDouble(8) Then
-                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(s), CProject) - stressPoint.Z(s)
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(s), designSection) - stressPoint.Z(s)
                     If pp >= BinaryResources.GetDouble(8) Then
-                        stressPoint.tf_shaft(s) = capacityFormula.Returnfs(stressPoint.SL(s).qS, stressPoint.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
+                        stressPoint.tf_shaft(s) = capacityFormula.Returnfs(stressPoint.SL(s).qS, stressPoint.SL(s).qC, designSection.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
                     End If
                 End If
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef CLateralSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
             Dim capacityCalculator As New PileCapacityStatic.PileCapacityCalculator()
             Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(stressPoint.NHsectionID(0)), TextDecoder.Decode("", 58906), CallType.Get))
@@ -40,13 +40,13 @@ Partial Friend Module PileAnalysisModule4
                 End If
             Next
 
-            WorkingBoundary *= CProject.ProjectInfo.x
+            WorkingBoundary *= designSection.ProjectInfo.x
 
             For s As Integer = 0 To stressPoint.SL.GetUpperBound(0)
                 If stressPoint.SL(s).qC >= BinaryResources.GetDouble(8) Then
-                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(s), CProject) - stressPoint.Z(s)
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(s), designSection) - stressPoint.Z(s)
                     If pp >= BinaryResources.GetDouble(8) Then
-                        stressPoint.tf_shaft(s) = capacityCalculator.Returnfs(stressPoint.SL(s).SoilType, stressPoint.SL(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, stressPoint.SL(s).SVeff)
+                        stressPoint.tf_shaft(s) = capacityCalculator.Returnfs(stressPoint.SL(s).SoilType, stressPoint.SL(s).qC, designSection.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, stressPoint.SL(s).SVeff)
                     End If
                 End If
             Next
@@ -55,7 +55,7 @@ Partial Friend Module PileAnalysisModule4
         ''' <summary>
         ''' Adjust supported soil shear stress for each soil layer of the pile element
         ''' </summary>
-        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
+        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef stressPoint As MOD_HelicalPileResults.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
 
             Dim i As Integer
 
@@ -63,7 +63,7 @@ Partial Friend Module PileAnalysisModule4
                 If stressPoint.SL(i).qC >= BinaryResources.GetDouble(8) Then
                     Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(stressPoint.NHsectionID(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
                     Dim su As Double = stressPoint.SL(i).UndrainedShearStrength
-                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(i), CProject) - stressPoint.Z(i)
+                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, stressPoint.X(i), designSection) - stressPoint.Z(i)
                     Dim sampleIndex As Integer = CSoilModel.FindIndexAtDepth(pp)
                     Dim isCohesive As Boolean = False
                     If sampleIndex >= 0 Then
@@ -74,7 +74,7 @@ Partial Friend Module PileAnalysisModule4
                     ElseIf stressPoint.SL(i).SoilType = 1 Then
                         isCohesive = True
                     End If
-                    stressPoint.tf_shaft(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, stressPoint.SL(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
+                    stressPoint.tf_shaft(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, stressPoint.SL(i).qC, isCohesive, designSection.ProjectInfo, designSection.Stages(WallSpecies).GeneralInfo.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
                 End If
             Next
 
@@ -317,11 +317,11 @@ Partial Friend Module PileAnalysisModule4
             Return AnchorPlateSTR_reducedFactor
         End Function
 
-        Public Function PerformLateralAnalysisOneStageBasic(ByRef WallSpecies As Integer, ByRef CalculatedPhase As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef Tolerance As Double, ByRef IterationCount As Integer, ByVal ShowProgress As Boolean, ByRef CModel As CountryLookup.ProjectModel, ByVal IsSilent As Boolean) As Integer
+        Public Function PerformLateralAnalysisOneStageBasic(ByRef WallSpecies As Integer, ByRef CalculatedPhase As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Tolerance As Double, ByRef IterationCount As Integer, ByVal ShowProgress As Boolean, ByRef CModel As CountryLookup.ProjectModel, ByVal IsSilent As Boolean) As Integer
             Dim firstLoads As SummaryTableBuilder.LoadCalculator = Nothing
             Dim secondLoads As SummaryTableBuilder.LoadCalculator = Nothing
             Dim startIndex As Integer = 0
-            Return PerformLateralAnalysisOneStage(WallSpecies, CalculatedPhase, True, CProject, CProject.Anchors3(0).MyPile, CProject.Stages(WallSpecies).GeneralInfo, CProject.Anchors3(0).MyRes, CProject.Anchors3(0).MyLoads, CProject.Anchors3(0).myLoadsTrap, Tolerance, firstLoads, IterationCount, ShowProgress, secondLoads, CModel, IsSilent, startIndex)
+            Return PerformLateralAnalysisOneStage(WallSpecies, CalculatedPhase, True, designSection, designSection.Anchors3(0).MyPile, designSection.Stages(WallSpecies).GeneralInfo, designSection.Anchors3(0).MyRes, designSection.Anchors3(0).MyLoads, designSection.Anchors3(0).myLoadsTrap, Tolerance, firstLoads, IterationCount, ShowProgress, secondLoads, CModel, IsSilent, startIndex)
         End Function
 
     End Class

@@ -107,10 +107,10 @@ Partial Module PileAnalysisModule4
 
                         Dim gamma_s As Double = alpha_u / BinaryResources.GetDouble(198)
 
-                        Dim lmli As Integer
-                        For lmli = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                            N22_rot.Add(T22(mpi).Values(lmli) + gamma_s * (T12(mpi).Values(lmli) - T22(mpi).Values(lmli)))
-                            N11_bak.Add(T12(mpi).Values(lmli) + gamma_s * (T22(mpi).Values(lmli) - T12(mpi).Values(lmli)))
+                        Dim valueIndex As Integer
+                        For valueIndex = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                            N22_rot.Add(T22(mpi).Values(valueIndex) + gamma_s * (T12(mpi).Values(valueIndex) - T22(mpi).Values(valueIndex)))
+                            N11_bak.Add(T12(mpi).Values(valueIndex) + gamma_s * (T22(mpi).Values(valueIndex) - T12(mpi).Values(valueIndex)))
                         Next
 
                     ElseIf alpha_u <= BinaryResources.GetDouble(90) Then
@@ -119,26 +119,26 @@ Partial Module PileAnalysisModule4
                         ' directions swap from one band to the next.
                         Dim gamma_s As Double = (alpha_u - BinaryResources.GetDouble(198)) / BinaryResources.GetDouble(198)
 
-                        For lmli As Integer = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                            N22_rot.Add(T12(mpi).Values(lmli) + gamma_s * (T22(mpi).Values(lmli) - T12(mpi).Values(lmli)))
-                            N11_bak.Add(T22(mpi).Values(lmli) + gamma_s * (T12(mpi).Values(lmli) - T22(mpi).Values(lmli)))
+                        For valueIndex As Integer = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                            N22_rot.Add(T12(mpi).Values(valueIndex) + gamma_s * (T22(mpi).Values(valueIndex) - T12(mpi).Values(valueIndex)))
+                            N11_bak.Add(T22(mpi).Values(valueIndex) + gamma_s * (T12(mpi).Values(valueIndex) - T22(mpi).Values(valueIndex)))
                         Next
 
                     ElseIf alpha_u <= BinaryResources.GetDouble(721) Then
 
                         Dim gamma_s As Double = (alpha_u - BinaryResources.GetDouble(90)) / BinaryResources.GetDouble(198)
 
-                        For lmli As Integer = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                            N22_rot.Add(T22(mpi).Values(lmli) + gamma_s * (T12(mpi).Values(lmli) - T22(mpi).Values(lmli)))
-                            N11_bak.Add(T12(mpi).Values(lmli) + gamma_s * (T22(mpi).Values(lmli) - T12(mpi).Values(lmli)))
+                        For valueIndex As Integer = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                            N22_rot.Add(T22(mpi).Values(valueIndex) + gamma_s * (T12(mpi).Values(valueIndex) - T22(mpi).Values(valueIndex)))
+                            N11_bak.Add(T12(mpi).Values(valueIndex) + gamma_s * (T22(mpi).Values(valueIndex) - T12(mpi).Values(valueIndex)))
                         Next
                     ElseIf alpha_u <= BinaryResources.GetDouble(719) Then
 
                         Dim gamma_s As Double = (alpha_u - BinaryResources.GetDouble(721)) / BinaryResources.GetDouble(198)
 
-                        For lmli As Integer = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                            N22_rot.Add(T12(mpi).Values(lmli) + gamma_s * (T22(mpi).Values(lmli) - T12(mpi).Values(lmli)))
-                            N11_bak.Add(T22(mpi).Values(lmli) + gamma_s * (T12(mpi).Values(lmli) - T22(mpi).Values(lmli)))
+                        For valueIndex As Integer = BinaryResources.GetInt(1) To T22(mpi).Values.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                            N22_rot.Add(T12(mpi).Values(valueIndex) + gamma_s * (T22(mpi).Values(valueIndex) - T12(mpi).Values(valueIndex)))
+                            N11_bak.Add(T22(mpi).Values(valueIndex) + gamma_s * (T12(mpi).Values(valueIndex) - T22(mpi).Values(valueIndex)))
                         Next
 
                     End If

@@ -2,7 +2,7 @@ Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         Public Sub PerformPYAnalysisPilegroupLORNETIA(ByRef theFooting As FootingModule.Footing, ByRef OpenSeesModelName As String, ByRef SerialKey As Integer, ByRef BRAISmesh As HelixPile.NodeLORNETIA,
-                                       ByRef nli As Integer, ByVal PerformLateralAnalysis As Boolean, ByRef GeotechProject As SummaryTableBuilder.DesignSection, ByRef Piles As List(Of FootingModule.FootingPile),
+                                       ByRef nli As Integer, ByVal PerformLateralAnalysis As Boolean, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Piles As List(Of FootingModule.FootingPile),
                                    ByRef xlsSoils As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadingGroups As List(Of Loads.LoadGroup), ByRef TrapeziodalLoadingGroups As List(Of SummaryTableBuilder.LoadCalculator),
                                             ByRef UserCodePX() As LoadAnalysis.LoadSeries, ByRef UserCodePY() As LoadAnalysis.LoadSeries, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef UserCodeMX_Plan() As LoadAnalysis.LoadSeries,
                                             ByRef UserCodeMY_Plan() As LoadAnalysis.LoadSeries, ByRef pyCurve As MOD_HelicalPileResults.PYresponse, ByRef soilLayers As List(Of EarthPressure.SoilLayer2),
@@ -33,15 +33,15 @@ Partial Module PileAnalysisModule4
             Dim myCode As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
             SoilCodeDefaults.Reset_SoilCode(myCode)
 
-            GeotechProject.Return_TempUserCode(SerialKey, GeotechProject.Return_UserCodeIndex(), myCode)
+            designSection.Return_TempUserCode(SerialKey, designSection.Return_UserCodeIndex(), myCode)
 
 
-            Dim eqx As Double = GeotechProject.Return_EQx(SerialKey, myCode)
-            Dim eqy As Double = GeotechProject.Return_EQy(SerialKey, myCode)
-            Dim eqz As Double = GeotechProject.Return_EQz(SerialKey, myCode)
+            Dim eqx As Double = designSection.Return_EQx(SerialKey, myCode)
+            Dim eqy As Double = designSection.Return_EQy(SerialKey, myCode)
+            Dim eqz As Double = designSection.Return_EQz(SerialKey, myCode)
 
 
-            If theFooting.TreatAsPileRaft Then SetFreeLengthForInternalPilesAuto(SerialKey, theFooting, GeotechProject, soilLayers, UserCodePY, project)
+            If theFooting.TreatAsPileRaft Then SetFreeLengthForInternalPilesAuto(SerialKey, theFooting, designSection, soilLayers, UserCodePY, project)
             ' Piles, UserCodePX/PY/PZ, UserCodeMX_Plan/MY_Plan, xlsSoils, LoadingGroups and
             ' TrapeziodalLoadingGroups are all indexed by lc1. They must be the same length and in
             ' the same order as theFooting.Piles, or the wrong factors and loads attach to a pile.
@@ -50,16 +50,16 @@ Partial Module PileAnalysisModule4
                 AdjustPYfactorsForLatAnalysis(UserCodePX(lc1).Values, xlsSoils(lc1), SerialKey, Piles(lc1).Element.MyPile.GetLength)
                 Dim X As Double = Piles(lc1).Element.MyPile.X
                 'determine pilecap interaction
-                Dim pntInt As Point = Piles(lc1).Element.MyPile.PileSurfaceIntersect(SerialKey, GeotechProject)
+                Dim pntInt As Point = Piles(lc1).Element.MyPile.PileSurfaceIntersect(SerialKey, designSection)
                 X = pntInt.X
-                Dim bor As BoringHelpers.Boring = GeotechProject.BoringAtX(X, SerialKey, soilLayers)
+                Dim bor As BoringHelpers.Boring = designSection.BoringAtX(X, SerialKey, soilLayers)
                 Dim casenum As Integer = Piles(lc1).Element.MyPile.Index
                 ' Non-helical piles all share one fixed entry of CountryLookup.HelicalAnchors.
                 ' Only helical piles use their own Index.
                 If Piles(lc1).Element.MyPile.IsHelical = False Then casenum = BinaryResources.GetInt(1)
                 ' Builds the axial and tip springs for this stage. The factor adjustments below
                 ' scale these curves, so this call must come first.
-                SetPileAxialPYspringsForOpenSees(SerialKey, LoadingGroups(lc1), GeotechProject, Piles(lc1).Element.MyPile, xlsSoils(lc1), Piles(lc1).Element.MyRes, BinaryResources.GetInt(0) <> 0)
+                SetPileAxialPYspringsForOpenSees(SerialKey, LoadingGroups(lc1), designSection, Piles(lc1).Element.MyPile, xlsSoils(lc1), Piles(lc1).Element.MyRes, BinaryResources.GetInt(0) <> 0)
 
                 If UserCodePY(lc1).IsValid Then
                     ' The group factor enters in one of two ways. When IsValid is set, it is
@@ -92,7 +92,7 @@ Partial Module PileAnalysisModule4
                     AdjustPYresponseByFactors(Piles(lc1).Element.MyRes.MyTipPlate.MyPY(SerialKey), UserCodePZ(lc1).Values(SerialKey), BinaryResources.GetDouble(9), BinaryResources.GetInt(1))
                 End If
 
-                Dim clsa As New PileAnalysisModule2.PileModel
+                Dim pileModel As New PileAnalysisModule2.PileModel
                 Dim elastpart As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
                 Dim techpart As New MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions
                 ' Two separate copies let the X-side and Y-side factors be applied on their own
@@ -143,16 +143,16 @@ Partial Module PileAnalysisModule4
                     AdjustPYfactorsForLatAnalysisXY(avpY_minus_side2, techpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
 
 
-                    clsa.inputGeneral(elastpart, techpart, nli)
+                    pileModel.inputGeneral(elastpart, techpart, nli)
                 Else
                     AdjustPYfactorsForLatAnalysisXY(UserCodeMX_Plan(lc1).Values, elastpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
                     AdjustPYfactorsForLatAnalysisXY(UserCodeMY_Plan(lc1).Values, techpart, SerialKey, Piles(lc1).Element.MyPile.GetLength)
 
 
-                    clsa.inputGeneral(elastpart, techpart, nli)
+                    pileModel.inputGeneral(elastpart, techpart, nli)
                 End If
-                Dim gz12 As Double = FlowBoundaryHelpers.Water_EL(SerialKey, X, GeotechProject, waterOption)
-                clsa.addWaterTable(gz12, GeotechProject.Water().Height, GeotechProject.ProjectInfo)
+                Dim gz12 As Double = FlowBoundaryHelpers.Water_EL(SerialKey, X, designSection, waterOption)
+                pileModel.addWaterTable(gz12, designSection.Water().Height, designSection.ProjectInfo)
                 ' Layer bottoms come from the next layer's top elevation. The last layer has no
                 ' next entry, so it gets a fixed bottom value.
                 For lcrow = BinaryResources.GetInt(0) To bor.Nlayers Step BinaryResources.GetInt(0)
@@ -163,20 +163,20 @@ Partial Module PileAnalysisModule4
                     Else
                         bot_ = bor.EL(lcrow + BinaryResources.GetInt(0))
                     End If
-                    clsa.addSoilLayer(soilLayers(bor.Layers(lcrow).SoilTypeIndex), top_, bot_)
+                    pileModel.addSoilLayer(soilLayers(bor.Layers(lcrow).SoilTypeIndex), top_, bot_)
                 Next
 
                 ' The correction is referenced to the top elevation of the boring.
-                If xlsSoils(lc1).LateralAssume.IgnoreGeorgiadisCorrect = False Then clsa.ImplementGeorgiadisCorrection(bor.EL(BinaryResources.GetInt(0)))
-                clsa.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.MyPile, Piles(lc1).Element.MyRes)
+                If xlsSoils(lc1).LateralAssume.IgnoreGeorgiadisCorrect = False Then pileModel.ImplementGeorgiadisCorrection(bor.EL(BinaryResources.GetInt(0)))
+                pileModel.addPileProperties(CountryLookup.HelicalAnchors(casenum), Piles(lc1).Element.MyPile, Piles(lc1).Element.MyRes)
 
-                clsa.addPointLoads(LoadingGroups(lc1), SerialKey)
-                clsa.addPointDynamicLoads(LoadingGroups(lc1), SerialKey)
+                pileModel.addPointLoads(LoadingGroups(lc1), SerialKey)
+                pileModel.addPointDynamicLoads(LoadingGroups(lc1), SerialKey)
                 ' Prestress reads theFooting.Piles while the rest of the loop reads Piles. Both
                 ' lists must refer to the same piles in the same order.
-                clsa.addPrestress(theFooting.Piles(lc1).Element.MyPile.IsPrestressed(SerialKey), theFooting.Piles(lc1).Element.MyPile.Prestress(SerialKey), theFooting.Piles(lc1).Element.MyPile.Lfree)
-                clsa.addTrapezoidLoads(TrapeziodalLoadingGroups(lc1), SerialKey)
-                pileModels.Add(clsa)
+                pileModel.addPrestress(theFooting.Piles(lc1).Element.MyPile.IsPrestressed(SerialKey), theFooting.Piles(lc1).Element.MyPile.Prestress(SerialKey), theFooting.Piles(lc1).Element.MyPile.Lfree)
+                pileModel.addTrapezoidLoads(TrapeziodalLoadingGroups(lc1), SerialKey)
+                pileModels.Add(pileModel)
             Next
 
             ' These lists are appended on every call, not replaced. Each run adds one entry per
@@ -223,7 +223,7 @@ Partial Module PileAnalysisModule4
             ' cap receives current values.
             If theFooting.LoadType = BinaryResources.GetInt(0) Then
                 For Each mv In theFooting.MyLoads
-                    mv.CalculateAllLoadsAllStages(GeotechProject, -1)
+                    mv.CalculateAllLoadsAllStages(designSection, -1)
                 Next
             End If
 
@@ -233,17 +233,17 @@ Partial Module PileAnalysisModule4
 
             ' xpos, xneg and ypos hold their initial values unless GetPositiveLoadingDirections
             ' sets them.
-            theFooting.GetPositiveLoadingDirections(SerialKey, GeotechProject, ypos, xpos, xneg)
+            theFooting.GetPositiveLoadingDirections(SerialKey, designSection, ypos, xpos, xneg)
 
             'Apply the loads to the slab model
             PassPointLoadsToPileCapGroup(theFooting, SerialKey, theFooting.SoilProfile, scale)
 
-            PassAreaLoadsToPileCapGroup(theFooting, SerialKey, theFooting.SoilProfile, myCode, GeotechProject, ypos)
+            PassAreaLoadsToPileCapGroup(theFooting, SerialKey, theFooting.SoilProfile, myCode, designSection, ypos)
 
             ' CInt rounds xpos and xneg to the nearest Integer, with ties going to the even
             ' integer.
             PassLineLoadsToPileCapGroup(theFooting, SerialKey, theFooting.SoilProfile, myCode, CInt(xpos), CInt(xneg), ypos)
-            If theFooting.UseSideWalls Then PassSideWallLoadsToPileCapGroup(theFooting, SerialKey, GeotechProject, theFooting.SoilProfile, GeotechProject.Stages(SerialKey).WaveSettings.FootingIncludeUplift)
+            If theFooting.UseSideWalls Then PassSideWallLoadsToPileCapGroup(theFooting, SerialKey, designSection, theFooting.SoilProfile, designSection.Stages(SerialKey).WaveSettings.FootingIncludeUplift)
 
             If (If(eqx = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Or (If(eqy = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Or (If(eqz = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1)) Then
                 PassearthquakeLoadsToPileCapGroup(theFooting, theFooting.SoilProfile, eqx, eqy, eqz)
@@ -281,14 +281,14 @@ Partial Module PileAnalysisModule4
 
                     Case 0
                         Dim PropC As Double
-                        PropC = ProfileSummary.SetLateralK(theFooting, SerialKey, theFooting.CenterX, theFooting.CenterY, soilLayers, GeotechProject)
+                        PropC = ProfileSummary.SetLateralK(theFooting, SerialKey, theFooting.CenterX, theFooting.CenterY, soilLayers, designSection)
                         theFooting.SoilProfile.addraftproperties(pyCurve, theFooting, PropC)
                     Case BinaryResources.GetInt(0)
                         ' If raft properties fail, a message box shows the exception and it is
                         ' raised again, so no model is written without those raft springs.
                         Try
 
-                            theFooting.SoilProfile.addraftpropertiesAtEachPT(ProfileSummary, theFooting, soilLayers, pileRaftK, LateralKpileCap, GeotechProject, TreatAsPileRaft, NpileX, NpileY, SerialKey)
+                            theFooting.SoilProfile.addraftpropertiesAtEachPT(ProfileSummary, theFooting, soilLayers, pileRaftK, LateralKpileCap, designSection, TreatAsPileRaft, NpileX, NpileY, SerialKey)
 
                         Catch ex As Exception
 
@@ -372,10 +372,10 @@ Partial Module PileAnalysisModule4
         ''' M11 is filled for every pile before the mode switch because Case 0 reads it to correct
         ''' for the true load angle.
         ''' </summary>
-        Public Sub CalculatePXPYlateralInteractionFactors(ByRef theFooting As FootingModule.Footing, ByRef UserCodePX() As LoadAnalysis.LoadSeries, ByRef UserCodePY() As LoadAnalysis.LoadSeries, ByRef M11() As LoadAnalysis.LoadSeries, ByRef numstages As Integer, ByRef eqx As Double, ByRef eqy As Double, ByRef eqz As Double, ByRef M11_pulls As Double, ByRef GeotechProject As SummaryTableBuilder.DesignSection)
+        Public Sub CalculatePXPYlateralInteractionFactors(ByRef theFooting As FootingModule.Footing, ByRef UserCodePX() As LoadAnalysis.LoadSeries, ByRef UserCodePY() As LoadAnalysis.LoadSeries, ByRef M11() As LoadAnalysis.LoadSeries, ByRef numstages As Integer, ByRef eqx As Double, ByRef eqy As Double, ByRef eqz As Double, ByRef M11_pulls As Double, ByRef designSection As SummaryTableBuilder.DesignSection)
             For lc1 = BinaryResources.GetInt(1) To theFooting.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 M11(lc1) = New LoadAnalysis.LoadSeries
-                M11(lc1).Values = GenerateLateralInteractionListForPilesAllStages(theFooting, numstages, lc1, eqx, eqy, eqz, M11_pulls, GeotechProject.ProjectInfo, CountryLookup.Project3D)
+                M11(lc1).Values = GenerateLateralInteractionListForPilesAllStages(theFooting, numstages, lc1, eqx, eqy, eqz, M11_pulls, designSection.ProjectInfo, CountryLookup.Project3D)
             Next
             Select Case theFooting.LateralGroupMode
 
@@ -397,8 +397,8 @@ Partial Module PileAnalysisModule4
                         UserCodePX(lc2) = New LoadAnalysis.LoadSeries
                         UserCodePY(lc2) = New LoadAnalysis.LoadSeries
 
-                        UserCodePX(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, GeotechProject.ProjectInfo, BinaryResources.GetDouble(8))
-                        UserCodePY(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, GeotechProject.ProjectInfo, BinaryResources.GetDouble(12))
+                        UserCodePX(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, designSection.ProjectInfo, BinaryResources.GetDouble(8))
+                        UserCodePY(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, designSection.ProjectInfo, BinaryResources.GetDouble(12))
                     Next
                     'interaction factors are specified in the perpendicular and parallel direction to the assembly
                     'Use the angle of the resultan
@@ -411,8 +411,8 @@ Partial Module PileAnalysisModule4
                         UserCodePX(lc2) = New LoadAnalysis.LoadSeries
                         UserCodePY(lc2) = New LoadAnalysis.LoadSeries
 
-                        UserCodePX(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, GeotechProject.ProjectInfo, BinaryResources.GetDouble(8))
-                        UserCodePY(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, GeotechProject.ProjectInfo, BinaryResources.GetDouble(12))
+                        UserCodePX(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, designSection.ProjectInfo, BinaryResources.GetDouble(8))
+                        UserCodePY(lc2).Values = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(theFooting, numstages, lc2, eqx, eqy, eqz, M11_pulls, designSection.ProjectInfo, BinaryResources.GetDouble(12))
                     Next
 
                 ' User-entered Px and Py per pile apply unchanged to every stage.
@@ -431,7 +431,7 @@ Partial Module PileAnalysisModule4
         ''' ReDim without Preserve discards any earlier contents of both arrays. Every pile entry is
         ''' rebuilt here.
         ''' </summary>
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef theFooting As FootingModule.Footing, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef M11_pz() As LoadAnalysis.LoadSeries, ByRef numstages As Integer, ByRef GeotechProject As SummaryTableBuilder.DesignSection, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef project As CountryLookup.ProjectModel)
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef theFooting As FootingModule.Footing, ByRef UserCodePZ() As LoadAnalysis.LoadSeries, ByRef M11_pz() As LoadAnalysis.LoadSeries, ByRef numstages As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef project As CountryLookup.ProjectModel)
             Dim nit As Integer = theFooting.Piles.Count - BinaryResources.GetInt(0)
             ReDim UserCodePZ(nit + BinaryResources.GetInt(0) - 1)
             ReDim M11_pz(nit + BinaryResources.GetInt(0) - 1)
@@ -439,9 +439,9 @@ Partial Module PileAnalysisModule4
 
 
                 UserCodePZ(lc1) = New LoadAnalysis.LoadSeries
-                UserCodePZ(lc1).Values = GenerateAxialInteractionListForFootingPilesAllStages(theFooting, numstages, GeotechProject.ProjectInfo, lc1, GeotechProject, soilLayers, project)
+                UserCodePZ(lc1).Values = GenerateAxialInteractionListForFootingPilesAllStages(theFooting, numstages, designSection.ProjectInfo, lc1, designSection, soilLayers, project)
                 M11_pz(lc1) = New LoadAnalysis.LoadSeries
-                M11_pz(lc1).Values = GenerateBearingInteractionListForFootingPilesAllStages(theFooting, numstages, GeotechProject.ProjectInfo, lc1, GeotechProject, soilLayers, project)
+                M11_pz(lc1).Values = GenerateBearingInteractionListForFootingPilesAllStages(theFooting, numstages, designSection.ProjectInfo, lc1, designSection, soilLayers, project)
                 ' In this mode both series are flagged invalid. PerformPYAnalysisPilegroupLORNETIA
                 ' then applies the PZ factor directly rather than as a reciprocal.
                 Select Case theFooting.VerticalGroupMode

@@ -2,7 +2,7 @@ Imports System.Math
 
 Partial Module PileAnalysisModule4
 	Partial Public Class PileAnalyzer
-		Public Sub CalculateRatiosAndPassLoads(ByRef LoadGroup As Loads.LoadGroup, ByRef GCRatioReports As FormulaFormatting.FractionBuilder(), ByRef PassedProject As SummaryTableBuilder.DesignSection, IsEarthQuakeGroup As Boolean, ByRef PassedFoundation As MOD_Helical.Helical_Pile, ByRef MarginOfSafetyResults As MOD_HelicalPileResults.HelicalPileResults, ByRef AnchorAssignment As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadGroupResultsRequiredAxial As SummaryTableBuilder.LoadCalculator)
+		Public Sub CalculateRatiosAndPassLoads(ByRef LoadGroup As Loads.LoadGroup, ByRef GCRatioReports As FormulaFormatting.FractionBuilder(), ByRef designSection As SummaryTableBuilder.DesignSection, IsEarthQuakeGroup As Boolean, ByRef PassedFoundation As MOD_Helical.Helical_Pile, ByRef MarginOfSafetyResults As MOD_HelicalPileResults.HelicalPileResults, ByRef AnchorAssignment As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef LoadGroupResultsRequiredAxial As SummaryTableBuilder.LoadCalculator)
 			'Initial Geotechniacl
 			MarginOfSafetyResults.StressCheckMax = 0
 			MarginOfSafetyResults.StressCheckMaxGEO = 0
@@ -23,14 +23,14 @@ Partial Module PileAnalysisModule4
 				GCRatioReports(i).Add_SimpleText("")
 				MarginOfSafetyResults.Fx(i) = Max(LoadGroup.AxialPrimary(i), 0)
 				MarginOfSafetyResults.FxTension(i) = Min(LoadGroup.AxialSecondary(i), 0)
-				GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.Fx(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
-				GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x,min</sub>", Math.Round(MarginOfSafetyResults.FxTension(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+				GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.Fx(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
+				GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x,min</sub>", Math.Round(MarginOfSafetyResults.FxTension(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
 
 				If LoadGroupResultsRequiredAxial Is Nothing = False Then
 					If LoadGroupResultsRequiredAxial.Segments.Count > 0 Then
-						AddTrapezoidalAxialLoadsToRequiredAxial(i, PassedProject, LoadGroupResultsRequiredAxial, MarginOfSafetyResults.Fx(i), MarginOfSafetyResults.FxTension(i))
-						GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.Fx(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
-						GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x,min</sub>", Math.Round(MarginOfSafetyResults.FxTension(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+						AddTrapezoidalAxialLoadsToRequiredAxial(i, designSection, LoadGroupResultsRequiredAxial, MarginOfSafetyResults.Fx(i), MarginOfSafetyResults.FxTension(i))
+						GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.Fx(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
+						GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "F<sub>x,min</sub>", Math.Round(MarginOfSafetyResults.FxTension(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
 					End If
 				End If
 
@@ -38,17 +38,17 @@ Partial Module PileAnalysisModule4
 				Dim LinePileWeightPerFt As Double
 				If AnchorAssignment(IndexInAnchorAssignment).IncludePileWeight = 1 AndAlso UseMobAxialForSTRcheckAxial = False Then
 					'Pile Weight
-					LinePileWeightPerFt = Return_DesignPileWeight(0, PassedProject, 1, GCRatioReports(i), 0, PassedFoundation)
+					LinePileWeightPerFt = Return_DesignPileWeight(0, designSection, 1, GCRatioReports(i), 0, PassedFoundation)
 					MarginOfSafetyResults.Fx(i) += LinePileWeightPerFt
-					GCRatioReports(i).Add_TwoParameterAdd("Required Axial Load", "F<sub>x</sub>", "Required Axial Load", "W<sub>pile</sub>", "Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.Fx(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+					GCRatioReports(i).Add_TwoParameterAdd("Required Axial Load", "F<sub>x</sub>", "Required Axial Load", "W<sub>pile</sub>", "Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.Fx(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
 					MarginOfSafetyResults.FxTension(i) += LinePileWeightPerFt
-					GCRatioReports(i).Add_TwoParameterAdd("Required Axial Load", "F<sub>x,min</sub>", "Required Axial Load", "W<sub>pile</sub>", "Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.FxTension(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+					GCRatioReports(i).Add_TwoParameterAdd("Required Axial Load", "F<sub>x,min</sub>", "Required Axial Load", "W<sub>pile</sub>", "Required Axial Load", "F<sub>x</sub>", Math.Round(MarginOfSafetyResults.FxTension(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
 
 				End If
 				'Geotechnical Check
 				If MarginOfSafetyResults.PallGEO(i) > 0 Then
 					MarginOfSafetyResults.StressCheckGEOcomp(i) = Max(MarginOfSafetyResults.Fx(i), 0) / MarginOfSafetyResults.PallGEO(i)
-					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>GC</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckGEOcomp(i), 2), "", Math.Round(MarginOfSafetyResults.Fx(i), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEO(i), PassedProject.ProjectInfo.DecimalNumbers))
+					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>GC</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckGEOcomp(i), 2), "", Math.Round(MarginOfSafetyResults.Fx(i), designSection.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEO(i), designSection.ProjectInfo.DecimalNumbers))
 				Else
 					GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>GC</sub>", "N/A", "Positive")
 					MarginOfSafetyResults.StressCheckGEOcomp(i) = 99.9999
@@ -56,7 +56,7 @@ Partial Module PileAnalysisModule4
 
 				If MarginOfSafetyResults.PallGEOtension(i) > 0 Then
 					MarginOfSafetyResults.m(i) = System.Math.Abs(Min(MarginOfSafetyResults.FxTension(i), 0)) / MarginOfSafetyResults.PallGEOtension(i)
-					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minGC</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.m(i), 2), "", Math.Round(System.Math.Abs(Min(MarginOfSafetyResults.FxTension(i), 0)), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEOtension(i), PassedProject.ProjectInfo.DecimalNumbers))
+					GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minGC</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.m(i), 2), "", Math.Round(System.Math.Abs(Min(MarginOfSafetyResults.FxTension(i), 0)), designSection.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallGEOtension(i), designSection.ProjectInfo.DecimalNumbers))
 				ElseIf PassedFoundation.GeneralType = 3 Then
 					'do nothing no reduction in uplift from weight
 				Else
@@ -80,24 +80,24 @@ Partial Module PileAnalysisModule4
 						End If
 						If IncludeExternalRCforCompression = True Then
 							MarginOfSafetyResults.StressCheckSTRcomp(i) = Max(MarginOfSafetyResults.Fx(i), 0) / MarginOfSafetyResults.PallSTR(i)
-							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckSTRcomp(i), 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers))
+							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "F<sub>x</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckSTRcomp(i), 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), designSection.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), designSection.ProjectInfo.DecimalNumbers))
 						Else
 							GCRatioReports(i).Add_SimpleText("F<sub>x</sub> less than compresisve capacity above the bottom of soil. Check axial capacities in detail report.")
 							Dim MaxCompressiveStrength = Math.Max(MarginOfSafetyResults.Fx(i), 0)
 							Dim BottomOfSoilPcap As Double = MarginOfSafetyResults.StressPoints(i).PYpileRES(0).Pcap
-							GCRatioReports(i).Add_SimpleEqual("", "P<sub>cap</sub>", Math.Round(MarginOfSafetyResults.StressPoints(i).PYpileRES(0).Pcap, PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+							GCRatioReports(i).Add_SimpleEqual("", "P<sub>cap</sub>", Math.Round(MarginOfSafetyResults.StressPoints(i).PYpileRES(0).Pcap, designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
 							If BottomOfSoilPcap = 0 Then BottomOfSoilPcap = MarginOfSafetyResults.PallSTR(i)
 							Dim MaxComp1 As Double = MaxCompressiveStrength / BottomOfSoilPcap
-							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "", "", "", "P<sub>cap</sub>", "", Math.Round(MaxComp1, 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(BottomOfSoilPcap, PassedProject.ProjectInfo.DecimalNumbers))
+							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "", "", "", "P<sub>cap</sub>", "", Math.Round(MaxComp1, 2), "", Math.Round(System.Math.Max(MarginOfSafetyResults.Fx(i), 0), designSection.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(BottomOfSoilPcap, designSection.ProjectInfo.DecimalNumbers))
 
 							Dim PaxialTopSoil As Double = MarginOfSafetyResults.StressPoints(i).PYpileRES(IndexOfPointInRC).Paxial
 							If IndexOfPointInRC > 0 Then
 								PaxialTopSoil = Max(PaxialTopSoil, MarginOfSafetyResults.StressPoints(i).PYpileRES(IndexOfPointInRC - 1).Paxial)
 							End If
-							GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "P<sub>top-of-ground</sub>", Math.Round(PaxialTopSoil, PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
-							GCRatioReports(i).Add_SimpleEqual("", "P<sub>a</sub>", Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers), PassedProject.ProjectInfo.UnitsForceLengthComma & "<sup>")
+							GCRatioReports(i).Add_SimpleEqual("Required Axial Load", "P<sub>top-of-ground</sub>", Math.Round(PaxialTopSoil, designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
+							GCRatioReports(i).Add_SimpleEqual("", "P<sub>a</sub>", Math.Round(MarginOfSafetyResults.PallSTR(i), designSection.ProjectInfo.DecimalNumbers), designSection.ProjectInfo.UnitsForceLengthComma & "<sup>")
 							Dim MaxComp2 As Double = PaxialTopSoil / MarginOfSafetyResults.PallSTR(i)
-							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "", "", "", "P<sub>cap</sub>", "", Math.Round(MaxComp2, 2), "", Math.Round(System.Math.Max(PaxialTopSoil, 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), PassedProject.ProjectInfo.DecimalNumbers))
+							GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>STR</sub>", "Required Axial Load", "", "", "", "P<sub>cap</sub>", "", Math.Round(MaxComp2, 2), "", Math.Round(System.Math.Max(PaxialTopSoil, 0), designSection.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTR(i), designSection.ProjectInfo.DecimalNumbers))
 
 							MarginOfSafetyResults.StressCheckSTRcomp(i) = System.Math.Max(MaxComp1, MaxComp2)
 							GCRatioReports(i).Add_TwoParameterMaxComma("Max Ratio", "β<sub>STR</sub>", "max", "(", "max", "", Math.Round(MarginOfSafetyResults.StressCheckSTRcomp(i), 2), ", 0)")
@@ -108,7 +108,7 @@ Partial Module PileAnalysisModule4
 					End If
 					If MarginOfSafetyResults.PallSTRtension(i) > 0 Then
 						MarginOfSafetyResults.StressCheckSTRtension(i) = System.Math.Abs(Min(MarginOfSafetyResults.FxTension(i), 0)) / MarginOfSafetyResults.PallSTRtension(i)
-						GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minSTR</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckSTRtension(i), 2), "", Math.Round(System.Math.Max(System.Math.Abs(MarginOfSafetyResults.FxTension(i)), 0), PassedProject.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTRtension(i), PassedProject.ProjectInfo.DecimalNumbers))
+						GCRatioReports(i).Add_TwoParameterFractionExtended("Max Ratio", "β<sub>minSTR</sub>", "Required Axial Load", "F<sub>x,min</sub>", "", "", "", "", Math.Round(MarginOfSafetyResults.StressCheckSTRtension(i), 2), "", Math.Round(System.Math.Max(System.Math.Abs(MarginOfSafetyResults.FxTension(i)), 0), designSection.ProjectInfo.DecimalNumbers), 0, 0, Math.Round(MarginOfSafetyResults.PallSTRtension(i), designSection.ProjectInfo.DecimalNumbers))
 					Else
 						MarginOfSafetyResults.StressCheckSTRtension(i) = 99.9999
 						GCRatioReports(i).Add_SimpleEqual("Max Ratio", "β<sub>minSTR</sub>", "N/A", "Positive")

@@ -165,9 +165,9 @@ Module PileProfileModule
             For Each xLL As Xml.XmlNode In xL.ChildNodes
                 Select Case xLL.LocalName
                     Case "PileAnalysisProfile"
-                        Dim lliL As New AnalysisProfile(CountryLookup.GeneralInfo())
-                        lliL.ReadFromXML(xLL)
-                        Profiles.Add(lliL)
+                        Dim profile As New AnalysisProfile(CountryLookup.GeneralInfo())
+                        profile.ReadFromXML(xLL)
+                        Profiles.Add(profile)
 
                 End Select
             Next

@@ -188,12 +188,12 @@ Partial Friend Module CylinderDrawings
 
         End Sub
 
-        Sub SetGraphPositionsFromRight(ByRef Project3D As SummaryTableBuilder.DesignSection, ByRef V As GraphDrawing2.GraphSettings, ByRef GraphX As Integer, ByRef GraphY As Integer, ByRef ViewOptions() As Boolean)
-            Dim RightDistance As Integer = (Project3D.ProjectInfo.Right - Project3D.Anchors3(0).Pile.X) * V.XScale
+        Sub SetGraphPositionsFromRight(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef V As GraphDrawing2.GraphSettings, ByRef GraphX As Integer, ByRef GraphY As Integer, ByRef ViewOptions() As Boolean)
+            Dim RightDistance As Integer = (designSection.ProjectInfo.Right - designSection.Anchors3(0).Pile.X) * V.XScale
             RightDistance = RightDistance - BinaryResources.GetInt(38)
             GraphX = RightDistance - BinaryResources.GetInt(37)
             GraphX = Math.Max(GraphX, BinaryResources.GetInt(295))
-            If ViewOptions(BinaryResources.GetInt(257)) And Project3D.IsCalculated AndAlso Project3D.Anchors3(0).IsHelical() AndAlso Project3D.Anchors3(0).Results.HasCapacityRatio Then
+            If ViewOptions(BinaryResources.GetInt(257)) And designSection.IsCalculated AndAlso designSection.Anchors3(0).IsHelical() AndAlso designSection.Anchors3(0).Results.HasCapacityRatio Then
                 GraphX = BinaryResources.GetDouble(17) * RightDistance - BinaryResources.GetDouble(288)
                 GraphY = BinaryResources.GetDouble(5) * RightDistance - BinaryResources.GetDouble(288)
                 GraphX = Math.Max(GraphX, BinaryResources.GetInt(295))
@@ -201,9 +201,9 @@ Partial Friend Module CylinderDrawings
             End If
         End Sub
 
-        Function SettlementPY_ReturnYmax(ByRef Ccomb As Integer, ByRef Project3D As SummaryTableBuilder.DesignSection) As Double
+        Function SettlementPY_ReturnYmax(ByRef Ccomb As Integer, ByRef designSection As SummaryTableBuilder.DesignSection) As Double
 
-            Dim YminPY As Double = Project3D.Stages(Ccomb).GeneralInfo.Settlement_Ymax
+            Dim YminPY As Double = designSection.Stages(Ccomb).GeneralInfo.Settlement_Ymax
 
             If Results.PYcriteria IsNot Nothing Then
                 For j As Integer = 0 To Results.PYcriteria(Ccomb).PY.GetUpperBound(0)

@@ -150,14 +150,14 @@ Partial Friend Module PlanDrawing
             g.DrawPath(PN00, PL1)
 
         End Sub
-        Public Shared Sub DrawPerimeterLined3Dplan(ByRef txsinor As TunnelData.PlanPath, ByRef p1 As Pen, ByRef s4 As SolidBrush, ByRef g As Graphics, ByRef d30 As GraphDrawing2.GraphSettings, ByRef X0 As Integer, ByRef Y0 As Integer)
-            If txsinor.Points.Count <= 0 Then Return
+        Public Shared Sub DrawPerimeterLined3Dplan(ByRef planPath As TunnelData.PlanPath, ByRef p1 As Pen, ByRef s4 As SolidBrush, ByRef g As Graphics, ByRef d30 As GraphDrawing2.GraphSettings, ByRef X0 As Integer, ByRef Y0 As Integer)
+            If planPath.Points.Count <= 0 Then Return
 
             Dim pth As New Drawing2D.GraphicsPath
             Dim cc As New ArrayList
 
-            For i As Integer = 0 To txsinor.Points.Count - 1 Step 1
-                cc.Add(New PointF(X0 + (txsinor.Points(i).X - d30.Xmin) * d30.XScale, Y0 + (d30.Ymax - txsinor.Points(i).Y) * d30.YScale))
+            For i As Integer = 0 To planPath.Points.Count - 1 Step 1
+                cc.Add(New PointF(X0 + (planPath.Points(i).X - d30.Xmin) * d30.XScale, Y0 + (d30.Ymax - planPath.Points(i).Y) * d30.YScale))
             Next
             pth.AddLines(DirectCast(cc.ToArray(GetType(PointF)), PointF()))
             pth.CloseAllFigures()

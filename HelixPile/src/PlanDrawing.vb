@@ -14,13 +14,13 @@ Partial Module PlanDrawing
         Public Shared ShowDimensions As Boolean = True
 
 
-        Public Shared Sub Draw_ProjectPlan(ByRef gra As Graphics, ByVal drvalue As Integer, ByRef walls As List(Of WallModel.WallPerimeter), ByRef sections() As SummaryTableBuilder.DesignSection, ByRef footings As List(Of FootingModule.Footing), ByRef tanks As List(Of BuildingModel.Building), ByRef uniL As ProjectInfoHelper.ProjectInfo2, ByRef PL As GraphDrawing2.GraphSettings, ByRef bevre1 As Integer, ByRef Bevre2 As Integer, ByRef bevre3 As Integer, ByRef Bevre4 As Integer, ByRef Xmax As Double, ByRef Ymax As Double, ByRef zoom As Double, ByVal IncludeImages As Boolean, ByVal IncludeStructs As Boolean, ByRef SelCount As Integer, ByRef ScaleZoomEandE As Boolean, ByRef SelectedWallsforStructView As Boolean(), ByRef AllTrianglesNotNeeded As Boolean, ByRef DrawSupportZones As Boolean, ByRef DrawSoilLayers3D As Boolean, ByRef DtmConts As ContourState.ContourModel, ByRef prj As CountryLookup.ProjectModel, ByRef DDoffX As Integer, ByRef DDoffY As Integer, ByVal DrawObjectsFlagNow As Boolean, ByVal MyDrawingFlag As Boolean)
+        Public Shared Sub Draw_ProjectPlan(ByRef gra As Graphics, ByVal drvalue As Integer, ByRef walls As List(Of WallModel.WallPerimeter), ByRef sections() As SummaryTableBuilder.DesignSection, ByRef footings As List(Of FootingModule.Footing), ByRef tanks As List(Of BuildingModel.Building), ByRef uniL As ProjectInfoHelper.ProjectInfo2, ByRef PL As GraphDrawing2.GraphSettings, ByRef plotHeight As Integer, ByRef plotWidth As Integer, ByRef originX As Integer, ByRef originY As Integer, ByRef Xmax As Double, ByRef Ymax As Double, ByRef zoom As Double, ByVal IncludeImages As Boolean, ByVal IncludeStructs As Boolean, ByRef SelCount As Integer, ByRef ScaleZoomEandE As Boolean, ByRef SelectedWallsforStructView As Boolean(), ByRef AllTrianglesNotNeeded As Boolean, ByRef DrawSupportZones As Boolean, ByRef DrawSoilLayers3D As Boolean, ByRef DtmConts As ContourState.ContourModel, ByRef prj As CountryLookup.ProjectModel, ByRef DDoffX As Integer, ByRef DDoffY As Integer, ByVal DrawObjectsFlagNow As Boolean, ByVal MyDrawingFlag As Boolean)
 
 
             If prj.MapRef.MapSourceType = MapDataHelpers.MapData.SourceRemote Then
-                prj.MapRef.DrawImageWithGeoref(gra, bevre3, Bevre4, PL, DDoffX, DDoffY, prj.GeneralInfo)
+                prj.MapRef.DrawImageWithGeoref(gra, originX, originY, PL, DDoffX, DDoffY, prj.GeneralInfo)
             End If
-            PlanImages.PlanImage.DrawImages(PlanImages.PlanImageList, gra, PL, 150, bevre3, Bevre4)
+            PlanImages.PlanImage.DrawImages(PlanImages.PlanImageList, gra, PL, 150, originX, originY)
             Dim kladaPen As New Pen(Color.Red)
             Dim ft As New Font("Arial", 15)
             Dim LowestContinuumLevel As Double
@@ -32,7 +32,7 @@ Partial Module PlanDrawing
 
             yysBefore = PL.XScale
             LowestContinuumLevel = CountryLookup.ProjectModel.Return_3D_LowestLevel(drvalue, prj.Walers, SelCount, prj)
-            PlanRenderer2.Plan_Scales(PL, Xmax, Ymax, zoom, Bevre2, bevre1)
+            PlanRenderer2.Plan_Scales(PL, Xmax, Ymax, zoom, plotWidth, plotHeight)
             yysComputedNow = PL.XScale
             If DrawObjectsFlagNow And MyDrawingFlag = False Then
                 If yysComputedNow <> yysBefore Then
@@ -59,12 +59,12 @@ Partial Module PlanDrawing
                     If DrawObjectsFlagNow Then
                         For Each agp In prj.IndexListF
                             Dim drwPEn0 As New Pen(prj.Alignments(agp).MyColor, 1)
-                            prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
+                            prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, originX, originY)
                         Next agp
                     Else
                         For agp = 0 To prj.Alignments.Count - 1
                             Dim drwPEn0 As New Pen(prj.Alignments(agp).MyColor, 1)
-                            prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
+                            prj.Alignments(agp).Draw(gra, PL, drwPEn0, -1, originX, originY)
                         Next agp
                     End If
                 End If
@@ -79,7 +79,7 @@ Partial Module PlanDrawing
                             If prj.DamageProfiles(agp).DiameterDX > 8 Then drwThick = Math.Max(drwThick, prj.DamageProfiles(agp).DiameterDX * uniL.Span)
                             Dim drwPEn As New Pen(prj.DamageProfiles(agp).MyColor, CSng(drwThick))
                             drwPEn.DashStyle = DashStyle.Solid
-                            prj.DamageProfiles(agp).Draw(gra, PL, drwPEn, -1, bevre3, Bevre4)
+                            prj.DamageProfiles(agp).Draw(gra, PL, drwPEn, -1, originX, originY)
                         Next agp
                     Else
                         For agp = 0 To prj.DamageProfiles.Count - 1
@@ -87,7 +87,7 @@ Partial Module PlanDrawing
                             If prj.DamageProfiles(agp).DiameterDX > 8 Then drwThick = Math.Max(drwThick, prj.DamageProfiles(agp).DiameterDX * uniL.Span)
                             Dim drwPEn As New Pen(prj.DamageProfiles(agp).MyColor, CSng(drwThick))
                             drwPEn.DashStyle = DashStyle.Solid
-                            prj.DamageProfiles(agp).Draw(gra, PL, drwPEn, -1, bevre3, Bevre4)
+                            prj.DamageProfiles(agp).Draw(gra, PL, drwPEn, -1, originX, originY)
                         Next agp
                     End If
 
@@ -96,31 +96,31 @@ Partial Module PlanDrawing
             End Try
 
             Try
-                DrawElevationDTM(gra, PL, bevre3, Bevre4, prj)
+                DrawElevationDTM(gra, PL, originX, originY, prj)
             Catch ex As Exception
             End Try
 
 
             Try
-                If AllTrianglesNotNeeded = False Then DrawPlan_3Dsurfaces(drvalue, gra, prj.Nodes, prj.Connectors, prj.Perimeters, prj.TopoSurfaces, bevre3, Bevre4, PL, uniL, zoom)
+                If AllTrianglesNotNeeded = False Then DrawPlan_3Dsurfaces(drvalue, gra, prj.Nodes, prj.Connectors, prj.Perimeters, prj.TopoSurfaces, originX, originY, PL, uniL, zoom)
             Catch ex As Exception
             End Try
             Try
-                DrawSoilZones3D(drvalue, gra, PL, bevre3, Bevre4, prj)
+                DrawSoilZones3D(drvalue, gra, PL, originX, originY, prj)
             Catch ex As Exception
             End Try
             Try
-                DrawPlan_3DSlabs(gra, drvalue, prj.DesignSectionLinks, prj.Nodes, prj.Connectors, prj.Perimeters, prj.TopoSurfaces, bevre3, Bevre4, PL, uniL, zoom, prj)
+                DrawPlan_3DSlabs(gra, drvalue, prj.DesignSectionLinks, prj.Nodes, prj.Connectors, prj.Perimeters, prj.TopoSurfaces, originX, originY, PL, uniL, zoom, prj)
             Catch ex As Exception
             End Try
             Try
-                DrawBasementWallsPlan(prj.BasementWalls, gra, drvalue, PL, bevre3, Bevre4, True)
+                DrawBasementWallsPlan(prj.BasementWalls, gra, drvalue, PL, originX, originY, True)
             Catch ex As Exception
             End Try
             Try
                 If ShowDimensions Then
                     For i = 1 To prj.Perimeters.Count - 1
-                        PlanRenderer2.DrawPlan_Perimeter3D(gra, prj.Perimeters(i), prj.Nodes, prj.Connectors, PL, uniL, bevre3, Bevre4, zoom, Color.Red, 8)
+                        PlanRenderer2.DrawPlan_Perimeter3D(gra, prj.Perimeters(i), prj.Nodes, prj.Connectors, PL, uniL, originX, originY, zoom, Color.Red, 8)
                     Next i
                 End If
             Catch ex As Exception
@@ -136,7 +136,7 @@ Partial Module PlanDrawing
                         If curWallPerimeter.IsActiveGeneral(drvalue) Then
                             Dim curWallSect As Integer = curWallPerimeter.W_Index
                             curWallSect = Math.Min(curWallSect, sections(curWallPerimeter.DS_Index).GetNumberOfWalls)
-                            curWallPerimeter.Draw(gra, sections(curWallPerimeter.DS_Index).GetWallSection(curWallSect, prj), prj.Nodes, prj.Connectors, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, Xmax, Ymax, zoom, continuumLevel, AllTrianglesNotNeeded, prj, drvalue)
+                            curWallPerimeter.Draw(gra, sections(curWallPerimeter.DS_Index).GetWallSection(curWallSect, prj), prj.Nodes, prj.Connectors, PL, uniL, plotHeight, plotWidth, originX, originY, Xmax, Ymax, zoom, continuumLevel, AllTrianglesNotNeeded, prj, drvalue)
                         End If
                     Next i
                 Else
@@ -144,7 +144,7 @@ Partial Module PlanDrawing
                         If walls(i).IsActiveGeneral(drvalue) Then
                             Dim curWallSect As Integer = walls(i).W_Index
                             curWallSect = Math.Min(curWallSect, sections(walls(i).DS_Index).GetNumberOfWalls)
-                            walls(i).Draw(gra, sections(walls(i).DS_Index).GetWallSection(curWallSect, prj), prj.Nodes, prj.Connectors, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, Xmax, Ymax, zoom, continuumLevel, AllTrianglesNotNeeded, prj, drvalue)
+                            walls(i).Draw(gra, sections(walls(i).DS_Index).GetWallSection(curWallSect, prj), prj.Nodes, prj.Connectors, PL, uniL, plotHeight, plotWidth, originX, originY, Xmax, Ymax, zoom, continuumLevel, AllTrianglesNotNeeded, prj, drvalue)
                         End If
                     Next i
                 End If
@@ -155,7 +155,7 @@ Partial Module PlanDrawing
                 prj.IndexListA = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
             End If
             Try
-                DrawPlan_3DStruts(gra, drvalue, prj.Struts, prj.Nodes, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, zoom, continuumLevel, prj.Walers, prj.WallPerimeters, prj.Perimeters, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, SelectedWallsforStructView, AllTrianglesNotNeeded, DrawSupportZones, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
+                DrawPlan_3DStruts(gra, drvalue, prj.Struts, prj.Nodes, PL, uniL, plotHeight, plotWidth, originX, originY, zoom, continuumLevel, prj.Walers, prj.WallPerimeters, prj.Perimeters, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, SelectedWallsforStructView, AllTrianglesNotNeeded, DrawSupportZones, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
             Catch ex As Exception
             End Try
             If MyDrawingFlag Then
@@ -166,13 +166,13 @@ Partial Module PlanDrawing
 
                 Dim ThisPageHasConnections As Boolean
                 If UnitConversions.ShowHingeSymbols Then ThisPageHasConnections = True
-                DrawPlan_Wales(gra, drvalue, prj.Walers, prj.DesignLoads, walls, sections, prj.Nodes, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, zoom, continuumLevel, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, ThisPageHasConnections, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
+                DrawPlan_Wales(gra, drvalue, prj.Walers, prj.DesignLoads, walls, sections, prj.Nodes, PL, uniL, plotHeight, plotWidth, originX, originY, zoom, continuumLevel, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, ThisPageHasConnections, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
 
             Catch ex As Exception
             End Try
             If now Then
                 Try
-                    DrawPlan_WalerGenWiz(gra, prj, PL, bevre3, Bevre4)
+                    DrawPlan_WalerGenWiz(gra, prj, PL, originX, originY)
                 Catch ex As Exception
                 End Try
             End If
@@ -181,18 +181,18 @@ Partial Module PlanDrawing
                 prj.IndexListD = prj.GenerateListOfSteelConnection3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
             End If
             Try
-                DrawPlan_ConnectionsWalerToWaler(gra, drvalue, prj.Ledgers, prj.Walers, PL, bevre3, Bevre4, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj.AllSectionsReset, prj, DrawObjectsFlagNow)
+                DrawPlan_ConnectionsWalerToWaler(gra, drvalue, prj.Ledgers, prj.Walers, PL, originX, originY, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj.AllSectionsReset, prj, DrawObjectsFlagNow)
             Catch ex As Exception
             End Try
             Try
-                DrawPlan_ConnectionsBasePlateWelds(gra, drvalue, prj.Ledgers, prj.Walers, PL, bevre3, Bevre4, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj, DrawObjectsFlagNow)
+                DrawPlan_ConnectionsBasePlateWelds(gra, drvalue, prj.Ledgers, prj.Walers, PL, originX, originY, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj, DrawObjectsFlagNow)
             Catch ex As Exception
             End Try
             If MyDrawingFlag Then
                 prj.VisibleAnchors = prj.GenerateListOfAnchors3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
             End If
             Try
-                DrawPlan_3DAnchors(gra, drvalue, prj.Anchors, prj.Slots, sections, walls, prj.Walers, prj.Nodes, drvalue, bevre3, Bevre4, PL, uniL, prj.Connectors, SelectedWallsforStructView, ScaleZoomEandE, LowestContinuumLevel, prj, DrawObjectsFlagNow)
+                DrawPlan_3DAnchors(gra, drvalue, prj.Anchors, prj.Slots, sections, walls, prj.Walers, prj.Nodes, drvalue, originX, originY, PL, uniL, prj.Connectors, SelectedWallsforStructView, ScaleZoomEandE, LowestContinuumLevel, prj, DrawObjectsFlagNow)
             Catch ex As Exception
             End Try
             If MyDrawingFlag Then
@@ -200,9 +200,9 @@ Partial Module PlanDrawing
             End If
             Try
                 If DrawObjectsFlagNow Then
-                    DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, prj.IndexListE)
+                    DrawSupportElementGroups(gra, prj, drvalue, PL, originX, originY, SelectedWallsforStructView, prj.IndexListE)
                 Else
-                    DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, Nothing)
+                    DrawSupportElementGroups(gra, prj, drvalue, PL, originX, originY, SelectedWallsforStructView, Nothing)
                 End If
             Catch ex As Exception
             End Try
@@ -211,7 +211,7 @@ Partial Module PlanDrawing
             Try
                 If prj.UniformSurcharges Is Nothing Then GoTo KZouKZ
                 For i = 0 To prj.UniformSurcharges.Count - 1
-                    UniformSurchargeTools.UniformSurcharge_DrawPlan(gra, prj.UniformSurcharges(i), drvalue, PL, bevre3, Bevre4, Xmax, Ymax, 8, uniL)
+                    UniformSurchargeTools.UniformSurcharge_DrawPlan(gra, prj.UniformSurcharges(i), drvalue, PL, originX, originY, Xmax, Ymax, 8, uniL)
                 Next i
             Catch ex As Exception
             End Try
@@ -226,7 +226,7 @@ KZouKZ:
 
                     If curFtX >= PL.Xmin And curFtX <= PL.Xmax Then
                         If curFtY <= PL.Ymax And curFtY >= PL.Ymin Then
-                            footings(i).DrawPlan(gra, Color.LightGray, drvalue, PL, bevre3, Bevre4, zoom, IncludeImages, IncludeStructs, uniL, False, 0, prj.DesignSections(0), 0, False, False, False, 0, False, False)
+                            footings(i).DrawPlan(gra, Color.LightGray, drvalue, PL, originX, originY, zoom, IncludeImages, IncludeStructs, uniL, False, 0, prj.DesignSections(0), 0, False, False, False, 0, False, False)
                         End If
                     End If
                 Next
@@ -237,7 +237,7 @@ KZouKZ:
             Try
                 For i = 0 To tanks.Count - 1
                     Try
-                        tanks(i).DrawPlan(gra, drvalue, PL, bevre3, Bevre4, zoom, uniL, IncludeStructs, Xmax, Ymax, prj)
+                        tanks(i).DrawPlan(gra, drvalue, PL, originX, originY, zoom, uniL, IncludeStructs, Xmax, Ymax, prj)
                     Catch ex As Exception
                     End Try
                 Next i
@@ -245,18 +245,18 @@ KZouKZ:
             End Try
 
 
-            LoadCalculator.Pointloads_DrawPlan(drvalue, prj.PointLoads, gra, PL, bevre3, Bevre4, Xmax, Ymax, 8, uniL)
+            LoadCalculator.Pointloads_DrawPlan(drvalue, prj.PointLoads, gra, PL, originX, originY, Xmax, Ymax, 8, uniL)
 
 
             Try
-                LoadCalculator.DrawPlan_Vehicles(gra, prj.Vehicles, drvalue, PL, bevre3, Bevre4, Xmax, Ymax, uniL)
+                LoadCalculator.DrawPlan_Vehicles(gra, prj.Vehicles, drvalue, PL, originX, originY, Xmax, Ymax, uniL)
             Catch ex As Exception
             End Try
 
             Dim mydtm As ObbeNiaMark2.Dtm.sDtmLite
             Dim MyColorGrad As HelixPile.ColorGradient
-            Dim bevre5, bevre6, r505 As Double
-            Dim r57, bevre7 As Integer
+            Dim barX, barY, barWidth As Double
+            Dim barStep, triangleIndex As Integer
             If Not DtmConts Is Nothing Then
                 If DtmConts.IsVisible Then
                     mydtm = DtmConts.GetDtm(False)
@@ -272,18 +272,18 @@ KZouKZ:
                             MyColorGrad.MinValue = .MinValue
                             MyColorGrad.MaxValue = .MaxValue
                         End With
-                        For bevre7 = 0 To mydtm.triangleList.Count - 1
-                            ContourState.ContourModel.DrawTriangle(gra, PL, mydtm, bevre7, MyColorGrad, False, True, True, bevre3, Bevre4)
-                        Next bevre7
+                        For triangleIndex = 0 To mydtm.triangleList.Count - 1
+                            ContourState.ContourModel.DrawTriangle(gra, PL, mydtm, triangleIndex, MyColorGrad, False, True, True, originX, originY)
+                        Next triangleIndex
 
-                        bevre5 = bevre3 + 54
-                        bevre6 = Bevre4 + 54
-                        r505 = 288
-                        r57 = 16
-                        DtmConts.DrawGradientBarPixel(gra, 44, MyColorGrad, r505, r57, bevre5, bevre6)
+                        barX = originX + 54
+                        barY = originY + 54
+                        barWidth = 288
+                        barStep = 16
+                        DtmConts.DrawGradientBarPixel(gra, 44, MyColorGrad, barWidth, barStep, barX, barY)
                     End If
 
-                    DtmConts.DrawPTpoint(gra, ft2, bevre3, Bevre4, PL)
+                    DtmConts.DrawPTpoint(gra, ft2, originX, originY, PL)
                 End If
             End If
             If UnitConversions.MemberFlags(70) Or Settlements.GlobalSettlementSettings.IsEnabled Then
@@ -291,52 +291,52 @@ KZouKZ:
                     If MyDrawingFlag Then Settlements.ScaleOffsets.ActiveIndices = prj.GenerateSettlementPTSvisible(drvalue, PL, Settlements.ScaleOffsets)
                 End If
             End If
-            If UnitConversions.MemberFlags(70) Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DV(gra, PL, bevre3, Bevre4, drvalue, True, DrawObjectsFlagNow)
-            If Settlements.GlobalSettlementSettings.IsEnabled Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DXY_Arrows(gra, PL, bevre3, Bevre4, drvalue, True, DrawObjectsFlagNow)
+            If UnitConversions.MemberFlags(70) Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DV(gra, PL, originX, originY, drvalue, True, DrawObjectsFlagNow)
+            If Settlements.GlobalSettlementSettings.IsEnabled Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DXY_Arrows(gra, PL, originX, originY, drvalue, True, DrawObjectsFlagNow)
             Select Case ResultModels.OwnerResult.SharedCounter
                 Case Is = ColorCodings.Displacements_V
-                    SettlementDrawingModule.PointDrawer.DrawSettlements_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawSettlements_Coloring(prj.OwnerResults, drvalue, gra, PL, originX, originY, True)
                 Case Is = ColorCodings.AxialStrains
-                    SettlementDrawingModule.PointDrawer.DrawAxialStrains_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawAxialStrains_Coloring(prj.OwnerResults, drvalue, gra, PL, originX, originY, True)
                 Case Is = ColorCodings.ShearStrainsV
-                    SettlementDrawingModule.PointDrawer.DrawShearStrainsV_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsV_Coloring(prj.OwnerResults, drvalue, gra, PL, originX, originY, True)
                 Case Is = ColorCodings.ShearStrainsH
-                    SettlementDrawingModule.PointDrawer.DrawShearStrainsH_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsH_Coloring(prj.OwnerResults, drvalue, gra, PL, originX, originY, True)
                 Case Is = ColorCodings.ShearStrainsC
-                    SettlementDrawingModule.PointDrawer.DrawShearStrainsC_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsC_Coloring(prj.OwnerResults, drvalue, gra, PL, originX, originY, True)
                 Case Is = ColorCodings.DamageScores
-                    SettlementDrawingModule.PointDrawer.DamageScorePoints_Coloring(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, prj.GeneralInfo, True)
+                    SettlementDrawingModule.PointDrawer.DamageScorePoints_Coloring(prj.OwnerResults, drvalue, gra, PL, originX, originY, prj.GeneralInfo, True)
             End Select
             If ResultModels.OwnerResult.IsEnabled Then
-                SettlementDrawingModule.PointDrawer.DrawSettlementPointsDXY_Arrow(prj.OwnerResults, drvalue, gra, PL, bevre3, Bevre4, True)
+                SettlementDrawingModule.PointDrawer.DrawSettlementPointsDXY_Arrow(prj.OwnerResults, drvalue, gra, PL, originX, originY, True)
             End If
-            If PL.XScale > 130 Then PlanRenderer2.DrawNodes3D(prj.Nodes, gra, PL, bevre3, Bevre4)
+            If PL.XScale > 130 Then PlanRenderer2.DrawNodes3D(prj.Nodes, gra, PL, originX, originY)
             If MyDrawingFlag Then
                 prj.VisibleBorings = prj.GenerateBoringsVisible(PL, prj.Borings)
             End If
             If DrawObjectsFlagNow Then
-                BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, bevre3, Bevre4, False, UnitConversions.CutoffDepth, prj.GeneralInfo, prj.VisibleBorings)
+                BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, originX, originY, False, UnitConversions.CutoffDepth, prj.GeneralInfo, prj.VisibleBorings)
             Else
-                BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, bevre3, Bevre4, False, UnitConversions.CutoffDepth, prj.GeneralInfo)
+                BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, originX, originY, False, UnitConversions.CutoffDepth, prj.GeneralInfo)
             End If
             For Each lp In prj.Pipes
                 Dim pipePen As New Pen(Color.Orange)
                 pipePen.DashStyle = DashStyle.Dash
                 Try
-                    lp.DrawPlan(pipePen, gra, PL, bevre3, Bevre4)
+                    lp.DrawPlan(pipePen, gra, PL, originX, originY)
                 Catch ex As Exception
                 End Try
             Next
-            If UnitConversions.IsCalibrated Then DrawPlan_WalerDimensions(drvalue, gra, PL, prj.Walers, bevre3, Bevre4, ScaleZoomEandE, SelCount, SelectedWallsforStructView, prj, DrawObjectsFlagNow)
+            If UnitConversions.IsCalibrated Then DrawPlan_WalerDimensions(drvalue, gra, PL, prj.Walers, originX, originY, ScaleZoomEandE, SelCount, SelectedWallsforStructView, prj, DrawObjectsFlagNow)
             If prj.AllSectionsReset Then
                 Try
-                    DrawPlan_Results(drvalue, gra, prj.Walers, PL, uniL, bevre3, Bevre4, SelectedWallsforStructView, ScaleZoomEandE, SelCount, prj, DrawObjectsFlagNow)
+                    DrawPlan_Results(drvalue, gra, prj.Walers, PL, uniL, originX, originY, SelectedWallsforStructView, ScaleZoomEandE, SelCount, prj, DrawObjectsFlagNow)
                 Catch ex As Exception
                 End Try
             End If
             Try
                 If UnitConversions.HasChanges Then
-                    GraphDrawing2.DrawGraphAxesGR(gra, Bevre2, bevre1, bevre3, Bevre4, PL, ft2, ft2)
+                    GraphDrawing2.DrawGraphAxesGR(gra, plotWidth, plotHeight, originX, originY, PL, ft2, ft2)
                 End If
             Catch ex As Exception
 

@@ -90,8 +90,8 @@ Friend Module PlanImages
                 w.WriteStartElement("TRAINS")
                 w.WriteAttributeString("version", "26.1.0.0")
 
-                For Each iui As PlanImage In inList
-                    iui.WriteToXML(w, "Train")
+                For Each img As PlanImage In inList
+                    img.WriteToXML(w, "Train")
                 Next
                 w.WriteEndElement()
                 w.Flush()

@@ -1425,10 +1425,10 @@ Module PlanRenderer2
 #Region "__Check if a perimeter has any node associated with a deleted node__"
     Public Sub Perimeter3D_CheckForDeletedNode(ByRef DeletedNode As Integer, ByRef IsVarnode As Boolean, ByRef P() As Perimeters2.Perimeter)
         If P Is Nothing Then Return
-        Dim Totj As Integer
-        For Totj = 0 To P.GetUpperBound(0)
-            Perimeter3D_CheckForDeletedNode(DeletedNode, IsVarnode, P(Totj))
-        Next Totj
+        Dim perimeterIndex As Integer
+        For perimeterIndex = 0 To P.GetUpperBound(0)
+            Perimeter3D_CheckForDeletedNode(DeletedNode, IsVarnode, P(perimeterIndex))
+        Next perimeterIndex
     End Sub
 
     Public Sub Perimeter3D_CheckForDeletedNode(ByRef DeletedNodindex As Integer, ByRef IsVarnode As Boolean, ByRef P As Perimeters2.Perimeter)

@@ -10,18 +10,18 @@ Module ProfileModel
             RES = New List(Of StageResult)
         End Sub
 
-        Public Sub SetCoordinates(ByRef xi As Double, ByRef xf As Double, ByRef ality As Double, ByRef coountCoordinates As Integer)
+        Public Sub SetCoordinates(ByRef xi As Double, ByRef xf As Double, ByRef zLevel As Double, ByRef coountCoordinates As Integer)
             ReDim XCoordinates(coountCoordinates)
             ReDim ZCoordinates(coountCoordinates)
 
             For i = 0 To coountCoordinates
                 XCoordinates(i) = xi + (xf - xi) * i / coountCoordinates
-                ZCoordinates(i) = ality
+                ZCoordinates(i) = zLevel
             Next
 
         End Sub
-        Public Sub ResetResults(ByRef xi As Double, ByRef xf As Double, ByRef ality As Double, ByRef coountCoordinates As Integer, ByRef CountStages As Integer)
-            SetCoordinates(xi, xf, ality, coountCoordinates)
+        Public Sub ResetResults(ByRef xi As Double, ByRef xf As Double, ByRef zLevel As Double, ByRef coountCoordinates As Integer, ByRef CountStages As Integer)
+            SetCoordinates(xi, xf, zLevel, coountCoordinates)
             RES.Clear()
 
             For k = 0 To CountStages

@@ -64,14 +64,14 @@ Friend Class ReinforcedConcreteSection2
         If hasSteelBeams Then
             Dim n As Single = CountryLookup.Concrete(ConcreteId).E
             Dim Ene As Single
-            Dim Ixx, Iyy, delta, tttta As Single
+            Dim Ixx, Iyy, delta, rotationRad As Single
             For i As Integer = 1 To PositionedBeams.Count
                 Ene = PositionedBeams(i - 1).SteelSection.E
                 Ixx = PositionedBeams(i - 1).SteelSection.Ixx
                 Iyy = PositionedBeams(i - 1).SteelSection.Iyy
-                tttta = PositionedBeams(i - 1).SteelSection.Rotation / 360 * Math.PI * 2
+                rotationRad = PositionedBeams(i - 1).SteelSection.Rotation / 360 * Math.PI * 2
                 delta = PositionedBeams(i - 1).SteelSection.A
-                Ieq += Ene / n * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * tttta) + delta * PositionedBeams(i - 1).CentroidY ^ 2)
+                Ieq += Ene / n * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * rotationRad) + delta * PositionedBeams(i - 1).CentroidY ^ 2)
             Next
         End If
         Return Ieq

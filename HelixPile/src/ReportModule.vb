@@ -83,13 +83,13 @@ Partial Module ReportModule
                 r.Pages.Add(report.Pages.Item(pagec))
                 r.PrintingSystem.ContinuousPageNumbering = True
 
-                Dim tyx As String = fileName & pagec.ToString & ".rtf"
-                r.ExportToRtf(tyx)
+                Dim rtfFile As String = fileName & pagec.ToString & ".rtf"
+                r.ExportToRtf(rtfFile)
                 Dim rng As Microsoft.Office.Interop.Word.Range = w.Content
                 rng.Collapse(Microsoft.Office.Interop.Word.WdCollapseDirection.wdCollapseEnd)
-                rng.InsertFile(tyx)
+                rng.InsertFile(rtfFile)
 
-                System.IO.File.Delete(tyx)
+                System.IO.File.Delete(rtfFile)
 
             Next
 

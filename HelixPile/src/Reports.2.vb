@@ -91,7 +91,7 @@ Partial Module Reports
             pagebreakArray.Add(0)
 
 
-            Dim vmoduDS As SummaryTableBuilder.DesignSection
+            Dim designSection As SummaryTableBuilder.DesignSection
 
             ''Global sections :2017.03.22
 
@@ -161,11 +161,11 @@ Partial Module Reports
             ''Design sections
             For dsIndex = 0 To MOD_3D_Project.DesignSections.GetUpperBound(0)
                 ''Global sections 
-                vmoduDS = MOD_3D_Project.DesignSections(dsIndex)
+                designSection = MOD_3D_Project.DesignSections(dsIndex)
 
                 ' Sections that are not calculated, or that are excluded from the report, produce
                 ' no heading, no pieces and no page break.
-                If vmoduDS.IsCalculated = False Or vmoduDS.IncludeInReport = False Then
+                If designSection.IsCalculated = False Or designSection.IncludeInReport = False Then
                     GoTo nextDS
                 End If
                 'end skip ds
@@ -217,20 +217,20 @@ Partial Module Reports
                             ' Reactions, stress checks and capacities are skipped when the section
                             ' has no supports. No piece is added for them and the numbering stays
                             ' contiguous.
-                            If vmoduDS.Anchors3 Is Nothing Then
+                            If designSection.Anchors3 Is Nothing Then
                             Else
                                 sectionReport = SubReport.reactions(dsIndex) ' 23.4.2015 
                             End If
 
                         Case 38  ' MOD_Reports_Sections.StressChecks
-                            If vmoduDS.Anchors3 Is Nothing Then
+                            If designSection.Anchors3 Is Nothing Then
                             Else
                                 sectionReport = SubReport.stressChecks(dsIndex)
                             End If
 
 
                         Case 39  ' MOD_Reports_Sections.Capacities
-                            If vmoduDS.Anchors3 Is Nothing Then
+                            If designSection.Anchors3 Is Nothing Then
                             Else
                                 sectionReport = SubReport.capacities(dsIndex)
                             End If

@@ -227,28 +227,28 @@ Partial Friend Module RoadNetwork
         Public Sub ModifyUnitsCadMapper(ByRef lm As UnitConversions.UnitConversion, ByRef Rounding As Boolean)
             For i = 0 To Roads.Count - 1
                 For j = 0 To Roads(i).Points.Count - 1
-                    Dim tempufor As New NodeTools.Node(False)
-                    tempufor.X = Roads(i).Points(j).X * lm.L
-                    tempufor.Y = Roads(i).Points(j).Y * lm.L
-                    Roads(i).Points(j) = tempufor
+                    Dim scaledNode As New NodeTools.Node(False)
+                    scaledNode.X = Roads(i).Points(j).X * lm.L
+                    scaledNode.Y = Roads(i).Points(j).Y * lm.L
+                    Roads(i).Points(j) = scaledNode
                     If Rounding = True Then
                         Dim temp As New NodeTools.Node(False)
-                        temp.X = Math.Round(tempufor.X, lm.h)
-                        temp.Y = Math.Round(tempufor.Y, lm.h)
+                        temp.X = Math.Round(scaledNode.X, lm.h)
+                        temp.Y = Math.Round(scaledNode.Y, lm.h)
                         Roads(i).Points(j) = temp
                     End If
                 Next j
             Next i
             For i = 0 To Intersections.Count - 1
-                Dim Tempufor As New NodeTools.Node(False)
-                Tempufor.X = Intersections(i).Center.X * lm.L
-                Tempufor.Y = Intersections(i).Center.Y * lm.L
-                Intersections(i).Center = Tempufor
+                Dim scaledNode As New NodeTools.Node(False)
+                scaledNode.X = Intersections(i).Center.X * lm.L
+                scaledNode.Y = Intersections(i).Center.Y * lm.L
+                Intersections(i).Center = scaledNode
                 If Rounding = True Then
                     Dim Temp As New NodeTools.Node(False)
 
-                    Temp.X = Math.Round(Tempufor.X, lm.h)
-                    Temp.Y = Math.Round(Tempufor.Y, lm.h)
+                    Temp.X = Math.Round(scaledNode.X, lm.h)
+                    Temp.Y = Math.Round(scaledNode.Y, lm.h)
                     Intersections(i).Center = Temp
                 End If
             Next i
@@ -1199,7 +1199,7 @@ ProcessRoute:
 
         End Function
         Public Function convert_vertices(ByVal lon As Double, ByVal lat As Double, ByVal epsg As Integer, ByVal project As CountryLookup.ProjectModel)
-            Dim temr As New List(Of RoadSegment)
+            Dim segments As New List(Of RoadSegment)
             Dim tm As ObbeNiaMark2.Entities.sTopoPoint
             Dim templst52 As New List(Of ObbeNiaMark2.Entities.sTopoPoint)
             For Each L As RoadSegment In Roads
@@ -1247,10 +1247,10 @@ ProcessRoute:
                 ab.ImportFromDXF(project.GeneralInfo, project, ff4, templist36)
                 ab.RoadType = tempRoadType
                 If ab.Points.Count > 1 Then
-                    temr.Add(ab)
+                    segments.Add(ab)
                 End If
             Next L
-            Return temr
+            Return segments
         End Function
         Public Sub ConvertCoordinatesRoadsAndImport(ByVal ras As List(Of ObbeNiaMark2.Dtm.sDtmLite), ByVal lon As Double, ByVal lat As Double, ByVal epsg As Integer, ByVal LineType As String, ByVal project As CountryLookup.ProjectModel, ByVal UnitsOfUs As Integer, ByVal groundlevel As Double)
             Dim basemult As Double = 1

@@ -8,12 +8,12 @@ Partial Friend Module RoadNetwork
 
             generateStationConnections(g1, Candidates, BinaryResources.GetDouble(231))
             For i = 0 To Candidates.Count - 1
-                Dim ueo As Boolean = GetDistanceIsLowEnough(Candidates(i).Segments(0).PointOfRef, sNode1, dCentroid)
-                If ueo = True Then
+                Dim isNearby As Boolean = GetDistanceIsLowEnough(Candidates(i).Segments(0).PointOfRef, sNode1, dCentroid)
+                If isNearby = True Then
                     temp1.Add(i)
                 End If
-                ueo = GetDistanceIsLowEnough(Candidates(i).Segments(0).PointOfRef, eNode1, dCentroid1)
-                If ueo = True Then
+                isNearby = GetDistanceIsLowEnough(Candidates(i).Segments(0).PointOfRef, eNode1, dCentroid1)
+                If isNearby = True Then
                     temp2.Add(i)
 
                 End If
@@ -248,19 +248,19 @@ NextStartList:
         End Function
         Public Sub generateStationConnections(ByRef ek As CountryLookup.ProjectModel, ByRef Candidates As List(Of StationPlanning.StationCandidate), Optional ByVal angleRange As Double = Math.PI / 8) 'generates the list of possible station connections that might be transporting elements
             For i = 0 To Candidates.Count - 1
-                Dim teg As StationPlanning.StationCandidate = Candidates(i)
+                Dim candidate As StationPlanning.StationCandidate = Candidates(i)
                 For j = 0 To Candidates.Count - 1
                     Dim teg2 As StationPlanning.StationCandidate = Candidates(j)
                     If i <> j Then
-                        For k = 0 To teg.Segments.Count - 1
-                            Dim ecp As AlignmentModule.Station = teg.Segments(k)
+                        For k = 0 To candidate.Segments.Count - 1
+                            Dim ecp As AlignmentModule.Station = candidate.Segments(k)
                             For h = 0 To teg2.Segments.Count - 1
                                 Dim ecp2 As AlignmentModule.Station = teg2.Segments(h)
-                                Dim Angle1 As Double = GeometryHelpers.FindAnglefromX(teg.Obstacles(k), teg.Nodes(k))
+                                Dim Angle1 As Double = GeometryHelpers.FindAnglefromX(candidate.Obstacles(k), candidate.Nodes(k))
                                 Dim Angle2 As Double = GeometryHelpers.FindAnglefromX(teg2.Obstacles(h), teg2.Nodes(h))
                                 Dim compatibility As Integer = AnglesAreCompatibleInsideRoad(Angle1, Angle2, ecp.PointOfRef, ecp2.PointOfRef, angleRange)
                                 If compatibility > 0 Then
-                                    addIndex(ek.RoadProject, compatibility, i, j, k, h, ecp.PointOfRef, ecp2.PointOfRef, teg.RoadRefs(k), teg2.RoadRefs(h))
+                                    addIndex(ek.RoadProject, compatibility, i, j, k, h, ecp.PointOfRef, ecp2.PointOfRef, candidate.RoadRefs(k), teg2.RoadRefs(h))
                                 End If
                             Next
                         Next

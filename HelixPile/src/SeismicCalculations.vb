@@ -11,7 +11,7 @@ Partial Module SeismicCalculations
             Dim Original_ax As Double = stageSettings.EQ_ax
             Dim Original_ay As Double = stageSettings.EQ_ay
             Dim Original_az As Double = stageSettings.EQ_az
-            Dim Engnah As New SlabReinforcement.SlabPoint
+            Dim slabPoint As New SlabReinforcement.SlabPoint
             Dim NewRotateAngel As Double = GeometryHelpers.FindAnglefromX(stageSettings.EQ_ax, stageSettings.EQ_ay, 0, 0)
             Dim Original_ntf As Double = Wall_Hyd.RES.ntf
             GeometryHelpers.Rotate_Coordinates(stageSettings.EQ_ax, stageSettings.EQ_ay, 0, 0, Original_ntf - NewRotateAngel)

@@ -1,6 +1,6 @@
 Partial Module SettlementFitting
     Partial Public Class SettlementFitness
-        Public Shared Function EvaluateInitialSolution(ByRef InitialSolutionNew As MOD_HelicalPileResults.PYresponse, ByRef InitialSolutionBasic As MOD_HelicalPileResults.PYresponse, ByRef all_Positive As Boolean, ByRef x4 As Double, ByVal vchcng As Double, Optional ByVal data_points As List(Of GraphDrawing2.DataPoint) = Nothing, Optional ByVal weight_X As List(Of Double) = Nothing) As LayerFlags
+        Public Shared Function EvaluateInitialSolution(ByRef InitialSolutionNew As MOD_HelicalPileResults.PYresponse, ByRef InitialSolutionBasic As MOD_HelicalPileResults.PYresponse, ByRef all_Positive As Boolean, ByRef x4 As Double, ByVal loadingRate As Double, Optional ByVal data_points As List(Of GraphDrawing2.DataPoint) = Nothing, Optional ByVal weight_X As List(Of Double) = Nothing) As LayerFlags
             Dim res = New LayerFlags()
 
             Dim u As Integer = InitialSolutionBasic.P.GetUpperBound(0)
@@ -22,7 +22,7 @@ Partial Module SettlementFitting
             End If
 
             Dim Res_VAL_SET As Double = CalculateSettlementFitness(InitialSolutionNew, InitialSolutionBasic, 0, (res.Ratio), all_Positive,
-                                    x4, vchcng, data_points, weight_X, 0.1)
+                                    x4, loadingRate, data_points, weight_X, 0.1)
 
             res.Limit = Res_VAL_SET - BinaryResources.GetDouble(9)
 

@@ -2,7 +2,7 @@ Partial Module SettlementFitting
 
     Partial Public Class SettlementFitness
 
-        Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByRef project As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal ProjectInfo As SummaryTableBuilder.DesignSection, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
+        Public Function FitSoilsToSettlementCurve_OLD(ByVal DefaultSmallestDeformation_mm As Double, ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByRef analyzer As PileAnalysisModule4.PileAnalyzer, ByRef project As CountryLookup.ProjectModel, ByVal Materials As BoringHelpers.Boring, ByVal designSection As SummaryTableBuilder.DesignSection, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal soilLayers As List(Of EarthPressure.SoilLayer2), ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults, Optional ByVal targetSize As Integer = 0, Optional ByVal includeBestInFirstGeneration As Boolean = False, Optional ByVal restrictToSoilDepthLayerRange As Boolean = True, Optional ByVal GAParameters As CurveOptions = Nothing) As List(Of EarthPressure.SoilLayer2)
 
             ' Define GA parameters with default values
             Dim populationSize As Integer = BinaryResources.GetInt(76)
@@ -32,7 +32,7 @@ Partial Module SettlementFitting
                 esiCurvePoints.Add(New DisplacementPoint() With {.Load = pyCurve.P(i), .Displacement = pyCurve.y(i)})
             Next
             designCurve.Multiplier = BinaryResources.GetDouble(17)
-            If ProjectInfo.ProjectInfo.UnitSystem > 0 Then designCurve.Multiplier = BinaryResources.GetDouble(626) * ProjectInfo.ProjectInfo.UnitFactor
+            If designSection.ProjectInfo.UnitSystem > 0 Then designCurve.Multiplier = BinaryResources.GetDouble(626) * designSection.ProjectInfo.UnitFactor
 
             ' Pre-check: Determine if ESI curve represents initial plunging behavior
             Dim esiHasInitialPlungingFailure As Boolean = designCurve.IsPlungingFailure(esiCurvePoints)
@@ -51,7 +51,7 @@ Partial Module SettlementFitting
                 AnalysisFileIO.SuppressMessages = True
 
                 ' Auto-calibrate mutation ratio based on the initial displacement ratio
-                Dim initialRatio As Double = ReturnInitialRatio(ProjectInfo, pyCurve, targetSize)
+                Dim initialRatio As Double = ReturnInitialRatio(designSection, pyCurve, targetSize)
                 If initialRatio > BinaryResources.GetDouble(8) Then
                     If initialRatio < BinaryResources.GetDouble(234) Or initialRatio > BinaryResources.GetDouble(50) Then
                         mutationProbability = BinaryResources.GetDouble(17)
@@ -63,7 +63,7 @@ Partial Module SettlementFitting
                 End If
 
                 For i As Integer = 0 To populationSize
-                    currentPopulation.Add(CreateIndividual(levelGeosAssignmentList, Materials, ProjectInfo, targetSize, DefaultSmallestDeformation_mm, random, includeBestInFirstGeneration, initialRatio))
+                    currentPopulation.Add(CreateIndividual(levelGeosAssignmentList, Materials, designSection, targetSize, DefaultSmallestDeformation_mm, random, includeBestInFirstGeneration, initialRatio))
                 Next
 
                 Dim fitnessValues(populationSize - 1) As Double
@@ -102,7 +102,7 @@ Partial Module SettlementFitting
                             ' Update step sizer before each individual evaluation
                             adaptiveStepSizer.AdjustStepSize(fitnessValues(i))
 
-                            fitnessValues(i) = CDbl(EvaluateFitness(project, currentPopulation(i), pyCurve, helicalPile, ProjectInfo, analysisSettings, pileResults, targetSize, restrictToSoilDepthLayerRange, analyzer, correctedDispResults(i), esiHasInitialPlungingFailure, Nothing, Nothing))
+                            fitnessValues(i) = CDbl(EvaluateFitness(project, currentPopulation(i), pyCurve, helicalPile, designSection, analysisSettings, pileResults, targetSize, restrictToSoilDepthLayerRange, analyzer, correctedDispResults(i), esiHasInitialPlungingFailure, Nothing, Nothing))
 
                             correctedR2Results(i) = CalculateR2ForFailureZone(pileResults.PYresponse(targetSize), pyCurve, esiHasInitialPlungingFailure, BinaryResources.GetDouble(8), BinaryResources.GetInt(42))
 
@@ -269,7 +269,7 @@ Partial Module SettlementFitting
                             Console.WriteLine("Mutation Std Dev: " & mutationStdDev.ToString())
 
                             Dim CumStdDevMutationRateMultiplier As Double = adaptiveStepSizer.AdjustStepSize(fitnessValues(parent1Index))
-                            Mutate(child, Materials, ProjectInfo, targetSize, DefaultSmallestDeformation_mm, random, mutationStdDev, parentDispResult, CumStdDevMutationRateMultiplier, BinaryResources.GetDouble(241), Nothing)
+                            Mutate(child, Materials, designSection, targetSize, DefaultSmallestDeformation_mm, random, mutationStdDev, parentDispResult, CumStdDevMutationRateMultiplier, BinaryResources.GetDouble(241), Nothing)
                             mutatedPopulation.Add(child)
                         End While
 

@@ -69,7 +69,7 @@ Partial Module SettlementFitting
 
 
         Private Function CreateIndividual(ByVal soilLayers As List(Of EarthPressure.SoilLayer2),
-                                          ByVal Borings As BoringHelpers.Boring, ByVal Project As SummaryTableBuilder.DesignSection,
+                                          ByVal Borings As BoringHelpers.Boring, ByVal designSection As SummaryTableBuilder.DesignSection,
                                           ByVal BoringNumber As Integer,
                                           ByVal LayerElevation As Double, ByVal rnd As Random, ByVal IsDly As Boolean, Optional p As Double = -1) As List(Of EarthPressure.SoilLayer2)
 
@@ -86,8 +86,8 @@ Partial Module SettlementFitting
 
             Dim VariationFindInterval As Double = BinaryResources.GetDouble(17)
             Dim LayerMatches As New Dictionary(Of Integer, Integer)
-            For SearchElevation As Double = Project.Anchors3(0).Z - BinaryResources.GetDouble(241) To FindLayerElevation Step -VariationFindInterval
-                Dim IndependentLayerNo As Integer = UnitConversions.LayerAt_XYZ_Simple(BoringNumber, 0.0, SearchElevation, Borings, Project)
+            For SearchElevation As Double = designSection.Anchors3(0).Z - BinaryResources.GetDouble(241) To FindLayerElevation Step -VariationFindInterval
+                Dim IndependentLayerNo As Integer = UnitConversions.LayerAt_XYZ_Simple(BoringNumber, 0.0, SearchElevation, Borings, designSection)
 
                 If IndependentLayerNo > 0 Then
                     Dim JsonLayerNo As Integer = Borings.Layers(IndependentLayerNo).SoilTypeIndex
@@ -122,7 +122,7 @@ Partial Module SettlementFitting
                 Dim Layer As EarthPressure.SoilLayer2 = TestSoil(MainLayerNo)
 
                 Layer.OCR = Borings.Layers(IndLayerNo).OCR
-                Dim StageIndex_OfUndrainedAnalysis As Integer = Project.Stages(BoringNumber).UndrainedAnalysis
+                Dim StageIndex_OfUndrainedAnalysis As Integer = designSection.Stages(BoringNumber).UndrainedAnalysis
 
                 ' Bounds and defaults
                 Dim MinSu As Double = BinaryResources.GetDouble(60), MinE As Double = BinaryResources.GetDouble(86), DefaultE As Double = BinaryResources.GetDouble(137)
@@ -140,9 +140,9 @@ Partial Module SettlementFitting
 
                 Dim uofConverter As UnitConversions.UnitConversion
                 Dim USysa As Integer
-                If Project.ProjectInfo.UnitSystem > 1 Then
+                If designSection.ProjectInfo.UnitSystem > 1 Then
                     USysa = 1
-                    uofConverter = UnitConversions.DetermineUnitConvertor(USysa, Project.ProjectInfo.UnitSystem)
+                    uofConverter = UnitConversions.DetermineUnitConvertor(USysa, designSection.ProjectInfo.UnitSystem)
                     MinSu *= uofConverter.CohesionCoefficient
                     MinE *= uofConverter.E
                     MinE_Granular *= uofConverter.E
@@ -241,7 +241,7 @@ Partial Module SettlementFitting
 
 
         Private Function EvaluateFitness(ByRef PileGroup As CountryLookup.ProjectModel, ByVal TestSoil As List(Of EarthPressure.SoilLayer2),
-                ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal Project As SummaryTableBuilder.DesignSection,
+                ByVal pyCurve As MOD_HelicalPileResults.PYresponse, ByVal helicalPile As MOD_Helical.Helical_Pile, ByVal designSection As SummaryTableBuilder.DesignSection,
                  ByVal analysisSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByVal pileResults As MOD_HelicalPileResults.HelicalPileResults,
                       ByVal PileIndex As Integer, ByVal stage_LatExp As Boolean, ByRef analyzer As PileAnalysisModule4.PileAnalyzer,
                                                    ByRef PultStrength As Double, ByRef PassedPile As Boolean,
@@ -255,26 +255,26 @@ Partial Module SettlementFitting
             Next
 
             Dim Bor As New BoringHelpers.Boring(False, False)
-            Dim nStages As Integer = Project.GetNumberOfStages
+            Dim nStages As Integer = designSection.GetNumberOfStages
             Dim OuterStagesList As New List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
-            If Project.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then Project.Options.SptCount = Project.Stages(0).GeneralInfo.SoilFrictionFromSPT
-            If Project.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT Then Project.Options.IsActive = True
-            If Project.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT Then Project.Options.IsActive = True
-            If Project.Stages(0).GeneralInfo.Soil_EstimateOCR_FromSPT Then Project.Options.IsCohesive = True
+            If designSection.Stages(0).GeneralInfo.SoilFrictionFromSPT > 0 Then designSection.Options.SptCount = designSection.Stages(0).GeneralInfo.SoilFrictionFromSPT
+            If designSection.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT Then designSection.Options.IsActive = True
+            If designSection.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT Then designSection.Options.IsActive = True
+            If designSection.Stages(0).GeneralInfo.Soil_EstimateOCR_FromSPT Then designSection.Options.IsCohesive = True
 
             Dim SettlementImposedYmax As Double = BinaryResources.GetDouble(60)
-            If Project.ProjectInfo.UnitSystem > 1 Then SettlementImposedYmax = BinaryResources.GetDouble(286) * Project.ProjectInfo.Scale
+            If designSection.ProjectInfo.UnitSystem > 1 Then SettlementImposedYmax = BinaryResources.GetDouble(286) * designSection.ProjectInfo.Scale
 
             ' For each Stage
             For j As Integer = 0 To nStages
-                Dim ohu As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(Project.ProjectInfo)
-                Project.Stages(j).GeneralInfo.CopyTo(ohu)
-                ohu.PerformTorqueAnalysis = False
-                ohu.TorqueFactorProfile = 0
-                ohu.PerformDepthAnalysis = False
-                If PassedPile Then ohu.Settlement_Ymax = System.Math.Max(ohu.Settlement_Ymax, SettlementImposedYmax)
-                OuterStagesList.Add(ohu)
+                Dim stageAnalysisSettings As New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings(designSection.ProjectInfo)
+                designSection.Stages(j).GeneralInfo.CopyTo(stageAnalysisSettings)
+                stageAnalysisSettings.PerformTorqueAnalysis = False
+                stageAnalysisSettings.TorqueFactorProfile = 0
+                stageAnalysisSettings.PerformDepthAnalysis = False
+                If PassedPile Then stageAnalysisSettings.Settlement_Ymax = System.Math.Max(stageAnalysisSettings.Settlement_Ymax, SettlementImposedYmax)
+                OuterStagesList.Add(stageAnalysisSettings)
             Next
 
             analysisSettings.CopyTo(OuterStagesList(PileIndex))
@@ -287,7 +287,7 @@ Partial Module SettlementFitting
                 CalibratedYMAX = pyCurve.y(LastLoadIndex)
                 If PassedPile Then OuterStagesList(PileIndex).Settlement_Ymax = System.Math.Max(OuterStagesList(PileIndex).Settlement_Ymax, SettlementImposedYmax)
             End If
-            Dim Borings As BoringHelpers.Boring = PileGroup.Borings(Project.BoringIndex)
+            Dim Borings As BoringHelpers.Boring = PileGroup.Borings(designSection.BoringIndex)
             Borings.CopyTo(Bor, False, False)
 
             Dim ZSecond As Integer = -1
@@ -301,27 +301,27 @@ Partial Module SettlementFitting
 
             ' Run the analysis again
             Try
-                analyzer.InitializeResultsetc(helicalPile, pileResults, Project)
+                analyzer.InitializeResultsetc(helicalPile, pileResults, designSection)
 
-                Project.Anchors3(0).MyLoads.CalculateAllLoadsAllStages(Project, -1)
+                designSection.Anchors3(0).MyLoads.CalculateAllLoadsAllStages(designSection, -1)
 
                 pileResults.Redim_ResultsNstages(nStages, True, ZSecond)
 
-                If Math.Abs(Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)) >= Math.Abs(Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)) Then
-                    pileResults.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialPrimary(PileIndex)
-                    pileResults.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                If Math.Abs(designSection.Anchors3(0).MyLoads.AxialPrimary(PileIndex)) >= Math.Abs(designSection.Anchors3(0).MyLoads.AxialSecondary(PileIndex)) Then
+                    pileResults.Fx(PileIndex) = designSection.Anchors3(0).MyLoads.AxialPrimary(PileIndex)
+                    pileResults.FxTension(PileIndex) = designSection.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 Else
-                    pileResults.Fx(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
-                    pileResults.FxTension(PileIndex) = Project.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    pileResults.Fx(PileIndex) = designSection.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
+                    pileResults.FxTension(PileIndex) = designSection.Anchors3(0).MyLoads.AxialSecondary(PileIndex)
                 End If
 
-                analyzer.CalculateSupportCapacities(Project, helicalPile, TestSoil1,
+                analyzer.CalculateSupportCapacities(designSection, helicalPile, TestSoil1,
                                                pileResults.MyXML, pileResults, Bor, nStages, OuterStagesList, False, Nothing, Nothing,
                                                PileGroup,
                                                stage_LatExp,
                                                False)
 
-                analyzer.PerformSettlementAnalysis(TestSoil1, helicalPile, Project, OuterStagesList, pileResults, stage_LatExp, PileGroup)
+                analyzer.PerformSettlementAnalysis(TestSoil1, helicalPile, designSection, OuterStagesList, pileResults, stage_LatExp, PileGroup)
             Catch ex As Exception
                 Console.WriteLine("z. Șubă. " & ex.Message)
                 PultStrength = BinaryResources.GetDouble(3)
@@ -342,14 +342,14 @@ Partial Module SettlementFitting
 
                 If Not ForceNormalTrimming Then
                     ' Apply the normal (downward) trimming.
-                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrim(pileResults.PYresponse(PileIndex), Project.ProjectInfo, CalibratedYMAX)
+                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrim(pileResults.PYresponse(PileIndex), designSection.ProjectInfo, CalibratedYMAX)
                 Else
                     ' Apply the upward trimming required for uplift/negative settlement.
-                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrimTension(pileResults.PYresponse(PileIndex), Project.ProjectInfo, -CalibratedYMAX)
+                    PileAnalysisModule4.PileAnalyzer.SettlementPYtrimTension(pileResults.PYresponse(PileIndex), designSection.ProjectInfo, -CalibratedYMAX)
                 End If
             End If
 
-            If Project.ProjectInfo.UnitSystem > 1 Then SettlementImposedYF = BinaryResources.GetDouble(1688) * Project.ProjectInfo.Scale
+            If designSection.ProjectInfo.UnitSystem > 1 Then SettlementImposedYF = BinaryResources.GetDouble(1688) * designSection.ProjectInfo.Scale
             Return CalculateSettlementFitness(pileResults.PYresponse(PileIndex), pyCurve, PileIndex, PultStrength, PassedPile, PultGeoStrength, SettlementImposedYF, AllWorstResids, AllWorst_p_multipliers, BinaryResources.GetDouble(134))
         End Function
 

@@ -125,17 +125,17 @@ Partial Friend Module ShearDesign
 
         End Function
 
-        Public Function Return_d_div_h(ByRef B As SectionModule.ConcreteSection, ByRef H As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef report As FormulaFormatting.FractionBuilder) As Double
+        Public Function Return_d_div_h(ByRef B As SectionModule.ConcreteSection, ByRef H As Double, ByRef section_check As String, ByRef addToReport As Boolean, ByRef report As FormulaFormatting.FractionBuilder) As Double
             Dim X As Double = B.RSbot(BinaryResources.GetInt(1)).CentreCoord / H
 
             If B.Type = BinaryResources.GetInt(IndexFifteen) Then
                 section_check += TextDecoder.Decode("                        Bottom Bar (a2/h2) = ", 63655) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 61453)
-                If ocify Then
+                If addToReport Then
                     report.Formulas.Add(TextDecoder.Decode("a2/h2= ", 63257) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 59146))
                 End If
             Else
                 section_check += TextDecoder.Decode("                        Bottom Bar (a2/h2) = ", 60504) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 61453)
-                If ocify Then
+                If addToReport Then
                     report.Formulas.Add(TextDecoder.Decode("a2/h2= ", 61079) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 59146))
                 End If
             End If
@@ -180,7 +180,7 @@ Partial Friend Module ShearDesign
             Return M
         End Function
 
-        Public Function Return_v_col(ByRef B As SectionModule.ConcreteSection, ByRef Ved As Double, ByRef bw As Double, ByRef d As Double, ByRef Lamda As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef O As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function Return_v_col(ByRef B As SectionModule.ConcreteSection, ByRef Ved As Double, ByRef bw As Double, ByRef d As Double, ByRef Lamda As Double, ByRef section_check As String, ByRef addToReport As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef O As ProjectInfoHelper.ProjectInfo2) As Double
             Dim X As Double
 
             If B.Type = BinaryResources.GetInt(IndexFifteen) Then
@@ -192,7 +192,7 @@ Partial Friend Module ShearDesign
             section_check += TextDecoder.Decode("✓ v_Ed= V2,Ed ≤ vRd,max                   ", 61672)
             section_check += TextDecoder.Decode("Stress of Concrete Rod :", 63497) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa", 62430)
 
-            If ocify Then
+            If addToReport Then
                 report.Formulas.Add(TextDecoder.Decode("Calc V2,Ed ", 61304) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2874)) & TextDecoder.Decode("≤ vRd,max ", 62649))
                 If B.Type = BinaryResources.GetInt(IndexFifteen) Then
                     report.Formulas.Add(TextDecoder.Decode("Stress of Concrete Rod = ", 62728) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode("  MPa ", 62649))

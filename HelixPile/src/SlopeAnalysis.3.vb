@@ -1,10 +1,10 @@
 Partial Module SlopeStability2
     Partial Public Class SlopeAnalysis
-        Private Sub PerformEliteCrossover(ByRef target As SurfaceLineModule.SurfaceLine, ByRef eliteNests As SurfaceLineModule.SurfaceLine(), ByRef parameters As SlopeSearchSettings, ByRef project As SummaryTableBuilder.DesignSection, frame As Integer, surfaceMode As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boring As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef model As CountryLookup.ProjectModel, ByRef profileX As Double(), ByRef profileY As Double())
+        Private Sub PerformEliteCrossover(ByRef target As SurfaceLineModule.SurfaceLine, ByRef eliteNests As SurfaceLineModule.SurfaceLine(), ByRef parameters As SlopeSearchSettings, ByRef section As SummaryTableBuilder.DesignSection, frame As Integer, surfaceMode As Integer, ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boring As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef model As CountryLookup.ProjectModel, ByRef profileX As Double(), ByRef profileY As Double())
             ' With too few elites to pick two distinct parents, a fresh constrained nest is built
             ' instead and the crossover is skipped.
             If eliteNests.Length < BinaryResources.GetInt(3) Then
-                GenerateConstrainedRandomNest(target, eliteNests(0), parameters, project, frame, surfaceMode, codeSet, boring, layers, model, profileX, profileY)
+                GenerateConstrainedRandomNest(target, eliteNests(0), parameters, section, frame, surfaceMode, codeSet, boring, layers, model, profileX, profileY)
                 Return
             End If
 
@@ -29,7 +29,7 @@ Partial Module SlopeStability2
         End Sub
         Private Sub GenerateDeepSearchNest(
     ByRef current As SurfaceLineModule.SurfaceLine, ByRef best As SurfaceLineModule.SurfaceLine,
-    ByRef parameters As SlopeSearchSettings, ByRef project As SummaryTableBuilder.DesignSection, frame As Integer, surfaceMode As Integer,
+    ByRef parameters As SlopeSearchSettings, ByRef section As SummaryTableBuilder.DesignSection, frame As Integer, surfaceMode As Integer,
     ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boring As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef model As CountryLookup.ProjectModel,
     ByRef profileX As Double(), ByRef profileY As Double(), forceDeepSearch As Boolean)
 
@@ -42,11 +42,11 @@ Partial Module SlopeStability2
             XR = parameters.AUTO_XRmax + Rnd() * (parameters.AUTO_XRmin - parameters.AUTO_XRmax)
 
             ' Try primary method
-            success = SlopeStability2.GenerateReasonableCustomSurfaceNew(frame, project, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
+            success = SlopeStability2.GenerateReasonableCustomSurfaceNew(frame, section, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
 
             ' The older generator is tried only when the newer one fails, with the same XL and XR.
             If Not success Then
-                success = SlopeStability2.GenerateReasonableCustomSurface(frame, project, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
+                success = SlopeStability2.GenerateReasonableCustomSurface(frame, section, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
             End If
 
             If success Then
@@ -80,7 +80,7 @@ Partial Module SlopeStability2
                     ' Check angle criteria for deep exploration
                     If Not SlopeSurfaceMeetsAngleLimitCriteria(current, profileX, profileY, parameters) Then
                         ' If failed, try again with primary method
-                        success = SlopeStability2.GenerateReasonableCustomSurface(frame, project, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
+                        success = SlopeStability2.GenerateReasonableCustomSurface(frame, section, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
                     End If
                 End If
             End If
@@ -110,7 +110,7 @@ Partial Module SlopeStability2
         ''' </summary>
         Private Sub ApplyEnhancedIntensification(
     ByRef workNest As SurfaceLineModule.SurfaceLine, ByRef eliteNests As SurfaceLineModule.SurfaceLine(), ByRef nests As SurfaceLineModule.SurfaceLine(),
-    ByRef fitness As Double(), frame As Integer, ByRef project As SummaryTableBuilder.DesignSection,
+    ByRef fitness As Double(), frame As Integer, ByRef section As SummaryTableBuilder.DesignSection,
     ByRef codeSet As SoilCodeDefaults.SoilCodeSet, surfaceMode As Integer, ByRef boring As BoringHelpers.Boring,
     ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef parameters As SlopeSearchSettings, ByRef profileX As Double(),
     ByRef profileY As Double(), ByRef pointsAboveGround As Integer(), ByRef pointsBelowGround As Integer(),
@@ -126,7 +126,7 @@ Partial Module SlopeStability2
                 eliteNests(I).Copy(eliteNests(I), nests(I))
 
                 ' Enhanced the perturbations with multiple strategies
-                ApplySystematicPerturbation(nests(I), project, frame, parameters, pointsAboveGround, pointsBelowGround, model, profileX, profileY, allowImplicitOverride)
+                ApplySystematicPerturbation(nests(I), section, frame, parameters, pointsAboveGround, pointsBelowGround, model, profileX, profileY, allowImplicitOverride)
             Next
 
             ' Use the remaining nests for additional diversity via crossover
@@ -134,7 +134,7 @@ Partial Module SlopeStability2
             For I = bottomStart To nestCount - 1
                 ' When there are not enough elites, these nests stay unchanged.
                 If eliteNests.Length >= BinaryResources.GetInt(3) Then
-                    PerformEliteCrossover(nests(I), eliteNests, parameters, project, frame, surfaceMode, codeSet, boring, layers, model, profileX, profileY)
+                    PerformEliteCrossover(nests(I), eliteNests, parameters, section, frame, surfaceMode, codeSet, boring, layers, model, profileX, profileY)
                 End If
             Next
 
@@ -147,7 +147,7 @@ Partial Module SlopeStability2
         ''' Systematic perturbation strategy
         ''' </summary>
         Private Sub ApplySystematicPerturbation(
-    ByRef nest As SurfaceLineModule.SurfaceLine, ByRef project As SummaryTableBuilder.DesignSection, frame As Integer,
+    ByRef nest As SurfaceLineModule.SurfaceLine, ByRef section As SummaryTableBuilder.DesignSection, frame As Integer,
     ByRef parameters As SlopeSearchSettings, ByRef pointsAboveGround() As Integer,
     ByRef pointsBelowGround() As Integer, ByRef model As CountryLookup.ProjectModel,
     ByRef botData() As Double, ByRef topData() As Double, allowImplicitOverride As Boolean)
@@ -175,10 +175,10 @@ Partial Module SlopeStability2
                     ' the same value.
                     Dim randomizer As Integer = I Mod 19 + 1
 
-                    AUTO_MovePoints(nest, project, frame, I, delta_y, CSng(delta_R),
+                    AUTO_MovePoints(nest, section, frame, I, delta_y, CSng(delta_R),
                    parameters, pointsAboveGround, pointsBelowGround,
                    randomizer, overrideImplicitMovement, botData, topData,
-                   targetPoint, project.ProjectInfo, model)
+                   targetPoint, section.ProjectInfo, model)
 
                     ' targetPoint is written back only if the flag is still True after
                     ' AUTO_MovePoints returns.
@@ -190,7 +190,7 @@ Partial Module SlopeStability2
         End Sub
         Private Sub GenerateConstrainedRandomNest(
     ByRef current As SurfaceLineModule.SurfaceLine, ByRef best As SurfaceLineModule.SurfaceLine,
-    ByRef parameters As SlopeSearchSettings, ByRef project As SummaryTableBuilder.DesignSection, frame As Integer, surfaceMode As Integer,
+    ByRef parameters As SlopeSearchSettings, ByRef section As SummaryTableBuilder.DesignSection, frame As Integer, surfaceMode As Integer,
     ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef boring As BoringHelpers.Boring, ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef model As CountryLookup.ProjectModel,
     ByRef profileX As Double(), ByRef profileY As Double())
 
@@ -204,10 +204,10 @@ Partial Module SlopeStability2
                 XR = parameters.AUTO_XRmax + Rnd() * (parameters.AUTO_XRmin - parameters.AUTO_XRmax)
 
                 ' Try primary method first
-                success = SlopeStability2.GenerateReasonableCustomSurfaceNew(frame, project, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
+                success = SlopeStability2.GenerateReasonableCustomSurfaceNew(frame, section, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
 
                 If Not success Then
-                    success = SlopeStability2.GenerateReasonableCustomSurface(frame, project, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
+                    success = SlopeStability2.GenerateReasonableCustomSurface(frame, section, XL, XR, current, parameters.AUTO_nP, surfaceMode, codeSet, boring, layers, parameters, model)
                 End If
 
                 If Not success Then
@@ -231,7 +231,7 @@ Partial Module SlopeStability2
         ''' </summary>
         Private Sub ApplyConstrainedIntensification(
     ByRef workNest As SurfaceLineModule.SurfaceLine, ByRef nests As SurfaceLineModule.SurfaceLine(),
-    ByRef fitness As Double(), frameIndex As Integer, ByRef project As SummaryTableBuilder.DesignSection,
+    ByRef fitness As Double(), frameIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection,
     ByRef codeSet As SoilCodeDefaults.SoilCodeSet, surfaceMode As Integer, ByRef boring As BoringHelpers.Boring,
     ByRef layers As List(Of EarthPressure.SoilLayer2), ByRef parameters As SlopeSearchSettings, ByRef profileX As Double(),
     ByRef profileY As Double(), ByRef pointsAboveGround As Integer(), ByRef pointsBelowGround As Integer(),
@@ -253,9 +253,9 @@ Partial Module SlopeStability2
                     ' others.
                     Dim randomizer As Integer = CType(Rnd() * 5, Integer)
 
-                    AUTO_MovePoints(nests(I), project, frameIndex, frame, yPerturbation, rPerturbation,
+                    AUTO_MovePoints(nests(I), section, frameIndex, frame, yPerturbation, rPerturbation,
                    parameters, pointsAboveGround, pointsBelowGround, randomizer, overrideImplicitMovement, profileX, profileY,
-                   targetPoint, project.ProjectInfo, model)
+                   targetPoint, section.ProjectInfo, model)
 
                     ' targetPoint is written back only if the flag is still True after the call.
                     If overrideImplicitMovement Then

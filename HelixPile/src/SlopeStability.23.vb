@@ -6,7 +6,7 @@ Partial Module SlopeStability
     ''' </summary>
     ''' <param name="NewSoilMaterial">Νέο υλικό</param>
     ''' <param name="SoilLayers">Δείκτες εδαφών ανά στρώση</param>
-    Public Function PAR_GenerateSoilChangeCommands(ByRef NewSoilMaterial As List(Of SoilChangeFunctions.SoilChange), ByRef AppliedToSoil() As Boolean, ByRef GeoTable As BoringHelpers.Boring, ByRef SoilLayers() As Integer, nAct As Integer, nStage As Integer, VarName As String, ByRef LastVariableValue As String, ByRef PileWall As Integer, ByRef Project As SummaryTableBuilder.DesignSection) As String
+    Public Function PAR_GenerateSoilChangeCommands(ByRef NewSoilMaterial As List(Of SoilChangeFunctions.SoilChange), ByRef AppliedToSoil() As Boolean, ByRef GeoTable As BoringHelpers.Boring, ByRef SoilLayers() As Integer, nAct As Integer, nStage As Integer, VarName As String, ByRef LastVariableValue As String, ByRef PileWall As Integer, ByRef designSection As SummaryTableBuilder.DesignSection) As String
         Dim StringOutput As String = ""
         Dim StringOutputTemp As String = ""
         Try
@@ -23,7 +23,7 @@ Partial Module SlopeStability
             For imove = 0 To NMove
 
                 'Check if soil is capeable with the given wall
-                If Project.UseRightWall Then
+                If designSection.UseRightWall Then
                     Select Case NewSoilMaterial(imove).AppliedWall
                         Case 0
                         Case 1 'Only Left Wall
@@ -63,7 +63,7 @@ Partial Module SlopeStability
                             Case 3 '   c
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_COHE(AppliedToSoil, GeoTable, nLayer,
                                                                                NewSoilMaterial(imove), nStage, nLayer,
-                                                                               LastVariableValue, Project.ProjectInfo)
+                                                                               LastVariableValue, designSection.ProjectInfo)
                             Case 4 ' φ
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_FR(AppliedToSoil, GeoTable, nLayer,
                                                                              NewSoilMaterial(imove), nLayer,
@@ -83,7 +83,7 @@ Partial Module SlopeStability
                             Case 8 ' Su
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_Su(AppliedToSoil, GeoTable, nLayer,
                                                                          NewSoilMaterial(imove), nStage, nLayer,
-                                                                         LastVariableValue, Project.ProjectInfo)
+                                                                         LastVariableValue, designSection.ProjectInfo)
                             Case 9 ' Eu
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_Eu(AppliedToSoil, GeoTable, nLayer,
                                                                              NewSoilMaterial(imove), nLayer,
@@ -125,7 +125,7 @@ Partial Module SlopeStability
     ''' </summary>
     ''' <param name="NewSoilMaterial">Νέο υλικό</param>
     ''' <param name="SoilLayers">Δείκτες εδαφών ανά στρώση</param>
-    Public Function PAR_GenerateSoilChangeCommands(ByRef NewSoilMaterial As List(Of SoilChangeFunctions.SoilChange), ByRef AppliedToSoil As Boolean(,), ByRef GeoTable As BoringHelpers.Boring, ByRef SoilLayers() As Integer, nAct As Integer, nStage As Integer, VarName As String, ByRef LastVariableValue As String, ByRef PileWall As Integer, ByRef Project As SummaryTableBuilder.DesignSection) As String
+    Public Function PAR_GenerateSoilChangeCommands(ByRef NewSoilMaterial As List(Of SoilChangeFunctions.SoilChange), ByRef AppliedToSoil As Boolean(,), ByRef GeoTable As BoringHelpers.Boring, ByRef SoilLayers() As Integer, nAct As Integer, nStage As Integer, VarName As String, ByRef LastVariableValue As String, ByRef PileWall As Integer, ByRef designSection As SummaryTableBuilder.DesignSection) As String
         Dim StringOutput As String = ""
         Dim StringOutputTemp As String = ""
         Try
@@ -146,7 +146,7 @@ Partial Module SlopeStability
                 Next
 
                 'Check if soil is capeable with the given wall
-                If Project.UseRightWall Then
+                If designSection.UseRightWall Then
                     Select Case NewSoilMaterial(imove).AppliedWall
                         Case 0
                         Case 1 'Only Left Wall
@@ -186,7 +186,7 @@ Partial Module SlopeStability
                             Case 3 '   c
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_COHE(RowLayers, GeoTable, nLayer,
                                                                                NewSoilMaterial(imove), nStage, nLayer,
-                                                                               LastVariableValue, Project.ProjectInfo)
+                                                                               LastVariableValue, designSection.ProjectInfo)
                             Case 4 ' φ
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_FR(RowLayers, GeoTable, nLayer,
                                                                              NewSoilMaterial(imove), nLayer,
@@ -206,7 +206,7 @@ Partial Module SlopeStability
                             Case 8 ' Su
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_Su(RowLayers, GeoTable, nLayer,
                                                                          NewSoilMaterial(imove), nStage, nLayer,
-                                                                         LastVariableValue, Project.ProjectInfo)
+                                                                         LastVariableValue, designSection.ProjectInfo)
                             Case 9 ' Eu
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_Eu(RowLayers, GeoTable, nLayer,
                                                                              NewSoilMaterial(imove), nLayer,
@@ -245,7 +245,7 @@ Partial Module SlopeStability
     End Function
 
 
-    Public Function PAR_GenerateSoilChangeCommandsLayerLinesIndex(ByRef NewSoilMaterial As List(Of SoilChangeFunctions.SoilChange), ByRef AppliedToSoil As Boolean(), ByRef GeoTable As BoringHelpers.Boring, ByRef SoilLayers() As Integer, nAct As Integer, nStage As Integer, VarName As String, ByRef LastVariableValue As String, ByRef GeoLines() As Integer, ByRef PileWall As Integer, ByRef Project As SummaryTableBuilder.DesignSection) As String
+    Public Function PAR_GenerateSoilChangeCommandsLayerLinesIndex(ByRef NewSoilMaterial As List(Of SoilChangeFunctions.SoilChange), ByRef AppliedToSoil As Boolean(), ByRef GeoTable As BoringHelpers.Boring, ByRef SoilLayers() As Integer, nAct As Integer, nStage As Integer, VarName As String, ByRef LastVariableValue As String, ByRef GeoLines() As Integer, ByRef PileWall As Integer, ByRef designSection As SummaryTableBuilder.DesignSection) As String
         Dim StringOutput As String = ""
         Dim StringOutputTemp As String = ""
         Try
@@ -262,7 +262,7 @@ Partial Module SlopeStability
             For imove = 0 To NMove
 
                 'Check if soil is capeable with the given wall
-                If Project.UseRightWall Then
+                If designSection.UseRightWall Then
                     Select Case NewSoilMaterial(imove).AppliedWall
                         Case 0
                         Case 1 'Only Left Wall
@@ -298,7 +298,7 @@ Partial Module SlopeStability
                             Case 2 ' γ_w
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_Gw(GeoTable, nLayer, NewSoilMaterial(imove), nStage, LastVariableValue)
                             Case 3 '   c
-                                StringOutputTemp = VarName & PAR_CHANGEcommand_COHE(AppliedToSoil, GeoTable, nLayer, NewSoilMaterial(imove), nStage, nLayer, LastVariableValue, Project.ProjectInfo)
+                                StringOutputTemp = VarName & PAR_CHANGEcommand_COHE(AppliedToSoil, GeoTable, nLayer, NewSoilMaterial(imove), nStage, nLayer, LastVariableValue, designSection.ProjectInfo)
                             Case 4 ' φ
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_FR(AppliedToSoil, GeoTable, nLayer, NewSoilMaterial(imove), nLayer, LastVariableValue)
                             Case 5 '  Ka
@@ -309,7 +309,7 @@ Partial Module SlopeStability
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_STIFAC(GeoTable, nLayer, NewSoilMaterial(imove), LastVariableValue)
 
                             Case 8 ' Su
-                                StringOutputTemp = VarName & PAR_CHANGEcommand_Su(AppliedToSoil, GeoTable, nLayer, NewSoilMaterial(imove), nStage, nLayer, LastVariableValue, Project.ProjectInfo)
+                                StringOutputTemp = VarName & PAR_CHANGEcommand_Su(AppliedToSoil, GeoTable, nLayer, NewSoilMaterial(imove), nStage, nLayer, LastVariableValue, designSection.ProjectInfo)
                             Case 9 ' Eu
                                 StringOutputTemp = VarName & PAR_CHANGEcommand_Eu(AppliedToSoil, GeoTable, nLayer, NewSoilMaterial(imove), nLayer, LastVariableValue)
                             Case 10 ' Kwu

@@ -1,6 +1,6 @@
 Partial Module SlopeStability2
 
-    Sub DefaultSlopeSearch(ByRef MySP As SlopeSearchSettings, ByRef MyProject As SummaryTableBuilder.DesignSection)
+    Sub DefaultSlopeSearch(ByRef MySP As SlopeSearchSettings, ByRef designSection As SummaryTableBuilder.DesignSection)
         With MySP
             .A_act = BinaryResources.GetDouble(195)
             .PassiveArea = BinaryResources.GetDouble(98)
@@ -18,7 +18,7 @@ Partial Module SlopeStability2
             .TopY = BinaryResources.GetDouble(359)
             .R_FinType = 0
             .R_StartType = 0
-            .FinishRadiusEL = MyProject.Walls(0).MyWall.Top - MyProject.Walls(0).MyWall.L - BinaryResources.GetDouble(85)
+            .FinishRadiusEL = designSection.Walls(0).MyWall.Top - designSection.Walls(0).MyWall.L - BinaryResources.GetDouble(85)
             .Rf_StrP = BinaryResources.GetDouble(85)
             .Rs_FromBot = 0
             .Rs_FromSub = BinaryResources.GetDouble(60)
@@ -79,7 +79,7 @@ Partial Module SlopeStability2
     Sub GenerateSlipSurface(ByRef n As Integer, ByRef x() As Double, ByRef y() As Double, ByRef yb() As Double,
                        ByRef MySP As SlopeSearchSettings, ByRef MyStage As StageListHelpers.StageSettings,
                             ByVal aL As Double, ByVal aT As Double, ByVal aR As Double, ByVal SurfaceType As Integer,
-                       ByRef Wall As WallAnalysis.RetainingWall, ByRef MyProject As SummaryTableBuilder.DesignSection,
+                       ByRef Wall As WallAnalysis.RetainingWall, ByRef designSection As SummaryTableBuilder.DesignSection,
                        ByRef MyBoring As BoringHelpers.Boring, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet,
                        ByRef TensionCrkChanged As Boolean, ByRef MyList As List(Of EarthPressure.SoilLayer2),
                        ByRef IsBlockArrowChanged As Boolean, ByRef RegOptions As CountryLookup.ProjectModel)
@@ -91,7 +91,7 @@ Partial Module SlopeStability2
 
         If SurfaceType = -1 Then
             If MySP.IncludeAct = False And MySP.IncludePas = False Then
-                GenerateSimpleCircleSlip(n, x, y, yb, MySP, MyStage, aL, aT, aR, SurfaceType, MyProject, RegOptions)
+                GenerateSimpleCircleSlip(n, x, y, yb, MySP, MyStage, aL, aT, aR, SurfaceType, designSection, RegOptions)
             Else
                 blnJustRotatedXY = False
                 GenerateWedgeCircleSlip(n, x, y, yb, MySP, MyStage, aL, aT, aR, SurfaceType, Wall, RegOptions)
@@ -100,24 +100,24 @@ Partial Module SlopeStability2
 
         If SurfaceType = 1 Then
             If MySP.IncludeAct = False And MySP.IncludePas = False Then
-                GenerateSimpleCircleSlip(n, x, y, yb, MySP, MyStage, aL, aT, aR, SurfaceType, MyProject, RegOptions)
+                GenerateSimpleCircleSlip(n, x, y, yb, MySP, MyStage, aL, aT, aR, SurfaceType, designSection, RegOptions)
             Else
                 GenerateWedgeCircleSlip(n, x, y, yb, MySP, MyStage, aL, aT, aR, SurfaceType, Wall, RegOptions)
                 blnJustRotatedXY = False
             End If
         End If
 
-        TensionCrack_AdjustSurface(x, y, MyProject, CodeSet, MyBoring, n, MyList, MySP, SurfaceType, TensionCrkChanged, IsBlockArrowChanged, RegOptions)
+        TensionCrack_AdjustSurface(x, y, designSection, CodeSet, MyBoring, n, MyList, MySP, SurfaceType, TensionCrkChanged, IsBlockArrowChanged, RegOptions)
 
-        Call InsertWall_PointsForWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR)
+        Call InsertWall_PointsForWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR)
 
-        Call InsertPointsForSoilZonesCustomLinesEtc(x, y, yb, MyProject, n, TensionCrkChanged, MyBoring)
+        Call InsertPointsForSoilZonesCustomLinesEtc(x, y, yb, designSection, n, TensionCrkChanged, MyBoring)
 
     End Sub
     Sub GenerateSlipSurface(ByRef n As Integer, ByRef x() As Double, ByRef y() As Double, ByRef yb() As Double,
                        ByRef MySP As SlopeSearchSettings, ByRef MyStage As StageListHelpers.StageSettings,
                             ByVal aL As Double, ByVal aT As Double, ByVal aR As Double, ByVal SurfaceType As Integer,
-                       ByRef Wall As WallAnalysis.RetainingWall, ByRef MyProject As SummaryTableBuilder.DesignSection,
+                       ByRef Wall As WallAnalysis.RetainingWall, ByRef designSection As SummaryTableBuilder.DesignSection,
                        ByRef SearchR_x() As Double, ByRef SearchR_y() As Double,
                        ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef MyBoring As BoringHelpers.Boring,
                        ByRef MyList As List(Of EarthPressure.SoilLayer2), ByRef TensionCrkChanged As Boolean,
@@ -133,26 +133,26 @@ Partial Module SlopeStability2
 
         If MySP.UseUserSurface Or UserSurfaceChanged Then
             blnJustRotatedXY = False
-            Call GenerateCustomSurface(n, x, y, SearchR_x, SearchR_y, MySP, MyProject, LineCritSurf, SurfaceType)
+            Call GenerateCustomSurface(n, x, y, SearchR_x, SearchR_y, MySP, designSection, LineCritSurf, SurfaceType)
         ElseIf MySP.UseBlockAnalysis = True Then
             blnJustRotatedXY = False
-            GenerateBlockSurface(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, MyProject, SearchL, SearchR, xCritL, xCritR, ActRot, PasRot, axL, axR, RegOptions)
+            GenerateBlockSurface(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, designSection, SearchL, SearchR, xCritL, xCritR, ActRot, PasRot, axL, axR, RegOptions)
         Else
             If SurfaceType = -1 Or SurfaceType = 0 Then
                 If MySP.IncludeAct = False And MySP.IncludePas = False Then
-                    GenerateSimpleCircleSlip(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, MyProject, RegOptions)
+                    GenerateSimpleCircleSlip(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, designSection, RegOptions)
                 Else
                     blnJustRotatedXY = True
-                    GenerateWedgeCircleSlipNEW(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, MyProject, xCritL, xCritR, ActRot, PasRot, axL, axR, RegOptions)
+                    GenerateWedgeCircleSlipNEW(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, designSection, xCritL, xCritR, ActRot, PasRot, axL, axR, RegOptions)
                 End If
 
             End If
 
             If SurfaceType = 1 Then
                 If MySP.IncludeAct = False And MySP.IncludePas = False Then
-                    GenerateSimpleCircleSlip(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, MyProject, RegOptions)
+                    GenerateSimpleCircleSlip(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, designSection, RegOptions)
                 Else
-                    GenerateWedgeCircleSlipNEW(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, MyProject, xCritL, xCritR, ActRot, PasRot, axL, axR, RegOptions)
+                    GenerateWedgeCircleSlipNEW(n, x, y, yb, MySP, aL, aT, aR, SurfaceType, SearchR_x, SearchR_y, designSection, xCritL, xCritR, ActRot, PasRot, axL, axR, RegOptions)
                     blnJustRotatedXY = True
                 End If
             End If
@@ -176,18 +176,18 @@ Partial Module SlopeStability2
 
         Dim yy As Double
         For uu = LeftL To LeftR
-            yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(uu), MyProject, RegOptions)
+            yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(uu), designSection, RegOptions)
             y(uu) = Math.Min(y(uu), yy)
         Next
         Dim uU2 As Integer
         If SurfaceType <= 0 Then
 
-            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(0).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = MyProject.Walls(0).Stages(n).RightSurface(0).X
-            ElseIf MyProject.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2))
+            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(designSection.Walls(0).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = designSection.Walls(0).Stages(n).RightSurface(0).X
+            ElseIf designSection.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(designSection.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = Math.Round(designSection.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2))
             Else
-                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), MyProject, RegOptions)
+                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), designSection, RegOptions)
                 uU2 = SearchR_x.GetUpperBound(0)
                 For uu = 1 To uU2
                     If Math.Round(SearchR_x(uu), BinaryResources.GetInt(15)) = Math.Round(x(EndIdx), BinaryResources.GetInt(15)) Then
@@ -202,10 +202,10 @@ Partial Module SlopeStability2
             End If
 
         Else
-            If x(EndIdx) = MyProject.Walls(0).MyWall.X Then
-            ElseIf MyProject.UseRightWall AndAlso x(EndIdx) = MyProject.Walls(1).MyWall.X Then
+            If x(EndIdx) = designSection.Walls(0).MyWall.X Then
+            ElseIf designSection.UseRightWall AndAlso x(EndIdx) = designSection.Walls(1).MyWall.X Then
             Else
-                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), MyProject, RegOptions)
+                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), designSection, RegOptions)
                 For uu = SearchR_x.GetUpperBound(0) To 1 Step -1
                     If Math.Round(SearchR_x(uu), BinaryResources.GetInt(15)) = Math.Round(x(EndIdx), BinaryResources.GetInt(15)) Then
                         If SearchR_x(uu) = SearchR_x(uu - 1) Then
@@ -220,19 +220,19 @@ Partial Module SlopeStability2
         End If
 exitt:
 
-        Call TensionCrack_AdjustSurface(x, y, MyProject, CodeSet, MyBoring, n, MyList, MySP, SurfaceType, TensionCrkChanged, IsBlockArrowChanged, RegOptions)
+        Call TensionCrack_AdjustSurface(x, y, designSection, CodeSet, MyBoring, n, MyList, MySP, SurfaceType, TensionCrkChanged, IsBlockArrowChanged, RegOptions)
 
-        Call RemoveWall_PointsWithinWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR)
-        Call InsertSurface_Points(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR, n)
-        Call InsertWall_PointsForWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR)
-        Call InsertPointsForSoilZonesCustomLinesEtc(x, y, yb, MyProject, n, TensionCrkChanged, MyBoring)
+        Call RemoveWall_PointsWithinWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR)
+        Call InsertSurface_Points(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR, n)
+        Call InsertWall_PointsForWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR)
+        Call InsertPointsForSoilZonesCustomLinesEtc(x, y, yb, designSection, n, TensionCrkChanged, MyBoring)
 
-        Call RemoveWall_PointsWithinWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR)
+        Call RemoveWall_PointsWithinWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR)
     End Sub
     Sub GenerateSlipSurfaceCustom(ByRef n As Integer, ByRef x() As Double, ByRef y() As Double, ByRef yb() As Double,
                        ByRef MySP As SlopeSearchSettings, ByRef MyStage As StageListHelpers.StageSettings,
                             ByVal aL As Double, ByVal aT As Double, ByVal aR As Double, ByVal SurfaceType As Integer,
-                       ByRef Wall As WallAnalysis.RetainingWall, ByRef MyProject As SummaryTableBuilder.DesignSection,
+                       ByRef Wall As WallAnalysis.RetainingWall, ByRef designSection As SummaryTableBuilder.DesignSection,
                        ByRef SearchR_x() As Double, ByRef SearchR_y() As Double,
                        ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef MyBoring As BoringHelpers.Boring,
                        ByRef MyList As List(Of EarthPressure.SoilLayer2), ByRef TensionCrkChanged As Boolean,
@@ -246,7 +246,7 @@ exitt:
         Dim blnJustRotatedXY As Boolean = True
 
         blnJustRotatedXY = False
-        Call GenerateCustomSurface(n, x, y, SearchR_x, SearchR_y, MySP, MyProject, LineCritSurf, SurfaceType)
+        Call GenerateCustomSurface(n, x, y, SearchR_x, SearchR_y, MySP, designSection, LineCritSurf, SurfaceType)
 
 
         Dim uu As Integer
@@ -267,18 +267,18 @@ exitt:
 
         Dim yy As Double
         For uu = LeftL To LeftR
-            yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(uu), MyProject, RegOptions)
+            yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(uu), designSection, RegOptions)
             y(uu) = Math.Min(y(uu), yy)
         Next
         Dim uU2 As Integer
         If SurfaceType <= 0 Then
 
-            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(0).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = MyProject.Walls(0).Stages(n).RightSurface(0).X
-            ElseIf MyProject.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
-                x(EndIdx) = Math.Round(MyProject.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2))
+            If Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(designSection.Walls(0).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = designSection.Walls(0).Stages(n).RightSurface(0).X
+            ElseIf designSection.UseRightWall AndAlso Math.Round(x(EndIdx), BinaryResources.GetInt(2)) = Math.Round(designSection.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2)) Then
+                x(EndIdx) = Math.Round(designSection.Walls(1).Stages(n).RightSurface(0).X, BinaryResources.GetInt(2))
             Else
-                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), MyProject, RegOptions)
+                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), designSection, RegOptions)
                 uU2 = SearchR_x.GetUpperBound(0)
                 For uu = 1 To uU2
                     If Math.Round(SearchR_x(uu), BinaryResources.GetInt(15)) = Math.Round(x(EndIdx), BinaryResources.GetInt(15)) Then
@@ -293,11 +293,11 @@ exitt:
             End If
 
         Else
-            If x(EndIdx) = MyProject.Walls(0).MyWall.X Then
-            ElseIf MyProject.UseRightWall AndAlso x(EndIdx) = MyProject.Walls(1).MyWall.X Then
+            If x(EndIdx) = designSection.Walls(0).MyWall.X Then
+            ElseIf designSection.UseRightWall AndAlso x(EndIdx) = designSection.Walls(1).MyWall.X Then
 
             Else
-                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), MyProject, RegOptions)
+                yy = SurfaceCalculations.Y_SurfaceGeneral(n, x(EndIdx), designSection, RegOptions)
                 For uu = SearchR_x.GetUpperBound(0) To 1 Step -1
                     If Math.Round(SearchR_x(uu), BinaryResources.GetInt(15)) = Math.Round(x(EndIdx), BinaryResources.GetInt(15)) Then
                         If SearchR_x(uu) = SearchR_x(uu - 1) Then
@@ -312,12 +312,12 @@ exitt:
         End If
 exitt:
 
-        Call TensionCrack_AdjustSurface(x, y, MyProject, CodeSet, MyBoring, n, MyList, MySP, SurfaceType, TensionCrkChanged, IsBlockArrowChanged, RegOptions)
+        Call TensionCrack_AdjustSurface(x, y, designSection, CodeSet, MyBoring, n, MyList, MySP, SurfaceType, TensionCrkChanged, IsBlockArrowChanged, RegOptions)
 
-        Call RemoveWall_PointsWithinWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR)
-        Call InsertSurface_Points(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR, n)
-        Call InsertWall_PointsForWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, MyProject, blnJustRotatedXY, ActRot, PasRot, axL, axR)
-        Call InsertPointsForSoilZonesCustomLinesEtc(x, y, yb, MyProject, n, TensionCrkChanged, MyBoring)
+        Call RemoveWall_PointsWithinWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR)
+        Call InsertSurface_Points(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR, n)
+        Call InsertWall_PointsForWalls(x, y, yb, MySP, aL, aT, aR, SurfaceType, designSection, blnJustRotatedXY, ActRot, PasRot, axL, axR)
+        Call InsertPointsForSoilZonesCustomLinesEtc(x, y, yb, designSection, n, TensionCrkChanged, MyBoring)
 
     End Sub
 

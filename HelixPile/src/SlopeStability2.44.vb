@@ -14,14 +14,14 @@ Partial Module SlopeStability2
                        ByRef loads As WallAnalysis.RetainingWall, ByRef upwall As Integer,
                        ByRef MYLATERAL As List(Of EarthPressure.SoilLayer2),
                        ByRef mESF As SoilCodeDefaults.SoilCodeSet,
-                       ByRef MyProject As SummaryTableBuilder.DesignSection,
+                       ByRef designSection As SummaryTableBuilder.DesignSection,
                        ByRef IsElement As Boolean, ByRef UseSoilMass As Boolean,
                        ByRef myMsg As WallAnalysis.WallSolver,
                        ByRef Slab As CountryLookup.ProjectModel) As Double
 
             If IsElement Then
-                MyProject.SurfaceLines(0).GenerateEquivalentBoringAtX(
-                     j, EL1, MyProject, contain, MYLATERAL, Slab)
+                designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(
+                     j, EL1, designSection, contain, MYLATERAL, Slab)
             End If
             Dim deltaE(0 To vertical_n) As Double
             Dim Fi(0 To vertical_n) As Double
@@ -41,11 +41,11 @@ Partial Module SlopeStability2
                 Case 1
                     DepthPM = BinaryResources.GetDouble(86)
                 Case Is >= 2
-                    DepthPM = BinaryResources.GetDouble(9) / MyProject.ProjectInfo.Offset
+                    DepthPM = BinaryResources.GetDouble(9) / designSection.ProjectInfo.Offset
             End Select
 
             DE = (EL3 - EL2) / vertical_n
-            myWaterEL = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).Stages(j))
+            myWaterEL = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, designSection.Walls(0).Stages(j))
             deltaE(0) = EL3
             For ii = 0 To vertical_n
                 deltaE(ii) = EL3 - DE * ii
@@ -54,23 +54,23 @@ Partial Module SlopeStability2
             For ii = 0 To vertical_n
                 ' Calculate the Force on the end of the slice in terms of the soil below the soil surface
                 _Mysoil = UnitConversions.SoilAt_XYZ(j, EL1, deltaE(ii), Mysoil, contain, loads, MYLATERAL, mESF,
-                                                     False, MyProject, False, UseSoilMass, UseMass, Slab.Slabs, Slab, 0)
+                                                     False, designSection, False, UseSoilMass, UseMass, Slab.Slabs, Slab, 0)
                 Fi(ii) = _Mysoil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 coh(ii) = _Mysoil.Cohesion / DepthPM
                 V = FlowBoundaryHelpers.Water_UatXYZ(j, GW, loads, Mysoil, Mysoil, EL1,
-                                                     deltaE(ii), 0, upwall, MyProject.ProjectInfo,
-                                                     MyProject, myMsg, Slab)
+                                                     deltaE(ii), 0, upwall, designSection.ProjectInfo,
+                                                     designSection, myMsg, Slab)
 
                 l(ii) = SurfaceCalculations.SVE(
                           Slab.Slabs, j, EL1, deltaE(ii), myWaterEL, V, Mysoil, contain, loads,
-                          True, upwall, MYLATERAL, MyProject, False, MyProject.UseCustomLineMode,
+                          True, upwall, MYLATERAL, designSection, False, designSection.UseCustomLineMode,
                           mESF, True, Slab)
                 Select Case i
 
                     Case Is = 0 ' Auto Calculation of K0
                         nLayer = UnitConversions.LayerAt_XYZ(j, EL1, deltaE(ii),
                                                     Mysoil, contain, loads,
-                                                    MyProject, False, Slab.Sleeves, Slab)
+                                                    designSection, False, Slab.Sleeves, Slab)
                         If (nLayer > 0) Then
                             Kp(ii) = contain.Layers(nLayer).Ko
                         Else
@@ -114,15 +114,15 @@ Partial Module SlopeStability2
                        ByVal contain As BoringHelpers.Boring,
                        ByRef loads As WallAnalysis.RetainingWall, ByRef upwall As Integer,
                        ByRef MYLATERAL As List(Of EarthPressure.SoilLayer2),
-                       ByRef mESF As SoilCodeDefaults.SoilCodeSet, ByRef MyProject As SummaryTableBuilder.DesignSection,
+                       ByRef mESF As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection,
                        ByRef IsElement As Boolean,
                        ByRef UseSoilMass As Boolean,
                        ByRef myMsg As WallAnalysis.WallSolver,
                        ByRef slab As CountryLookup.ProjectModel) As Double
 
             If IsElement Then
-                MyProject.SurfaceLines(0).GenerateEquivalentBoringAtX(
-                    j, EL1, MyProject, contain, MYLATERAL, slab)
+                designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(
+                    j, EL1, designSection, contain, MYLATERAL, slab)
             End If
 
             Dim deltaE(0 To vertical_n) As Double
@@ -141,11 +141,11 @@ Partial Module SlopeStability2
                 Case 1
                     DEFAULTOU = BinaryResources.GetDouble(86)
                 Case Is >= 2
-                    DEFAULTOU = BinaryResources.GetDouble(9) / MyProject.ProjectInfo.Offset
+                    DEFAULTOU = BinaryResources.GetDouble(9) / designSection.ProjectInfo.Offset
             End Select
 
             Dim DE As Double = (EL3 - EL2) / vertical_n
-            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).Stages(j))
+            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, designSection.Walls(0).Stages(j))
             deltaE(0) = EL3
             For ii = 0 To vertical_n
                 deltaE(ii) = EL3 - DE * ii
@@ -154,21 +154,21 @@ Partial Module SlopeStability2
             For ii = 0 To vertical_n
 
                 _Mysoil = UnitConversions.SoilAt_XYZ(j, EL1, deltaE(ii), Mysoil, contain, loads, MYLATERAL, mESF,
-                                                     False, MyProject, False, UseSoilMass, UseMass, slab.Slabs, slab, 0)
+                                                     False, designSection, False, UseSoilMass, UseMass, slab.Slabs, slab, 0)
                 Fi(ii) = _Mysoil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 coh(ii) = _Mysoil.Cohesion / DEFAULTOU
                 V(ii) = FlowBoundaryHelpers.Water_UatXYZ(j, GW, loads, Mysoil, Mysoil, EL1, deltaE(ii), 0,
-                    upwall, MyProject.ProjectInfo, MyProject,
+                    upwall, designSection.ProjectInfo, designSection,
                      myMsg, slab)
                 l(ii) = SurfaceCalculations.SVE(
                     slab.Slabs, j, EL1, deltaE(ii), myWaterEL, V(ii), Mysoil, contain, loads,
-                      True, upwall, MYLATERAL, MyProject, True, MyProject.UseCustomLineMode,
+                      True, upwall, MYLATERAL, designSection, True, designSection.UseCustomLineMode,
                       SoilCodeDefaults.Columns(0), False, slab)
 
                 Select Case i
                     Case 0 ' Auto Calculation of K0
                         nLayer = UnitConversions.LayerAt_XYZ(j, EL1, deltaE(ii),
-                                                    Mysoil, contain, loads, MyProject,
+                                                    Mysoil, contain, loads, designSection,
                                                     False, slab.Sleeves, slab)
                         If (nLayer > 0) Then
                             Kp(ii) = contain.Layers(nLayer).Ko
@@ -208,14 +208,14 @@ Partial Module SlopeStability2
                        ByVal contain As BoringHelpers.Boring,
                        ByRef loads As WallAnalysis.RetainingWall, ByRef upwall As Integer,
                        ByRef MYLATERAL As List(Of EarthPressure.SoilLayer2),
-                       ByRef mESF As SoilCodeDefaults.SoilCodeSet, ByRef MyProject As SummaryTableBuilder.DesignSection,
+                       ByRef mESF As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection,
                        ByRef IsElement As Boolean, ByRef UseSoilMass As Boolean,
                        ByRef myMsg As WallAnalysis.WallSolver,
                        ByRef Slab As CountryLookup.ProjectModel) As Double
 
             If IsElement Then
-                MyProject.SurfaceLines(0).GenerateEquivalentBoringAtX(
-                     j, EL1, MyProject, contain, MYLATERAL, Slab)
+                designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(
+                     j, EL1, designSection, contain, MYLATERAL, Slab)
             End If
 
             Dim deltaE(0 To vertical_n) As Double
@@ -234,11 +234,11 @@ Partial Module SlopeStability2
                 Case 1
                     DEFAULTOU = BinaryResources.GetDouble(86)
                 Case Is >= 2
-                    DEFAULTOU = BinaryResources.GetDouble(9) / MyProject.ProjectInfo.Offset
+                    DEFAULTOU = BinaryResources.GetDouble(9) / designSection.ProjectInfo.Offset
             End Select
 
             Dim DE As Double = (EL3 - EL2) / vertical_n
-            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).Stages(j))
+            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, designSection.Walls(0).Stages(j))
             deltaE(0) = EL3
             For ii = 0 To vertical_n
                 deltaE(ii) = EL3 - DE * ii
@@ -247,22 +247,22 @@ Partial Module SlopeStability2
             For ii = 0 To vertical_n
 
                 _Mysoil = UnitConversions.SoilAt_XYZ(j, EL1, deltaE(ii), Mysoil, contain, loads, MYLATERAL, mESF,
-                                                     False, MyProject, False, UseSoilMass, UseMass, Slab.Slabs, Slab, 0)
+                                                     False, designSection, False, UseSoilMass, UseMass, Slab.Slabs, Slab, 0)
                 Fi(ii) = _Mysoil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 coh(ii) = _Mysoil.Cohesion / DEFAULTOU
 
                 V(ii) = FlowBoundaryHelpers.Water_UatXYZ(j, GW, loads, Mysoil, Mysoil, EL1, deltaE(ii), 0,
-                    upwall, MyProject.ProjectInfo, MyProject,
+                    upwall, designSection.ProjectInfo, designSection,
                     myMsg, Slab)
                 l(ii) = SurfaceCalculations.SVE(
                   Slab.Slabs, j, EL1, deltaE(ii), myWaterEL, V(ii), Mysoil, contain, loads,
-                       True, upwall, MYLATERAL, MyProject, True, MyProject.UseCustomLineMode,
+                       True, upwall, MYLATERAL, designSection, True, designSection.UseCustomLineMode,
                        mESF, True, Slab)
 
                 Select Case i
                     Case Is = 0 ' Auto Calculation of K0
                         nLayer = UnitConversions.LayerAt_XYZ(j, EL1, deltaE(ii),
-                                                    Mysoil, contain, loads, MyProject,
+                                                    Mysoil, contain, loads, designSection,
                                                     False, Slab.Sleeves, Slab)
                         If (nLayer > 0) Then
                             Kp(ii) = contain.Layers(nLayer).Ko
@@ -290,14 +290,14 @@ Partial Module SlopeStability2
         End Function
 
 
-        Public Function WallTranferLength(ByRef i As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection,
+        Public Function WallTranferLength(ByRef i As Integer, ByRef designSection As SummaryTableBuilder.DesignSection,
                                         ByRef j As Integer, ByRef EL3 As Double, ByRef contain As BoringHelpers.Boring,
                                         ByRef MYLATERAL As List(Of EarthPressure.SoilLayer2), ByRef mESF As SoilCodeDefaults.SoilCodeSet, ByRef UseSoilMassParameters As Boolean,
                                         ByRef myMsg As FileUtilities.LogFile, ByRef IsElement As Boolean, ByRef mywall() As WallDesign.Wall, ByRef Slab As CountryLookup.ProjectModel)
 
-            Dim iGradient As Double = MyProject.Walls(j).Stages(i).WallTopActive
-            Dim iTop = MyProject.Walls(j).Stages(i).WallBottomActive
-            Dim iBottom As Double = Math.Min(MyProject.Walls(j).Stages(i).LeftSurface(MyProject.Walls(j).Stages(i).LeftSurface.GetUpperBound(0)).Y, MyProject.Walls(j).Stages(i).RightSurface(0).Y)
+            Dim iGradient As Double = designSection.Walls(j).Stages(i).WallTopActive
+            Dim iTop = designSection.Walls(j).Stages(i).WallBottomActive
+            Dim iBottom As Double = Math.Min(designSection.Walls(j).Stages(i).LeftSurface(designSection.Walls(j).Stages(i).LeftSurface.GetUpperBound(0)).Y, designSection.Walls(j).Stages(i).RightSurface(0).Y)
             Dim iMsg As String
             Dim iT As Double = iTop
             Dim Wall_nk, TxA, WCs, StiffRatio, iSpacing As Double
@@ -307,16 +307,16 @@ Partial Module SlopeStability2
                 iT = iTop
             Else
                 Dim iBoringTempData As New WallAnalysis.WallSolver
-                iBoringTempData = MyProject.Walls(j).Settings
+                iBoringTempData = designSection.Walls(j).Settings
                 Dim iWall As New WallDesign.Wall
-                iWall = MyProject.GetWallSection(j, Slab)
+                iWall = designSection.GetWallSection(j, Slab)
                 SlopeStability.WINPARA_SetDefaultWallMaterial(iWall, j, Nothing, TxA,
                                 Slab.Concrete, Slab.Steel, 0, Slab.StructuralMaterials, Slab.RebarSteel)
-                Dim iWallSection As WallDesign.Wall = MyProject.GetWallSection(j, Slab)
-                Wall_nk = SlopeStability.PAR_GEN_WALL_TH(iWallSection, TxA, MyProject.ProjectInfo.UnitSystem, MyProject.ProjectInfo, iMsg,
-                                TextDecoder.Decode("", 60794), False, 0, MyProject.Walls(j).MyWall, Slab, False)
+                Dim iWallSection As WallDesign.Wall = designSection.GetWallSection(j, Slab)
+                Wall_nk = SlopeStability.PAR_GEN_WALL_TH(iWallSection, TxA, designSection.ProjectInfo.UnitSystem, designSection.ProjectInfo, iMsg,
+                                TextDecoder.Decode("", 60794), False, 0, designSection.Walls(j).MyWall, Slab, False)
                 Wall_nk = (Wall_nk ^ BinaryResources.GetDouble(43) / BinaryResources.GetDouble(95))
-                iSpacing = MyProject.Walls(j).MyWall.WallSpacing()
+                iSpacing = designSection.Walls(j).MyWall.WallSpacing()
                 ' Assume all usefull nodes are Between top and bottom of the wall
                 ' based on the first input data
                 Dim nodeTop, nodeBottom As Integer
@@ -333,8 +333,8 @@ Partial Module SlopeStability2
                 Dim iSoil As EarthPressure.SoilLayer2 = Nothing
                 Dim Ks() As Double = New Double(nodeBottom) {}
                 ' Calculate the active effect of Base, developed at the first step
-                If MyProject.BaseWallIsActive(j, i) Then
-                    Dim iActiveWallTop As Double = MyProject.Walls(j).MyWall.Top - MyProject.Walls(j).MyWall.L
+                If designSection.BaseWallIsActive(j, i) Then
+                    Dim iActiveWallTop As Double = designSection.Walls(j).MyWall.Top - designSection.Walls(j).MyWall.L
                     For ii = nodeTop To nodeBottom
                         ' if EL is between top and height
                         If iBoringTempData.RES.EL(ii) <= iBoringTempData.RES.Top And
@@ -346,7 +346,7 @@ Partial Module SlopeStability2
                 Select Case iWall.WallType
                     Case 0
                         WCs = iWall.Width
-                        If Not (iWall.UseReinforcement) Then WCs = iWall.Beam.D * MyProject.ProjectInfo.Span
+                        If Not (iWall.UseReinforcement) Then WCs = iWall.Beam.D * designSection.ProjectInfo.Span
                         StiffRatio = iWall.S / (BinaryResources.GetDouble(43) * WCs)
                         StiffRatio = Math.Min(StiffRatio, BinaryResources.GetDouble(9))
                     Case 1, 4, 5, 6, 7, 8, 9
@@ -357,8 +357,8 @@ Partial Module SlopeStability2
                         StiffRatio = iWall.S / (BinaryResources.GetDouble(43) * WCs)
                         StiffRatio = Math.Min(StiffRatio, BinaryResources.GetDouble(9))
                 End Select
-                If MyProject.Anchors.Count <> 0 Then
-                    Dim nAnchor As Integer = MyProject.Anchors.Count - 1
+                If designSection.Anchors.Count <> 0 Then
+                    Dim nAnchor As Integer = designSection.Anchors.Count - 1
                     Dim TLAnchor() As Double = New Double(nAnchor) {}
                     Dim TLxA() As Double = New Double(nAnchor) {}
                     Dim TxAAnchor() As Double = New Double(nAnchor) {}
@@ -368,23 +368,23 @@ Partial Module SlopeStability2
                     Dim StrMsg() As String = New String(nAnchor) {}
                     ' calculate the Wall effect of DoubleAnchor which effects on wall, developed at the second step
                     For iAnchor = 0 To nAnchor
-                        If MyProject.Anchors(iAnchor).IsActive(i) = True And
-                            MyProject.Anchors(iAnchor).WallIndex = j Then
+                        If designSection.Anchors(iAnchor).IsActive(i) = True And
+                            designSection.Anchors(iAnchor).WallIndex = j Then
                             Active(iAnchor) = True
-                            T(iAnchor) = MyProject.Anchors(iAnchor).Top
-                            B(iAnchor) = MyProject.Anchors(iAnchor).Bottom
+                            T(iAnchor) = designSection.Anchors(iAnchor).Top
+                            B(iAnchor) = designSection.Anchors(iAnchor).Bottom
                             SlopeStability.WINPARA_SetDefaultWallMaterial(
-                            mywall(MyProject.Anchors(iAnchor).WallProperty(i)), j, StrMsg(iAnchor), TLAnchor(iAnchor),
+                            mywall(designSection.Anchors(iAnchor).WallProperty(i)), j, StrMsg(iAnchor), TLAnchor(iAnchor),
                                                 Slab.Concrete, Slab.Steel, 0, Slab.StructuralMaterials, Slab.RebarSteel)
-                            TLxA(iAnchor) = SlopeStability.PAR_GEN_WALL_TH(mywall(MyProject.Anchors(iAnchor).WallProperty(i)),
-                                                          TLAnchor(iAnchor), MyProject.ProjectInfo.UnitSystem, MyProject.ProjectInfo, iMsg,
-                                                          TextDecoder.Decode("", 60794), False, 0, MyProject.Walls(j).MyWall, Slab, False)
+                            TLxA(iAnchor) = SlopeStability.PAR_GEN_WALL_TH(mywall(designSection.Anchors(iAnchor).WallProperty(i)),
+                                                          TLAnchor(iAnchor), designSection.ProjectInfo.UnitSystem, designSection.ProjectInfo, iMsg,
+                                                          TextDecoder.Decode("", 60794), False, 0, designSection.Walls(j).MyWall, Slab, False)
                             TxAAnchor(iAnchor) = TLxA(iAnchor) ^ BinaryResources.GetDouble(43) *
                             TLAnchor(iAnchor) / (BinaryResources.GetDouble(95) * TxA)
                             For ii = nodeTop To nodeBottom
                                 ' if EL is between top and height
-                                If iBoringTempData.RES.EL(ii) <= MyProject.Anchors(iAnchor).Top And
-                                    iBoringTempData.RES.EL(ii) >= MyProject.Anchors(iAnchor).Bottom Then
+                                If iBoringTempData.RES.EL(ii) <= designSection.Anchors(iAnchor).Top And
+                                    iBoringTempData.RES.EL(ii) >= designSection.Anchors(iAnchor).Bottom Then
                                     EL_Tr(ii) += TxAAnchor(iAnchor)
                                 End If
                             Next
@@ -393,18 +393,18 @@ Partial Module SlopeStability2
                 End If
                 kk = -1
                 iT = iTop
-                WCs = WCs * MyProject.ProjectInfo.Scale
+                WCs = WCs * designSection.ProjectInfo.Scale
                 For ii = nodeTop To nodeBottom
                     If iBoringTempData.RES.EL(ii) > iTop Then
                         iSoil = UnitConversions.SoilAt_XYZ_DS(i,
-                                MyProject.Walls(j).MyWall.X, iBoringTempData.RES.EL(ii), MyProject, contain,
-                                                       MYLATERAL, mESF, True, MyProject.UseCustomLineMode, UseSoilMassParameters, False, Slab.Slabs, Slab, 0)
+                                designSection.Walls(j).MyWall.X, iBoringTempData.RES.EL(ii), designSection, contain,
+                                                       MYLATERAL, mESF, True, designSection.UseCustomLineMode, UseSoilMassParameters, False, Slab.Slabs, Slab, 0)
                         Ks(ii) = iSoil.Ks_Nails
                         If Ks(ii) <= 0 Then Ks(ii) = iSoil.ElasticModulus
                         Ks(ii) *= (StiffRatio / mESF.Cases(0).F_EksB)
                         EL_Tr(ii) *= iSpacing
-                        EL_Tr(ii) *= (MyProject.ProjectInfo.Scale ^ BinaryResources.GetDouble(15))  ' Effect of Wall Modulus of Elasticity
-                        LTR(ii) = CalcTransferLengthGeneral(EL_Tr(ii), Ks(ii), TxA, WCs, MyProject.ProjectInfo)
+                        EL_Tr(ii) *= (designSection.ProjectInfo.Scale ^ BinaryResources.GetDouble(15))  ' Effect of Wall Modulus of Elasticity
+                        LTR(ii) = CalcTransferLengthGeneral(EL_Tr(ii), Ks(ii), TxA, WCs, designSection.ProjectInfo)
                         X_Tr(ii) = Math.Min(iBoringTempData.RES.EL(ii), iBottom) - LTR(ii)
                         If X_Tr(ii) > iT Then
                             iT = Math.Max(iT, X_Tr(ii))
@@ -414,15 +414,15 @@ Partial Module SlopeStability2
                 Next ii
                 If kk >= 0 Then
                     ii = kk
-                    iMsg = "<br> User's Wall Transfer length at L " & CStr(j) & " at El " & CStr(Math.Round(iT, 3)) & " " & MyProject.ProjectInfo.Panel & "<br>"
-                    iMsg &= " is calculated based on Kw at El. " & CStr(Math.Round(EL_Tr(ii), 4)) & MyProject.ProjectInfo.Primer & "<br>"
-                    iMsg &= " is calculated based on Kw remaining in EL." & CStr(Math.Round(Ks(ii), 2)) & MyProject.ProjectInfo.Material & TextDecoder.Decode("", 62897) & MyProject.ProjectInfo.Panel & "<hr width=" & Chr(34) & "20%" & Chr(34) & " align=" & Chr(34) & "left" & Chr(34) & ">"
+                    iMsg = "<br> User's Wall Transfer length at L " & CStr(j) & " at El " & CStr(Math.Round(iT, 3)) & " " & designSection.ProjectInfo.Panel & "<br>"
+                    iMsg &= " is calculated based on Kw at El. " & CStr(Math.Round(EL_Tr(ii), 4)) & designSection.ProjectInfo.Primer & "<br>"
+                    iMsg &= " is calculated based on Kw remaining in EL." & CStr(Math.Round(Ks(ii), 2)) & designSection.ProjectInfo.Material & TextDecoder.Decode("", 62897) & designSection.ProjectInfo.Panel & "<hr width=" & Chr(34) & "20%" & Chr(34) & " align=" & Chr(34) & "left" & Chr(34) & ">"
                     iMsg &= "<br> the user's wall transfer length=" & CStr(mESF.Cases(0).F_EksB) & "<br>"
-                    iMsg &= "<br> similar transfer length at El " & CStr(Math.Round(LTR(ii), 3)) & MyProject.ProjectInfo.Panel & "<br>"
+                    iMsg &= "<br> similar transfer length at El " & CStr(Math.Round(LTR(ii), 3)) & designSection.ProjectInfo.Panel & "<br>"
                     If Not myMsg Is Nothing Then
                         myMsg.WriteMSG(iMsg)
                     End If
-                    iTempEL = iBottom - MyProject.Walls(j).Stages(i).bl - LTR(kk)
+                    iTempEL = iBottom - designSection.Walls(j).Stages(i).bl - LTR(kk)
                     iT = Math.Min(iT, iTempEL)
                     iT = Math.Max(iT, iTop)
                 End If

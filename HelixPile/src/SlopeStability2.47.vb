@@ -9,7 +9,7 @@ Partial Friend Module SlopeStability2
         ''' with the lowest factor of safety.
         ''' </summary>
         Public Sub AnalyzeSlopeStabilityGeneticEvolution(ByRef case_no As Integer,
-                                                        ByRef SLIDE_Project_NEW As SummaryTableBuilder.DesignSection,
+                                                        ByRef designSection As SummaryTableBuilder.DesignSection,
                                                         ByRef SoilCodes As SoilCodeDefaults.SoilCodeSet,
                                                         ByRef AnalysisNo As Integer,
                                                         ByRef boringData As BoringHelpers.Boring,
@@ -78,12 +78,12 @@ Partial Friend Module SlopeStability2
             ReDim NEW_POPULATION(AUTO_POPULATIONSIZE - 1)
             ReDim FORCE_NEW_POPULATION(AUTO_POPULATIONSIZE - 1)
 
-            If SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).user_surf_input Then
+            If designSection.Walls(BinaryResources.GetInt(1)).Stages(case_no).user_surf_input Then
 
-                sliding_surface = GenerateSlidingSurfaceFromInitialLine(SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).MainSurfaceLine, SLIDE_Project_NEW, case_no, AnalysisNo)
+                sliding_surface = GenerateSlidingSurfaceFromInitialLine(designSection.Walls(BinaryResources.GetInt(1)).Stages(case_no).MainSurfaceLine, designSection, case_no, AnalysisNo)
                 If Not (sliding_surface Is Nothing) Then
 
-                    AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                    AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                               SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                               minFS, minFS_reinforced, sliding_surface, DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                               BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
@@ -116,14 +116,14 @@ Partial Friend Module SlopeStability2
                         x_left = AUTO_Opts.AUTO_XLmin + (incr_left_x * col)
                         x_right = AUTO_Opts.AUTO_XRmax + (incr_right_x * row)
                         new_initial_surface = New SurfaceLineModule.SurfaceLine
-                        new_initial_surface_valid = SlopeStability2.GenerateReasonableCustomSurfaceNew(case_no, SLIDE_Project_NEW, x_left, x_right, new_initial_surface, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
+                        new_initial_surface_valid = SlopeStability2.GenerateReasonableCustomSurfaceNew(case_no, designSection, x_left, x_right, new_initial_surface, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
                         If Not new_initial_surface_valid Then
-                            new_initial_surface_valid = SlopeStability2.GenerateReasonableCustomSurface(case_no, SLIDE_Project_NEW, x_left, x_right, new_initial_surface, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
+                            new_initial_surface_valid = SlopeStability2.GenerateReasonableCustomSurface(case_no, designSection, x_left, x_right, new_initial_surface, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
                         End If
                         If new_initial_surface_valid Then
                             If SlopeSurfaceMeetsAngleLimitCriteria(new_initial_surface, slopeX, slopeY, AUTO_Opts) Then
 
-                                AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                                AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                                           SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                                           minFS, minFS_reinforced, new_initial_surface, DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                                           BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
@@ -158,7 +158,7 @@ Partial Friend Module SlopeStability2
                 gaTextBoxOutput = TextDecoder.Decode("", 62331) & case_no & TextDecoder.Decode("", 60423)
                 UnitConversions.ProjectName = gaTextBoxOutput
                 UnitConversions.Update_TXTbox(tbxSlopeStab, gaTextBoxOutput)
-                GenerateEnhancedSoftLayerExplorationSurfaces(AUTO_Opts, SLIDE_Project_NEW, case_no, AnalysisNo,
+                GenerateEnhancedSoftLayerExplorationSurfaces(AUTO_Opts, designSection, case_no, AnalysisNo,
                                 SoilCodes, boringData, soilLayers, project, AUTO_Opts.AUTO_nP, soil_nail_ground_surface_pop,
                                 slopeX, slopeY)
                 If soil_nail_ground_surface_pop.Count > BinaryResources.GetInt(1) Then
@@ -172,13 +172,13 @@ Partial Friend Module SlopeStability2
                     For Each soil_nail_ground_surface As SurfaceLineModule.SurfaceLine In soil_nail_ground_surface_pop
                         Try
                             If SlopeSurfaceMeetsAngleLimitCriteria(soil_nail_ground_surface, slopeX, slopeY, AUTO_Opts) Then
-                                AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                                AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                                           SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                                           minFS, minFS_reinforced, soil_nail_ground_surface, DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                                           BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                                           logFile, UnitsFT, project.Walls, project)
                                 If Me.HasResult Then
-                                    If BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                                    If BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                                         soil_nail_ground_surface_pop_sort.Add(soil_nail_ground_surface)
                                         soil_nail_ground_surface_fs_sort.Add(Me.FactorOfSafety)
 
@@ -230,13 +230,13 @@ Partial Friend Module SlopeStability2
                 ElseIf p <= AUTO_ELITESIZE AndAlso soil_nail_ground_surface_pop.Count > p - BinaryResources.GetInt(0) Then
                     soil_nail_ground_surface_pop(p - BinaryResources.GetInt(0)).Copy(soil_nail_ground_surface_pop(p - BinaryResources.GetInt(0)), POPULATION(p))
                     exploration_success_count += BinaryResources.GetInt(0)
-                    AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                    AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                               SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                               minFS, minFS_reinforced, POPULATION(p), DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                               BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                               logFile, UnitsFT, project.Walls, project)
 
-                    If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                    If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                         FORCE_NEW_POPULATION(p) = Me.FactorOfSafety
                         If FORCE_NEW_POPULATION(p) < minFS_User Then
                             minFS_User = FORCE_NEW_POPULATION(p)
@@ -260,18 +260,18 @@ Partial Friend Module SlopeStability2
 
                         Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
 
-                        AUTO_MovePoints(POPULATION(p), SLIDE_Project_NEW, case_no, randomPntToChoose, deltaX_l, deltaY_l,
+                        AUTO_MovePoints(POPULATION(p), designSection, case_no, randomPntToChoose, deltaX_l, deltaY_l,
                                         AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface,
-                                        slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
+                                        slopeX, slopeY, saved_point, designSection.ProjectInfo, project)
                         If SmoothedSurface Then POPULATION(p).Points(randomPntToChoose) = saved_point
                     Next
-                    AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                    AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                               SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                               minFS, minFS_reinforced, POPULATION(p), DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                               BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                               logFile, UnitsFT, project.Walls, project)
 
-                    If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                    If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                         FORCE_NEW_POPULATION(p) = Me.FactorOfSafety
                         If FORCE_NEW_POPULATION(p) < minFS_User Then
                             minFS_User = FORCE_NEW_POPULATION(p)
@@ -294,19 +294,19 @@ Partial Friend Module SlopeStability2
                         Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
 
                         Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
-                        AUTO_MovePoints(POPULATION(p), SLIDE_Project_NEW,
+                        AUTO_MovePoints(POPULATION(p), designSection,
                                         case_no, randomPntToChoose, deltaX_l, deltaY_l,
                                         AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface,
-                                        slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
+                                        slopeX, slopeY, saved_point, designSection.ProjectInfo, project)
                         If SmoothedSurface Then POPULATION(p).Points(randomPntToChoose) = saved_point
                     Next
-                    AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                    AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                               SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                               minFS, minFS_reinforced, POPULATION(p), DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                               BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                               logFile, UnitsFT, project.Walls, project)
 
-                    If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                    If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                         FORCE_NEW_POPULATION(p) = Me.FactorOfSafety
                         If FORCE_NEW_POPULATION(p) < minFS_User Then
                             minFS_User = FORCE_NEW_POPULATION(p)
@@ -382,7 +382,7 @@ Partial Friend Module SlopeStability2
                             Dim saved_point As GraphDrawing2.DataPoint = NEW_POPULATION(p).Points(pp)
                             Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
                             Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
-                            AUTO_MovePoints(NEW_POPULATION(p), SLIDE_Project_NEW, case_no, pp, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
+                            AUTO_MovePoints(NEW_POPULATION(p), designSection, case_no, pp, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, designSection.ProjectInfo, project)
                             If Not SmoothedSurface Then
                                 point_mutated = point_mutated + BinaryResources.GetInt(0)
                             Else
@@ -397,7 +397,7 @@ Partial Friend Module SlopeStability2
                         Dim saved_point As GraphDrawing2.DataPoint = NEW_POPULATION(p).Points(randompoint)
                         Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
                         Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
-                        AUTO_MovePoints(NEW_POPULATION(p), SLIDE_Project_NEW, case_no, randompoint, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
+                        AUTO_MovePoints(NEW_POPULATION(p), designSection, case_no, randompoint, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, designSection.ProjectInfo, project)
                         If SmoothedSurface Then
                             NEW_POPULATION(p).Points(randompoint) = saved_point
                         End If
@@ -419,13 +419,13 @@ Partial Friend Module SlopeStability2
 
                 For q As Integer = BinaryResources.GetInt(1) To AUTO_POPULATIONSIZE - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                     If q >= AUTO_ELITESIZE Then
-                        AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                        AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                                   SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                                   minFS, minFS_reinforced, POPULATION(q), DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                                   BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                                   logFile, UnitsFT, project.Walls, project)
 
-                        If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                        If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                             FORCE_NEW_POPULATION(q) = Me.FactorOfSafety
 
                             If FORCE_NEW_POPULATION(q) < minFS_User Then
@@ -434,9 +434,9 @@ Partial Friend Module SlopeStability2
                                 local_fs_tracking = BinaryResources.GetInt(1)
                                 Copy(Me, Analysis)
                                 CopySlices(Me, Analysis)
-                                CopySoilNailForceToSoilNails(case_no, Me, SLIDE_Project_NEW)
+                                CopySoilNailForceToSoilNails(case_no, Me, designSection)
                                 Analysis.DR_Side = AnalysisNo
-                                SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).results_valid = CBool(BinaryResources.GetInt(0))
+                                designSection.Walls(BinaryResources.GetInt(1)).Stages(case_no).results_valid = CBool(BinaryResources.GetInt(0))
                                 gaTextBoxOutput = TextDecoder.Decode("", 62331) & case_no & TextDecoder.Decode("", 62779) & AUTO_GENERATIONCOUNT & TextDecoder.Decode("", 63325) & Math.Round(minFS_User, BinaryResources.GetInt(15)) & vbCrLf
                                 UnitConversions.ProjectName = gaTextBoxOutput
                                 UnitConversions.Update_TXTbox(tbxSlopeStab, gaTextBoxOutput)
@@ -481,14 +481,14 @@ Partial Friend Module SlopeStability2
 
                         If SlopeSurfaceMeetsAngleLimitCriteria(next_crit_surf_extrap, slopeX, slopeY, AUTO_Opts) Then
 
-                            AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                            AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                                       SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                                       minFS, minFS_reinforced, next_crit_surf_extrap, DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                                       BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                                       logFile, UnitsFT, project.Walls, project)
 
                             If Me.HasResult Then
-                                If BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                                If BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                                     If Me.FactorOfSafety < minFS_User Then
                                         minFS_User = Me.FactorOfSafety
 
@@ -499,7 +499,7 @@ Partial Friend Module SlopeStability2
                                         local_fs_tracking = BinaryResources.GetInt(1)
                                         Copy(Me, Analysis)
                                         CopySlices(Me, Analysis)
-                                        CopySoilNailForceToSoilNails(case_no, Me, SLIDE_Project_NEW)
+                                        CopySoilNailForceToSoilNails(case_no, Me, designSection)
                                         Analysis.DR_Side = AnalysisNo
                                     End If
                                 End If
@@ -521,7 +521,7 @@ Partial Friend Module SlopeStability2
                                 Dim saved_point As GraphDrawing2.DataPoint = POPULATION(target_index).Points(randomPntToChoose)
                                 Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
                                 Dim randsign As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
-                                AUTO_MovePoints(POPULATION(target_index), SLIDE_Project_NEW, case_no, randomPntToChoose, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
+                                AUTO_MovePoints(POPULATION(target_index), designSection, case_no, randomPntToChoose, deltaX_l, deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign, SmoothedSurface, slopeX, slopeY, saved_point, designSection.ProjectInfo, project)
                                 If SmoothedSurface Then POPULATION(target_index).Points(randomPntToChoose) = saved_point
                             Next
                         Next
@@ -535,15 +535,15 @@ Partial Friend Module SlopeStability2
                         Dim rand_xleft_new As Double = AUTO_Opts.AUTO_XLmin + (Rnd() * (AUTO_Opts.AUTO_XLmax - AUTO_Opts.AUTO_XLmin))
                         Dim rand_xright_new As Double = AUTO_Opts.AUTO_XRmax + (Rnd() * (AUTO_Opts.AUTO_XRmin - AUTO_Opts.AUTO_XRmax))
                         Dim new_surface_line As New SurfaceLineModule.SurfaceLine
-                        Dim new_surface_line_valid As Boolean = SlopeStability2.GenerateReasonableCustomSurfaceNew(case_no, SLIDE_Project_NEW, rand_xleft_new, rand_xright_new, new_surface_line, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
+                        Dim new_surface_line_valid As Boolean = SlopeStability2.GenerateReasonableCustomSurfaceNew(case_no, designSection, rand_xleft_new, rand_xright_new, new_surface_line, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
                         If Not new_surface_line_valid Then
-                            new_surface_line_valid = SlopeStability2.GenerateReasonableCustomSurface(case_no, SLIDE_Project_NEW, rand_xleft_new, rand_xright_new, new_surface_line, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
+                            new_surface_line_valid = SlopeStability2.GenerateReasonableCustomSurface(case_no, designSection, rand_xleft_new, rand_xright_new, new_surface_line, AUTO_Opts.AUTO_nP, AnalysisNo, SoilCodes, boringData, soilLayers, AUTO_Opts, project)
                         End If
                         If new_surface_line_valid Then
                             If SlopeSurfaceMeetsAngleLimitCriteria(new_surface_line, slopeX, slopeY, AUTO_Opts) Then
                                 new_surface_line.Copy(new_surface_line, POPULATION(q))
 
-                                Dim weak_layer_adjust As Double = IdentifyPotentialWeakLayer(SLIDE_Project_NEW, boringData, soilLayers,
+                                Dim weak_layer_adjust As Double = IdentifyPotentialWeakLayer(designSection, boringData, soilLayers,
                                     POPULATION(q).Points(BinaryResources.GetInt(1)).X, POPULATION(q).Points(POPULATION(q).Points.GetUpperBound(BinaryResources.GetInt(1))).X, case_no, project)
 
                                 Dim maxPTIndex As Integer = POPULATION(q).Points.GetUpperBound(BinaryResources.GetInt(1))
@@ -558,19 +558,19 @@ Partial Friend Module SlopeStability2
                                     Dim SmoothedSurface As Boolean = CBool(BinaryResources.GetInt(1))
 
                                     Dim randsign_r As Integer = p Mod BinaryResources.GetInt(19) + BinaryResources.GetInt(0)
-                                    AUTO_MovePoints(POPULATION(q), SLIDE_Project_NEW, case_no, p, BinaryResources.GetDouble(8), deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign_r, SmoothedSurface, slopeX, slopeY, saved_point, SLIDE_Project_NEW.ProjectInfo, project)
+                                    AUTO_MovePoints(POPULATION(q), designSection, case_no, p, BinaryResources.GetDouble(8), deltaY_l, AUTO_Opts, AUTO_OptDirX, AUTO_OptDirY, randsign_r, SmoothedSurface, slopeX, slopeY, saved_point, designSection.ProjectInfo, project)
 
                                     If SmoothedSurface Then POPULATION(q).Points(p) = saved_point
 
                                 Next
 
-                                AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                                AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                                           SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                                           minFS, minFS_reinforced, POPULATION(q), DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                                           BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                                           logFile, UnitsFT, project.Walls, project)
 
-                                If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, SLIDE_Project_NEW.ProjectInfo, ForcePostProcess) Then
+                                If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, minForce, designSection.ProjectInfo, ForcePostProcess) Then
                                     FORCE_NEW_POPULATION(q) = Me.FactorOfSafety
                                     If FORCE_NEW_POPULATION(q) < minFS_User Then
 
@@ -579,7 +579,7 @@ Partial Friend Module SlopeStability2
                                         local_fs_tracking = BinaryResources.GetInt(1)
                                         Copy(Me, Analysis)
                                         CopySlices(Me, Analysis)
-                                        CopySoilNailForceToSoilNails(case_no, Me, SLIDE_Project_NEW)
+                                        CopySoilNailForceToSoilNails(case_no, Me, designSection)
                                         Analysis.DR_Side = AnalysisNo
 
                                     End If
@@ -601,23 +601,23 @@ Partial Friend Module SlopeStability2
 
                 next_crit_surf.Copy(next_crit_surf, sliding_surface)
 
-                AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                AnalyzeSlopeStabilityCase(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                           SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                           minFS, minFS_reinforced, sliding_surface, DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                           BinaryResources.GetDouble(9), UseDynamicNail, anchor_point, no_tension, CBool(BinaryResources.GetInt(0)),
                                           logFile, UnitsFT, project.Walls, project)
 
-                CallSoilNailMobilization(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
+                CallSoilNailMobilization(case_no, designSection, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
                                          SurfVariation, total_slices_analyzed, slopeX, slopeY, auto_progress_out, terrainpoint_1, terrainpoint_2,
                                          minFS, minFS_reinforced, mobilization_surface, DrillingAndGroutingSuccess, crit_fs, rand_num_slope,
                                          UseDynamicNail, anchor_point, no_tension, logFile, UnitsFT, project)
 
                 Copy(Me, Analysis)
                 CopySlices(Me, Analysis)
-                CopySoilNailForceToSoilNails(case_no, Me, SLIDE_Project_NEW)
+                CopySoilNailForceToSoilNails(case_no, Me, designSection)
                 Analysis.DR_Side = AnalysisNo
-                SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).results_valid = CBool(BinaryResources.GetInt(0))
-                SetSlopeStabilityResultsForDS(SLIDE_Project_NEW, case_no, AUTO_Opts, Analysis)
+                designSection.Walls(BinaryResources.GetInt(1)).Stages(case_no).results_valid = CBool(BinaryResources.GetInt(0))
+                SetSlopeStabilityResultsForDS(designSection, case_no, AUTO_Opts, Analysis)
 
                 gaTextBoxOutput = TextDecoder.Decode("", 62331) & case_no & " Method Slope Convergence Min FS = " & Math.Round(minFS_User, BinaryResources.GetInt(15)) & " with: " & exploration_success_count & " Soil Nail Success!" & vbCrLf
                 UnitConversions.ProjectName = gaTextBoxOutput

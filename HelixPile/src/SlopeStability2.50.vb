@@ -1,7 +1,7 @@
 Partial Module SlopeStability2
     Partial Public Class SlopeAnalysis
 
-        Public Sub AnalyzeSlopeStabilitySimulatedAnnealing(ByRef ActivePhaseNumber As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef sideIndex As Integer, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef AutoInfo As SlopeSearchSettings, ByRef nRigidRetLayer As Integer, ByRef AS_Results As SlipPoint(,), ByRef resultAnalysis As SlopeAnalysis, ByRef TxtInfoBox As TextBox, ByRef ActiveLayerIndex As Integer, ByRef caseFlag As Boolean, ByRef surfaceSlopeSupportX() As Double, ByRef surfaceSlopeSupportY() As Double, ByRef analyzeSlopeStabilityOnly As Boolean, ByRef RWY As Double, ByRef RWX As Double, ByRef HelixPileRef As HelixPile.FormMainNew, ByRef searchLog As FileUtilities.LogFile, ByRef showErrorMsg As Boolean, ByRef projectModelData As CountryLookup.ProjectModel)
+        Public Sub AnalyzeSlopeStabilitySimulatedAnnealing(ByRef ActivePhaseNumber As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef soilCodes As SoilCodeDefaults.SoilCodeSet, ByRef sideIndex As Integer, ByRef boringData As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef AutoInfo As SlopeSearchSettings, ByRef nRigidRetLayer As Integer, ByRef AS_Results As SlipPoint(,), ByRef resultAnalysis As SlopeAnalysis, ByRef TxtInfoBox As TextBox, ByRef ActiveLayerIndex As Integer, ByRef caseFlag As Boolean, ByRef surfaceSlopeSupportX() As Double, ByRef surfaceSlopeSupportY() As Double, ByRef analyzeSlopeStabilityOnly As Boolean, ByRef RWY As Double, ByRef RWX As Double, ByRef HelixPileRef As HelixPile.FormMainNew, ByRef searchLog As FileUtilities.LogFile, ByRef showErrorMsg As Boolean, ByRef projectModelData As CountryLookup.ProjectModel)
 
             Me.StatusText = TextDecoder.Decode("", 59991)
             Dim debugThroughSearches As Boolean = (BinaryResources.GetInt(0) <> 0)
@@ -66,11 +66,11 @@ Partial Module SlopeStability2
 
             Dim hasSteepTerrain As Boolean = HasVerticalOrSteepSurface(surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo.AUTO_XLmin, AutoInfo.AUTO_XRmax, BinaryResources.GetDouble(373))
 
-            If project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).cv Then
+            If designSection.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).cv Then
                 Try
-                    Dim initialCustomSlidingSurface As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).MainSurfaceLine, project, ActivePhaseNumber, sideIndex)
+                    Dim initialCustomSlidingSurface As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(designSection.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).MainSurfaceLine, designSection, ActivePhaseNumber, sideIndex)
                     If initialCustomSlidingSurface IsNot Nothing Then
-                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                         If Me.HasResult Then
                             minForceSafetyFactor = Me.FactorOfSafety
                             currentSafetyFactor = Me.FactorOfSafety
@@ -97,7 +97,7 @@ Partial Module SlopeStability2
                     Dim exitPoints As New List(Of NodeTools.Node)
 
                     Dim steepSurfaceMaxExitPointsTriplets As Integer = BinaryResources.GetInt(19)
-                    If GenerateEntryExitPointsForSteepSurface(ActivePhaseNumber, project, AutoInfo, sideIndex, projectModelData, surfaceSlopeSupportX, surfaceSlopeSupportY, steepSurfaceMaxExitPointsTriplets, entryPoints, exitPoints) Then
+                    If GenerateEntryExitPointsForSteepSurface(ActivePhaseNumber, designSection, AutoInfo, sideIndex, projectModelData, surfaceSlopeSupportX, surfaceSlopeSupportY, steepSurfaceMaxExitPointsTriplets, entryPoints, exitPoints) Then
                         Dim maxIterSurfaces As Integer = Math.Min(BinaryResources.GetInt(42), entryPoints.Count * exitPoints.Count)
                         Dim iterationsCounter As Integer = BinaryResources.GetInt(1)
                         For i1 = BinaryResources.GetInt(1) To entryPoints.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
@@ -108,9 +108,9 @@ Partial Module SlopeStability2
 
                                 Try
                                     Dim actualSurface As New SurfaceLineModule.SurfaceLine
-                                    If GenerateReasonableCustomSurfaceFromNodes(ActivePhaseNumber, project, entryPoints(i1), exitPoints(i2), actualSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData, surfaceSlopeSupportX, surfaceSlopeSupportY, (BinaryResources.GetInt(0) <> 0)) AndAlso SlopeSurfaceMeetsAngleLimitCriteria(actualSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
+                                    If GenerateReasonableCustomSurfaceFromNodes(ActivePhaseNumber, designSection, entryPoints(i1), exitPoints(i2), actualSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData, surfaceSlopeSupportX, surfaceSlopeSupportY, (BinaryResources.GetInt(0) <> 0)) AndAlso SlopeSurfaceMeetsAngleLimitCriteria(actualSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
 
-                                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, actualSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, actualSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                                         If Me.HasResult AndAlso Me.FactorOfSafety < minForceSafetyFactor Then
                                             minForceSafetyFactor = Me.FactorOfSafety
                                             currentSafetyFactor = Me.FactorOfSafety
@@ -158,13 +158,13 @@ Partial Module SlopeStability2
 
                             Dim proposedCustomSlidingSurface As New SurfaceLineModule.SurfaceLine
 
-                            Dim surfaceGenerated As Boolean = SlopeStability2.GenerateReasonableCustomSurfaceNew(ActivePhaseNumber, project, AUTO_XL, AUTO_XR, proposedCustomSlidingSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData)
+                            Dim surfaceGenerated As Boolean = SlopeStability2.GenerateReasonableCustomSurfaceNew(ActivePhaseNumber, designSection, AUTO_XL, AUTO_XR, proposedCustomSlidingSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData)
                             If Not surfaceGenerated Then
-                                surfaceGenerated = SlopeStability2.GenerateReasonableCustomSurface(ActivePhaseNumber, project, AUTO_XL, AUTO_XR, proposedCustomSlidingSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData)
+                                surfaceGenerated = SlopeStability2.GenerateReasonableCustomSurface(ActivePhaseNumber, designSection, AUTO_XL, AUTO_XR, proposedCustomSlidingSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData)
                             End If
 
                             If surfaceGenerated AndAlso SlopeSurfaceMeetsAngleLimitCriteria(proposedCustomSlidingSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
-                                AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, proposedCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                                AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, proposedCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                                 If Me.HasResult AndAlso Me.FactorOfSafety < minForceSafetyFactor Then
                                     minForceSafetyFactor = Me.FactorOfSafety
                                     currentSafetyFactor = Me.FactorOfSafety
@@ -194,15 +194,15 @@ Partial Module SlopeStability2
 
             Dim explorationSurfaces As New List(Of SurfaceLineModule.SurfaceLine)
             If Not hasSteepTerrain Then
-                GenerateExplorationSurfacesAcrossFullRange(AutoInfo, project, ActivePhaseNumber, sideIndex, soilCodes, boringData, soilLayers, projectModelData, nP, explorationSurfaces, BinaryResources.GetInt(19), AutoInfo.UseSoftLayerExploration, surfaceSlopeSupportX, surfaceSlopeSupportY)
+                GenerateExplorationSurfacesAcrossFullRange(AutoInfo, designSection, ActivePhaseNumber, sideIndex, soilCodes, boringData, soilLayers, projectModelData, nP, explorationSurfaces, BinaryResources.GetInt(19), AutoInfo.UseSoftLayerExploration, surfaceSlopeSupportX, surfaceSlopeSupportY)
             Else
-                GenerateExplorationSurfacesForSteepTerrain(AutoInfo, project, ActivePhaseNumber, sideIndex, soilCodes, boringData, soilLayers, projectModelData, nP, explorationSurfaces, BinaryResources.GetInt(19), surfaceSlopeSupportX, surfaceSlopeSupportY)
+                GenerateExplorationSurfacesForSteepTerrain(AutoInfo, designSection, ActivePhaseNumber, sideIndex, soilCodes, boringData, soilLayers, projectModelData, nP, explorationSurfaces, BinaryResources.GetInt(19), surfaceSlopeSupportX, surfaceSlopeSupportY)
             End If
 
             For Each explorationSurface As SurfaceLineModule.SurfaceLine In explorationSurfaces
                 Try
                     If SlopeSurfaceMeetsAngleLimitCriteria(explorationSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
-                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, explorationSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, explorationSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                         If Me.HasResult AndAlso Me.FactorOfSafety < minForceSafetyFactor Then
                             minForceSafetyFactor = Me.FactorOfSafety
                             currentSafetyFactor = Me.FactorOfSafety
@@ -321,12 +321,12 @@ Partial Module SlopeStability2
 
                         Try
                             If Not hasSteepTerrain Then
-                                AUTO_MovePoints(neighbourPoint, project, ActivePhaseNumber,
+                                AUTO_MovePoints(neighbourPoint, designSection, ActivePhaseNumber,
                                                 selectedPointIndex, deltaX, deltaY,
                                                 AutoInfo, NodeDirectionX0, NodeDirectionY0, moveMode, moveRejected,
-                                                surfaceSlopeSupportX, surfaceSlopeSupportY, tempPoint, project.ProjectInfo, projectModelData)
+                                                surfaceSlopeSupportX, surfaceSlopeSupportY, tempPoint, designSection.ProjectInfo, projectModelData)
                             Else
-                                AUTO_MovePointsFollowSurface(neighbourPoint, project, ActivePhaseNumber,
+                                AUTO_MovePointsFollowSurface(neighbourPoint, designSection, ActivePhaseNumber,
                                                              selectedPointIndex, deltaX, deltaY,
                                                              AutoInfo, NodeDirectionX0, NodeDirectionY0, moveMode, moveRejected,
                                                              surfaceSlopeSupportX, surfaceSlopeSupportY, tempPoint,
@@ -370,11 +370,11 @@ Partial Module SlopeStability2
 
 
                         If SlopeSurfaceMeetsAngleLimitCriteria(neighbourPoint, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
-                            AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, neighbourPoint, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                            AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, neighbourPoint, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
 
                             nI += BinaryResources.GetInt(0)
 
-                            If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, EnergyToleranceFactor, project.ProjectInfo, debugThroughSearches) Then
+                            If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, EnergyToleranceFactor, designSection.ProjectInfo, debugThroughSearches) Then
                                 candidateSafetyFactor = Me.FactorOfSafety
 
                                 Dim ChangeInEnergy As Double = candidateSafetyFactor - currentSafetyFactor
@@ -400,9 +400,9 @@ Partial Module SlopeStability2
 
                                         Copy(Me, resultAnalysis)
                                         CopySlices(Me, resultAnalysis)
-                                        CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, project)
+                                        CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, designSection)
                                         resultAnalysis.DR_Side = sideIndex
-                                        project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
+                                        designSection.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
 
                                         Dim upperIndex As Integer = neighbourPoint.Points.GetUpperBound(BinaryResources.GetInt(1))
                                         Dim boundaryTag As String = If(movingPointIsAtBoundary AndAlso selectedPointIndex = 0, TextDecoder.Decode("", 58536), If(movingPointIsAtBoundary AndAlso selectedPointIndex = upperIndex, TextDecoder.Decode("", 62936), ""))
@@ -441,7 +441,7 @@ Partial Module SlopeStability2
                         ForceExplorationOfBoundaries(neighbourPoint, AutoInfo, tcStep, MaxNTrials)
 
                         If SlopeSurfaceMeetsAngleLimitCriteria(neighbourPoint, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
-                            AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, neighbourPoint, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                            AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, neighbourPoint, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                             If Me.HasResult AndAlso Me.FactorOfSafety < currentSafetyFactor Then
                                 currentSafetyFactor = Me.FactorOfSafety
                                 neighbourPoint.Copy(neighbourPoint, MainNeighbourPrevious)
@@ -509,10 +509,10 @@ Partial Module SlopeStability2
 
                             Try
                                 Dim proposedCustomSlidingSurface As New SurfaceLineModule.SurfaceLine
-                                If SlopeStability2.GenerateReasonableCustomSurfaceNew(ActivePhaseNumber, project, randomX, randomY, proposedCustomSlidingSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData) AndAlso SlopeSurfaceMeetsAngleLimitCriteria(proposedCustomSlidingSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
+                                If SlopeStability2.GenerateReasonableCustomSurfaceNew(ActivePhaseNumber, designSection, randomX, randomY, proposedCustomSlidingSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData) AndAlso SlopeSurfaceMeetsAngleLimitCriteria(proposedCustomSlidingSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
                                     proposedCustomSlidingSurface.Copy(proposedCustomSlidingSurface, MainNeighbourPrevious)
 
-                                    AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, proposedCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                                    AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, proposedCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                                     If Me.HasResult Then
                                         currentSafetyFactor = Me.FactorOfSafety
                                     End If
@@ -542,10 +542,10 @@ Partial Module SlopeStability2
                                     Dim moveRejected As Boolean = (BinaryResources.GetInt(1) <> 0)
                                     Dim moveMode As Integer = CInt(Rnd() * BinaryResources.GetFloat(5)) + BinaryResources.GetInt(0)
                                     Try
-                                        AUTO_MovePoints(MainNeighbourPrevious, project, ActivePhaseNumber,
+                                        AUTO_MovePoints(MainNeighbourPrevious, designSection, ActivePhaseNumber,
                                                         i, deltaX, deltaY,
                                                         AutoInfo, NodeDirectionX0, NodeDirectionY0, moveMode, moveRejected,
-                                                        surfaceSlopeSupportX, surfaceSlopeSupportY, tempPoint, project.ProjectInfo, projectModelData)
+                                                        surfaceSlopeSupportX, surfaceSlopeSupportY, tempPoint, designSection.ProjectInfo, projectModelData)
                                         If moveRejected Then MainNeighbourPrevious.Points(i) = tempPoint
                                     Catch ex2 As Exception
                                         MainNeighbourPrevious.Points(i) = tempPoint
@@ -598,10 +598,10 @@ Partial Module SlopeStability2
                                 Dim savedPoint As GraphDrawing2.DataPoint = neighbourPoint.Points(pointIndex)
                                 Dim localMoveRejected As Boolean = (BinaryResources.GetInt(1) <> 0)
                                 Try
-                                    AUTO_MovePoints(neighbourPoint, project, ActivePhaseNumber,
+                                    AUTO_MovePoints(neighbourPoint, designSection, ActivePhaseNumber,
                                                     pointIndex, localDeltaX, localDeltaY,
                                                     AutoInfo, NodeDirectionX0, NodeDirectionY0, localMoveMode, localMoveRejected,
-                                                    surfaceSlopeSupportX, surfaceSlopeSupportY, savedPoint, project.ProjectInfo, projectModelData)
+                                                    surfaceSlopeSupportX, surfaceSlopeSupportY, savedPoint, designSection.ProjectInfo, projectModelData)
                                     If localMoveRejected Then
                                         Continue For
                                     End If
@@ -632,8 +632,8 @@ Partial Module SlopeStability2
 
                                 Try
                                     If SlopeSurfaceMeetsAngleLimitCriteria(neighbourPoint, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
-                                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, neighbourPoint, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
-                                        If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, EnergyToleranceFactor, project.ProjectInfo, debugThroughSearches) Then
+                                        AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, neighbourPoint, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                                        If Me.HasResult AndAlso BaseSliceChecksAreProper(Me.Slices, EnergyToleranceFactor, designSection.ProjectInfo, debugThroughSearches) Then
                                             candidateSafetyFactor = Me.FactorOfSafety
                                             If candidateSafetyFactor < currentSafetyFactor Then
                                                 currentSafetyFactor = candidateSafetyFactor
@@ -645,7 +645,7 @@ Partial Module SlopeStability2
                                                     lastImprovementIter = localIter
                                                     Copy(Me, resultAnalysis)
                                                     CopySlices(Me, resultAnalysis)
-                                                    CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, project)
+                                                    CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, designSection)
                                                     resultAnalysis.DR_Side = sideIndex
                                                     If localIter Mod BinaryResources.GetInt(71) = 0 Then
                                                         Dim boundaryTag As String = If(pointIndex = 0, TextDecoder.Decode("", 58536), If(pointIndex = lastIndex, TextDecoder.Decode("", 62936), ""))
@@ -678,8 +678,8 @@ Partial Module SlopeStability2
                                 Dim randomXL As Double = AutoInfo.AUTO_XLmin + Rnd() * (AutoInfo.AUTO_XLmax - AutoInfo.AUTO_XLmin)
                                 Dim randomXR As Double = AutoInfo.AUTO_XRmin + Rnd() * (AutoInfo.AUTO_XRmax - AutoInfo.AUTO_XRmin)
                                 Dim randomSurface As New SurfaceLineModule.SurfaceLine
-                                If SlopeStability2.GenerateReasonableCustomSurfaceNew(ActivePhaseNumber, project, randomXL, randomXR, randomSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData) AndAlso SlopeSurfaceMeetsAngleLimitCriteria(randomSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
-                                    AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, randomSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                                If SlopeStability2.GenerateReasonableCustomSurfaceNew(ActivePhaseNumber, designSection, randomXL, randomXR, randomSurface, nP, sideIndex, soilCodes, boringData, soilLayers, AutoInfo, projectModelData) AndAlso SlopeSurfaceMeetsAngleLimitCriteria(randomSurface, surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo) Then
+                                    AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, randomSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                                     If Me.HasResult AndAlso Me.FactorOfSafety < currentSafetyFactor Then
                                         currentSafetyFactor = Me.FactorOfSafety
                                         randomSurface.Copy(randomSurface, MainNeighbourPrevious)
@@ -709,16 +709,16 @@ Partial Module SlopeStability2
                 Try
                     MainNeighbourInitialSearchSet.Copy(MainNeighbourInitialSearchSet, initialSlidingSurface)
 
-                    AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
+                    AnalyzeSlopeStabilityCase(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
 
-                    CallSoilNailMobilization(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, caseDone, casePoint, caseOption, searchLog, showErrorMsg, projectModelData)
+                    CallSoilNailMobilization(ActivePhaseNumber, designSection, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, caseDone, casePoint, caseOption, searchLog, showErrorMsg, projectModelData)
                     Copy(Me, resultAnalysis)
                     CopySlices(Me, resultAnalysis)
-                    CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, project)
+                    CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, designSection)
                     resultAnalysis.DR_Side = sideIndex
-                    project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
+                    designSection.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
 
-                    SetSlopeStabilityResultsForDS(project, ActivePhaseNumber, AutoInfo, resultAnalysis)
+                    SetSlopeStabilityResultsForDS(designSection, ActivePhaseNumber, AutoInfo, resultAnalysis)
 
                     Dim lastPointIndex As Integer = MainNeighbourInitialSearchSet.Points.GetUpperBound(BinaryResources.GetInt(1))
                     str = TextDecoder.Decode("", 58281) & ActivePhaseNumber & TextDecoder.Decode("", 61808) & Math.Round(minForceSafetyFactor, BinaryResources.GetInt(15)) &

@@ -6,7 +6,7 @@ Partial Module SlopeStability2
         ''' Detects depth ranges containing soft soil layers and fills a list of (Z1, Z2, average softness) entries, softest first.
         ''' </summary>
         Public Shared Sub IdentifySoftDepthRangesDepthAware(ByRef clsSTB As BoringHelpers.Boring, ByRef sgt As CountryLookup.ProjectModel, _
-                                               ByRef Project_File As SummaryTableBuilder.DesignSection, ByVal BenchNo As Integer, _
+                                               ByRef designSection As SummaryTableBuilder.DesignSection, ByVal BenchNo As Integer, _
                                                ByRef Soil_List As SoilCodeDefaults.SoilCodeSet, _
                                                ByRef XData As SlopeSearchSettings, _
                                                ByRef MYBoreholes As List(Of EarthPressure.SoilLayer2), _
@@ -16,21 +16,21 @@ Partial Module SlopeStability2
                 ' Thresholds for what counts as "soft"
                 Dim chat As Double = BinaryResources.GetDouble(316) 'kN/m2
                 Dim alpha_limit As Double = BinaryResources.GetDouble(3247)
-                If Project_File.ProjectInfo.UnitSystem <> 2 Then
-                    chat *= UnitConversions.DetermineUnitConvertorStress(2, Project_File.ProjectInfo.UnitSystem)
+                If designSection.ProjectInfo.UnitSystem <> 2 Then
+                    chat *= UnitConversions.DetermineUnitConvertorStress(2, designSection.ProjectInfo.UnitSystem)
                 End If
 
                 ' Scan depth with dynamic range based on slope stability requirements
                 Dim xL As Double = Math.Min(XData.AUTO_XLmin, XData.AUTO_XRmin) - BinaryResources.GetDouble(60)
                 Dim xR As Double = Math.Max(XData.AUTO_XLmax, XData.AUTO_XRmax) + BinaryResources.GetDouble(60)
 
-                Dim exploration_bottom As Double = Project_File.ProjectInfo.Bottom
+                Dim exploration_bottom As Double = designSection.ProjectInfo.Bottom
 
                 ' Use exploration bottom as the scanning limit
                 Dim scan_bottom As Double = exploration_bottom
 
                 Dim middlePoint = (xL + xR) / 2
-                Dim surface_Y = SurfaceCalculations.Y_SurfaceGeneral(BenchNo, middlePoint, Project_File, sgt)
+                Dim surface_Y = SurfaceCalculations.Y_SurfaceGeneral(BenchNo, middlePoint, designSection, sgt)
 
                 Dim scan_top = surface_Y
                 Dim scan_height = Math.Abs(scan_top - scan_bottom)
@@ -57,13 +57,13 @@ Partial Module SlopeStability2
 
                             ' Only sample within exploration range
                             If (Zk >= scan_bottom) Then
-                                Dim ground_y As Double = SurfaceCalculations.Y_SurfaceGeneral(BenchNo, xk, Project_File, sgt)
+                                Dim ground_y As Double = SurfaceCalculations.Y_SurfaceGeneral(BenchNo, xk, designSection, sgt)
                                 If (Zk <= ground_y - 2) Then ' Sample below surface
                                     Dim MaterialPointq = UnitConversions.SoilAt_XYZ_DS(BenchNo, xk, Zk, _
-                                                                             Project_File, clsSTB, MYBoreholes, Soil_List, True, _
-                                                                             Project_File.UseCustomLineMode, False, False, Nothing, sgt, 0)
+                                                                             designSection, clsSTB, MYBoreholes, Soil_List, True, _
+                                                                             designSection.UseCustomLineMode, False, False, Nothing, sgt, 0)
                                     If MaterialPointq IsNot Nothing Then
-                                        MaterialPointq.Cohesion *= Project_File.ProjectInfo.w
+                                        MaterialPointq.Cohesion *= designSection.ProjectInfo.w
 
                                         Dim Qu = CalculateSoftnessFactor(MaterialPointq, chat, alpha_limit)
 
@@ -200,7 +200,7 @@ Partial Module SlopeStability2
         ''' </summary>
         Public Shared Sub GenerateSurfacesTargetingDepthRange(ByVal ZZ1 As Double, ByVal ZZ2 As Double, _
                                                               ByVal H_range_center As Double, ByVal Z_first As Double, _
-                                                              ByRef sur As SlopeSearchSettings, ByRef Project_File As SummaryTableBuilder.DesignSection, _
+                                                              ByRef sur As SlopeSearchSettings, ByRef designSection As SummaryTableBuilder.DesignSection, _
                                                               ByVal BenchNo As Integer, ByRef numCri As Integer, _
                                                               ByRef Soil_List As SoilCodeDefaults.SoilCodeSet, ByRef clsSTB As BoringHelpers.Boring, _
                                                               ByRef Boreholes As List(Of EarthPressure.SoilLayer2), ByRef sgt As CountryLookup.ProjectModel,
@@ -234,7 +234,7 @@ Partial Module SlopeStability2
 
                         ' Create and add the critical surface to the list
                         Dim new_surf As New SurfaceLine()
-                        If GenerateDepthTargetedSurface(CC, DD, center_z_k, ZZ1, ZZ2, BenchNo, Project_File,
+                        If GenerateDepthTargetedSurface(CC, DD, center_z_k, ZZ1, ZZ2, BenchNo, designSection,
                                                         min_bottom_to_Ys, numCri, Soil_List, clsSTB, Boreholes, sur,
                                                          sgt, new_surf, river_points, river_pointsL) Then
                             foundSurfaces.Add(new_surf)
@@ -253,7 +253,7 @@ Partial Module SlopeStability2
         ''' Always generates a complete circular surface that extends below the specified range.
         ''' </summary>
         Public Shared Function GenerateDepthTargetedSurface(ByVal XL As Double, ByVal XR As Double, ByVal Yo As Double, ByVal Z1 As Double, ByVal Z2 As Double,
-                                                             ByVal benchNo As Integer, ByRef Project_File As SummaryTableBuilder.DesignSection, ByVal numCri As Integer,
+                                                             ByVal benchNo As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByVal numCri As Integer,
                                                              ByRef NumsurpassL As Integer,
                                                              ByRef SOIL_LIST As SoilCodeDefaults.SoilCodeSet, _
                                                               ByRef clsSTB As BoringHelpers.Boring, _
@@ -275,7 +275,7 @@ Partial Module SlopeStability2
                 xArr(numCri) = XR
                 Dim surfaceY(numCri) As Double  ' Store original surface elevations
                 For i = 0 To numCri
-                    surfaceY(i) = SurfaceCalculations.Y_SurfaceGeneral(benchNo, xArr(i), Project_File, sgt)
+                    surfaceY(i) = SurfaceCalculations.Y_SurfaceGeneral(benchNo, xArr(i), designSection, sgt)
                 Next
                 surface_arr(0) = surfaceY(0)
                 surface_arr(numCri) = surfaceY(numCri)
@@ -335,8 +335,8 @@ Partial Module SlopeStability2
                     If surface_arr(i) >= surfaceY(i) - margin Then
                         surface_arr(i) = surfaceY(i) - margin
                     End If
-                    If surface_arr(i) < Project_File.ProjectInfo.Bottom Then
-                        surface_arr(i) = Project_File.ProjectInfo.Bottom + BinaryResources.GetDouble(9)
+                    If surface_arr(i) < designSection.ProjectInfo.Bottom Then
+                        surface_arr(i) = designSection.ProjectInfo.Bottom + BinaryResources.GetDouble(9)
                     End If
                 Next
 
@@ -346,7 +346,7 @@ Partial Module SlopeStability2
                 For i = 2 To numCri - 1
                     If GeometryHelpers.Path_Segment_Intersect_Array(river_points, river_pointsL, xArr(i - 1), surface_arr(i - 1), xArr(i), surface_arr(i), xi, yi) Then
                         surface_arr(i - 1) = surface_arr(i - 1) - 2
-                        If surface_arr(i - 1) < Project_File.ProjectInfo.Bottom Then
+                        If surface_arr(i - 1) < designSection.ProjectInfo.Bottom Then
                             Return False
                         End If
                     End If
@@ -357,7 +357,7 @@ Partial Module SlopeStability2
                 surfaceY(0) = YR
                 surfaceY(numCri) = YL
 
-                TensionCrack_AdjustSurface(xArr, surface_arr, Project_File, SOIL_LIST, clsSTB, benchNo, Boreholes, sur, NumsurpassL, Project_File.UseCustomLineMode, False, sgt)
+                TensionCrack_AdjustSurface(xArr, surface_arr, designSection, SOIL_LIST, clsSTB, benchNo, Boreholes, sur, NumsurpassL, designSection.UseCustomLineMode, False, sgt)
 
                 surface.GenerateFromXYvalues(xArr, surface_arr, False, 0, 0)
                 Return True
@@ -416,7 +416,7 @@ Partial Module SlopeStability2
         ''' Creates enhanced surfaces for each depth range and adds them to the surface list.
         ''' </summary>
         Public Shared Sub GenerateMultiDepthRangeSurfaces(ByRef soft_ranges As List(Of Double()), ByRef sur As SlopeSearchSettings, _
-                                                          ByRef Project_File As SummaryTableBuilder.DesignSection, ByVal BenchNo As Integer, _
+                                                          ByRef designSection As SummaryTableBuilder.DesignSection, ByVal BenchNo As Integer, _
                                                           ByRef numCri As Integer, ByRef Soil_List As SoilCodeDefaults.SoilCodeSet, _
                                                           ByRef clsSTB As BoringHelpers.Boring, ByRef Boreholes As List(Of EarthPressure.SoilLayer2), _
                                                           ByRef sgt As CountryLookup.ProjectModel, ByVal min_bottom_to_Ys As Integer, _
@@ -444,7 +444,7 @@ Partial Module SlopeStability2
 
                             ' Create critical surface within the specified range
                             Dim NewSurface As New SurfaceLine()
-                            If GenerateDepthTargetedSurface(XLL, XRR, H_center, ZZ1, ZZ2, BenchNo, Project_File, min_bottom_to_Ys, numCri, Soil_List, clsSTB,
+                            If GenerateDepthTargetedSurface(XLL, XRR, H_center, ZZ1, ZZ2, BenchNo, designSection, min_bottom_to_Ys, numCri, Soil_List, clsSTB,
                                                   Boreholes, sur, sgt, NewSurface, river_points, river_pointsL) Then
                                 foundSurfaces.Add(NewSurface)
                             End If

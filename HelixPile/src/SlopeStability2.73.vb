@@ -54,10 +54,10 @@ Partial Module SlopeStability2
 #Region "Internal functions - Calculation"
 
 
-        Public Sub ResetResults(ByRef project As SummaryTableBuilder.DesignSection)
+        Public Sub ResetResults(ByRef designSection As SummaryTableBuilder.DesignSection)
 
-            Dim i As Integer = project.SoilNails.Count - 1
-            Dim NoOfStages As Integer = project.GetNumberOfStages()
+            Dim i As Integer = designSection.SoilNails.Count - 1
+            Dim NoOfStages As Integer = designSection.GetNumberOfStages()
 
 
             ReDim Me.HorizontalControllingSpans(NoOfStages)
@@ -410,14 +410,14 @@ Partial Module SlopeStability2
 
 #Region "Write Results"
         Public Sub GenerateResultTable(ByRef MyTable(,) As String,
-                                       ByRef Project As SummaryTableBuilder.DesignSection)
+                                       ByRef designSection As SummaryTableBuilder.DesignSection)
 
-            Dim UnitText As String = "" & Project.ProjectInfo.Packaging & "" & Project.ProjectInfo.Panel & ""
+            Dim UnitText As String = "" & designSection.ProjectInfo.Packaging & "" & designSection.ProjectInfo.Panel & ""
             Dim NoOfStages As Integer = Me.IsActive.GetUpperBound(0)
             MyTable = New String(11, NoOfStages + 1) {}
             MyTable(0, 0) = "Project"
-            MyTable(1, 0) = "ΟνομαFooting" & Project.ProjectInfo.Panel & ""
-            MyTable(2, 0) = "Stages" & Project.ProjectInfo.Panel & ""
+            MyTable(1, 0) = "ΟνομαFooting" & designSection.ProjectInfo.Panel & ""
+            MyTable(2, 0) = "Stages" & designSection.ProjectInfo.Panel & ""
             MyTable(3, 0) = "" & UnitText
             MyTable(4, 0) = "" & UnitText
             MyTable(5, 0) = "" & UnitText
@@ -437,7 +437,7 @@ Partial Module SlopeStability2
                     str2 = "-"
 
                 Else
-                    If Project.Walls(0).Stages(r).CompletedAnalysis Then
+                    If designSection.Walls(0).Stages(r).CompletedAnalysis Then
                         MyTable(1, l) = CStr(Me.HorizontalControllingSpans(r))
                         MyTable(2, l) = CStr(Me.VerticalControllingSpans(r))
                         MyTable(3, l) = CStr(System.Math.Round(Me.NegativeMomentCapacities(r).MomentX, 3))
@@ -471,14 +471,14 @@ Partial Module SlopeStability2
         End Sub
         Public Sub GenerateDataGridAllStages(ByRef DataGr As System.Windows.Forms.DataGridView,
                                              ByRef NotRounded As Boolean,
-                                             ByRef Project As SummaryTableBuilder.DesignSection)
+                                             ByRef designSection As SummaryTableBuilder.DesignSection)
             Dim ResultsCrosssection(,) As String
-            Me.GenerateResultTable(ResultsCrosssection, Project)
+            Me.GenerateResultTable(ResultsCrosssection, designSection)
             SummaryTableBuilder.GenerateGridFromString(DataGr, ResultsCrosssection, NotRounded)
 
         End Sub
 
-        Public Sub DetermineCriticalSpacings(ByRef StageIDX As Integer, ByRef Project As SummaryTableBuilder.DesignSection, ByRef FacingIDX As Integer)
+        Public Sub DetermineCriticalSpacings(ByRef StageIDX As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef FacingIDX As Integer)
             Dim i As Integer
             Dim CrrTest As Boolean
 
@@ -489,24 +489,24 @@ Partial Module SlopeStability2
             If Me.IsCritical Is Nothing Then
                 Exit Sub
             End If
-            Dim NoOFNails As Integer = Project.SoilNails.Count - 1
+            Dim NoOFNails As Integer = designSection.SoilNails.Count - 1
             Dim indexer As Integer = -1
             For i = 0 To NoOFNails
 
                 CrrTest = False
-                If Project.SoilNails(i).ConnectToFacing AndAlso (Project.SoilNails(i).IsActive(StageIDX) And Project.SoilNails(i).FacingIndex = FacingIDX) Then
+                If designSection.SoilNails(i).ConnectToFacing AndAlso (designSection.SoilNails(i).IsActive(StageIDX) And designSection.SoilNails(i).FacingIndex = FacingIDX) Then
                     CrrTest = True
                 End If
 
                 Me.IsCritical(i, StageIDX) = CrrTest
                 If CrrTest Then
-                    Me.NailWidths(i, StageIDX) = Project.SoilNails(i).Spacing
+                    Me.NailWidths(i, StageIDX) = designSection.SoilNails(i).Spacing
                     indexer = indexer + 1
                     ReDim Preserve NailIndices(indexer)
                     ReDim Preserve MaxDepth(indexer)
                     ReDim Preserve NailDepths(indexer)
                     NailIndices(indexer) = i
-                    NailDepths(indexer) = Project.SoilNails(i).AnchorZ
+                    NailDepths(indexer) = designSection.SoilNails(i).AnchorZ
                 Else
                     Me.NailWidths(i, StageIDX) = -1.0
                     Me.CriticalSpacings(i, StageIDX) = -1.0

@@ -2,7 +2,7 @@ Partial Module SoilReinforcement
 
     Partial Public Class StrutChecker
 
-        Public Sub PerformStrutSTRchecks(ByRef this As Support, ByRef Stage1 As Integer, ByRef TotalNumberOfLoadCases As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef GeneralOverstress As Boolean, ByRef GeneralOverstressFactor As Double, ByRef MyLoadCases As List(Of SteelBeamXml.BeamCheckData), ByRef MySoils As List(Of BeamLoadFunctions.BeamLoad), ByRef MyModel As CountryLookup.ProjectModel)
+        Public Sub PerformStrutSTRchecks(ByRef this As Support, ByRef Stage1 As Integer, ByRef TotalNumberOfLoadCases As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef GeneralOverstress As Boolean, ByRef GeneralOverstressFactor As Double, ByRef MyLoadCases As List(Of SteelBeamXml.BeamCheckData), ByRef MySoils As List(Of BeamLoadFunctions.BeamLoad), ByRef MyModel As CountryLookup.ProjectModel)
 
             Dim i As Integer
             Dim Stage2 As Integer
@@ -21,14 +21,14 @@ Partial Module SoilReinforcement
             Dim MaxStressCheck As Double
             Dim TempValue As Double
 
-            UnitSystem = MyProject.ProjectInfo.UnitSystem
+            UnitSystem = designSection.ProjectInfo.UnitSystem
             Fs_STR = 1
 
-            Stage2 = Math.Min(Stage1, MyProject.GetNumberOfStages)
+            Stage2 = Math.Min(Stage1, designSection.GetNumberOfStages)
 
-            ThisIsSeismicStage = MyProject.IsSeismic(Stage1)
-            If MyProject.Walls(0).Stages(Stage2).UseWallFS Then
-                Fs_STR = MyProject.Walls(0).Stages(Stage2).FS_STR_Wall
+            ThisIsSeismicStage = designSection.IsSeismic(Stage1)
+            If designSection.Walls(0).Stages(Stage2).UseWallFS Then
+                Fs_STR = designSection.Walls(0).Stages(Stage2).FS_STR_Wall
             End If
 
             If GeneralOverstress Then
@@ -47,13 +47,13 @@ Partial Module SoilReinforcement
 
             '_____________________________
             'Get Structural Overstress
-            If MyProject.Walls(0).Stages(Stage2).SoilCode_Use Or MyProject.Walls(0).Stages(Stage2).UseMultipleCodes Then
+            If designSection.Walls(0).Stages(Stage2).SoilCode_Use Or designSection.Walls(0).Stages(Stage2).UseMultipleCodes Then
                 Dim tempsoilcode As New SoilCodeDefaults.SoilCodeSet
                 Call SoilCodeDefaults.Reset_SoilCode(tempsoilcode)
-                Call MyProject.Return_TempUserCode(Stage1, MyProject.Walls(0).Stages(Stage2).SoilCode_Index, tempsoilcode)
+                Call designSection.Return_TempUserCode(Stage1, designSection.Walls(0).Stages(Stage2).SoilCode_Index, tempsoilcode)
 
                 FS_STR_WALL = tempsoilcode.Cases(0).F_LV
-                Overstress_STR = MyProject.ReturnSteelCheckASDOverstress(tempsoilcode.Cases(0))
+                Overstress_STR = designSection.ReturnSteelCheckASDOverstress(tempsoilcode.Cases(0))
             Else
                 FS_STR_WALL = 1
             End If
@@ -74,16 +74,16 @@ Partial Module SoilReinforcement
 
                 Dim tempsoil = MySoils.Item(i)
 
-                Call this.MyXML(Stage1).Add_SimpleEqual("Moment Arm, a", "=", System.Math.Round(temploadcase.Lx, 3), MyProject.ProjectInfo.Panel)
-                Call this.MyXML(Stage1).Add_SimpleEqual("Moment Arm, b", "=", System.Math.Round(temploadcase.Ly, 3), MyProject.ProjectInfo.Panel)
-                Call this.MyXML(Stage1).Add_SimpleEqual("Moment Arm, c", "=", System.Math.Round(temploadcase.Lb, 3), MyProject.ProjectInfo.Panel)
+                Call this.MyXML(Stage1).Add_SimpleEqual("Moment Arm, a", "=", System.Math.Round(temploadcase.Lx, 3), designSection.ProjectInfo.Panel)
+                Call this.MyXML(Stage1).Add_SimpleEqual("Moment Arm, b", "=", System.Math.Round(temploadcase.Ly, 3), designSection.ProjectInfo.Panel)
+                Call this.MyXML(Stage1).Add_SimpleEqual("Moment Arm, c", "=", System.Math.Round(temploadcase.Lb, 3), designSection.ProjectInfo.Panel)
 
-                Call this.MyXML(Stage1).Add_SimpleEqual("Horizontal Moment, Mx", "=", System.Math.Round(tempsoil.MomentX, 3), MyProject.ProjectInfo.Packaging)
-                Call this.MyXML(Stage1).Add_SimpleEqual("Axial Force, P", "=", System.Math.Round(tempsoil.AxialForce, 3), MyProject.ProjectInfo.Packaging)
-                Call this.MyXML(Stage1).Add_SimpleEqual("Vertical Moment, Myy", "=", System.Math.Round(tempsoil.MomentY, 3), MyProject.ProjectInfo.Packaging)
+                Call this.MyXML(Stage1).Add_SimpleEqual("Horizontal Moment, Mx", "=", System.Math.Round(tempsoil.MomentX, 3), designSection.ProjectInfo.Packaging)
+                Call this.MyXML(Stage1).Add_SimpleEqual("Axial Force, P", "=", System.Math.Round(tempsoil.AxialForce, 3), designSection.ProjectInfo.Packaging)
+                Call this.MyXML(Stage1).Add_SimpleEqual("Vertical Moment, Myy", "=", System.Math.Round(tempsoil.MomentY, 3), designSection.ProjectInfo.Packaging)
 
                 Try
-                    Call this.MyXML(Stage1).Add_SimpleText("Anchor Rod Spacing, " & System.Math.Round(this.Elevation, 3) & MyProject.ProjectInfo.Panel & "Stage #" & Stage1)
+                    Call this.MyXML(Stage1).Add_SimpleText("Anchor Rod Spacing, " & System.Math.Round(this.Elevation, 3) & designSection.ProjectInfo.Panel & "Stage #" & Stage1)
 
                     'Calculate the Strength of the Section
                     Select Case this.StrutSectionType
@@ -91,20 +91,20 @@ Partial Module SoilReinforcement
                         Case 0
                             'HP Section
                             'Check Strength
-                            Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Corners(this.Index), SteelCodes.CodeRecords(MyProject.MySupportSteelCodeULT), False, False, TempMessage, UnitSystem, TotalNumberOfLoadCases, MyProject.ProjectInfo, False, MyProject, this.MyXML(Stage1), this.IncludeSecondaryPY, FS_STR_WALL)
+                            Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Corners(this.Index), SteelCodes.CodeRecords(designSection.MySupportSteelCodeULT), False, False, TempMessage, UnitSystem, TotalNumberOfLoadCases, designSection.ProjectInfo, False, designSection, this.MyXML(Stage1), this.IncludeSecondaryPY, FS_STR_WALL)
                         Case 1
                             'W Section
                             'Check Strength 
-                            Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Hangers(this.Index).MainStrutSection, SteelCodes.CodeRecords(MyProject.MySupportSteelCodeULT), False, False, TempMessage, UnitSystem, TotalNumberOfLoadCases, MyProject.ProjectInfo, False, MyProject, this.MyXML(Stage1), this.IncludeSecondaryPY, FS_STR_WALL)
+                            Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Hangers(this.Index).MainStrutSection, SteelCodes.CodeRecords(designSection.MySupportSteelCodeULT), False, False, TempMessage, UnitSystem, TotalNumberOfLoadCases, designSection.ProjectInfo, False, designSection, this.MyXML(Stage1), this.IncludeSecondaryPY, FS_STR_WALL)
 
                             'Check Member
-                            MyModel.Hangers(this.Index).CheckAgainstRatedStrengths(temploadcase, False, this.Lfree, SteelCodes.CodeRecords(MyProject.MySupportSteelCodeULT).IsService, tempsoil)
+                            MyModel.Hangers(this.Index).CheckAgainstRatedStrengths(temploadcase, False, this.Lfree, SteelCodes.CodeRecords(designSection.MySupportSteelCodeULT).IsService, tempsoil)
 
                         Case 2
                             'PBR Post
                             Dim TempTimbDesign As New TimberDesignModule.DesignCalculator
 
-                            Call TempTimbDesign.AnalyzePost(MyModel.Stiffeners(this.Index), tempsoil, temploadcase, MyProject.ProjectInfo, MyModel.StructuralMaterials(MyModel.Stiffeners(this.Index).TimbMatIndex), TimberDesignModule.TimberDesignCodes(MyProject.ConcCodeUlt), True, True, this.MyXML(Stage1))
+                            Call TempTimbDesign.AnalyzePost(MyModel.Stiffeners(this.Index), tempsoil, temploadcase, designSection.ProjectInfo, MyModel.StructuralMaterials(MyModel.Stiffeners(this.Index).TimbMatIndex), TimberDesignModule.TimberDesignCodes(designSection.ConcCodeUlt), True, True, this.MyXML(Stage1))
                     End Select
 
                     this.ResultsExist(Stage1) = True
@@ -116,22 +116,22 @@ Partial Module SoilReinforcement
 
                     If this.StrutSectionType <> 2 Then
                         '2) Perform an ASD Check
-                        If MyProject.MySupportSteelCodeULT <> MyProject.MySupportSteelCodeALL Then
+                        If designSection.MySupportSteelCodeULT <> designSection.MySupportSteelCodeALL Then
                             Call this.MyXML(Stage1).Add_SimpleText("")
-                            Call this.MyXML(Stage1).Add_SimpleText("Seismic Anchor Rod Spacing, " & System.Math.Round(this.Elevation, 3) & MyProject.ProjectInfo.Panel & "Stage #" & Stage1)
+                            Call this.MyXML(Stage1).Add_SimpleText("Seismic Anchor Rod Spacing, " & System.Math.Round(this.Elevation, 3) & designSection.ProjectInfo.Panel & "Stage #" & Stage1)
 
                             Select Case this.StrutSectionType
                                 Case 0
                                     'HP Section
                                     'Check Strength
-                                    Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Corners(this.Index), SteelCodes.CodeRecords(MyProject.MySupportSteelCodeALL), False, False, TempMessage, UnitSystem, TotalNumberOfLoadCases, MyProject.ProjectInfo, True, MyProject, this.MyXML(Stage1), this.IncludeSecondaryPY, 1)
+                                    Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Corners(this.Index), SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL), False, False, TempMessage, UnitSystem, TotalNumberOfLoadCases, designSection.ProjectInfo, True, designSection, this.MyXML(Stage1), this.IncludeSecondaryPY, 1)
                                 Case 1
                                     'W Section
                                     'Check Strength 
-                                    Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Hangers(this.Index).MainStrutSection, SteelCodes.CodeRecords(MyProject.MySupportSteelCodeALL), True, True, TempMessage, UnitSystem, TotalNumberOfLoadCases, MyProject.ProjectInfo, True, MyProject, this.MyXML(Stage1), this.IncludeSecondaryPY, 1)
+                                    Call Check_Steel_Strut(Stage1, temploadcase, tempsoil, this, MyModel.Hangers(this.Index).MainStrutSection, SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL), True, True, TempMessage, UnitSystem, TotalNumberOfLoadCases, designSection.ProjectInfo, True, designSection, this.MyXML(Stage1), this.IncludeSecondaryPY, 1)
 
                                     'Check Member
-                                    MyModel.Hangers(this.Index).CheckAgainstRatedStrengths(temploadcase, True, this.Lfree, SteelCodes.CodeRecords(MyProject.MySupportSteelCodeALL).IsService, tempsoil)
+                                    MyModel.Hangers(this.Index).CheckAgainstRatedStrengths(temploadcase, True, this.Lfree, SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL).IsService, tempsoil)
                             End Select
 
                             this.ResultsExist(Stage1) = True
@@ -149,14 +149,14 @@ Partial Module SoilReinforcement
                             TempValue = temploadcase.SlendernessRatio
                             temploadcase.SlendernessRatio = temploadcase.SlendernessRatio / Fs_STR
 
-                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.SlendernessRatio, MyProject.ProjectInfo.Flags), MyProject.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
+                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.SlendernessRatio, designSection.ProjectInfo.Flags), designSection.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
 
                             'Now, Divide Moment Arms
                             temploadcase.TorsionalDemand = temploadcase.TorsionalDemand / Fs_STR
                             temploadcase.Pa = temploadcase.Pa / Fs_STR
                             TempValue = temploadcase.Pa
 
-                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.Pa, MyProject.ProjectInfo.Flags), MyProject.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
+                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.Pa, designSection.ProjectInfo.Flags), designSection.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
 
                             'Third, MUltiply all stresses out by the Global Factor of Safety
                             temploadcase.StressCheck *= Fs_STR
@@ -187,7 +187,7 @@ Partial Module SoilReinforcement
                             this.ResultsExist(Stage1) = True
                         End If
                     Else
-                        If Not TimberDesignModule.TimberDesignCodes(MyProject.ConcCodeUlt).IsService Then
+                        If Not TimberDesignModule.TimberDesignCodes(designSection.ConcCodeUlt).IsService Then
                             Call this.MyXML(Stage1).Add_SimpleText("Factor of Safety = " & System.Math.Round(Fs_STR, 3))
 
                             'Stage #2 might not have "seismic" loads - so to calculate a design FOS, we will divide the axial and moment loads by the 
@@ -198,14 +198,14 @@ Partial Module SoilReinforcement
                             TempValue = temploadcase.SlendernessRatio
                             temploadcase.SlendernessRatio = temploadcase.SlendernessRatio / Fs_STR
 
-                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.SlendernessRatio, MyProject.ProjectInfo.Flags), MyProject.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
+                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.SlendernessRatio, designSection.ProjectInfo.Flags), designSection.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
 
                             'Now, Divide Moment Arms
                             temploadcase.TorsionalDemand = temploadcase.TorsionalDemand / Fs_STR
                             temploadcase.Pa = temploadcase.Pa / Fs_STR
                             TempValue = temploadcase.Pa
 
-                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.Pa, MyProject.ProjectInfo.Flags), MyProject.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
+                            Call this.MyXML(Stage1).Add_TwoParameterFractionExtended("Lateral Force, Pa", "=", "", "", "", "", "", "", System.Math.Round(temploadcase.Pa, designSection.ProjectInfo.Flags), designSection.ProjectInfo.Packaging, TempValue, 1, 1, Fs_STR)
 
                             'Third, MUltiply all stresses out by the Global Factor of Safety
                             temploadcase.StressCheck *= Fs_STR

@@ -2,7 +2,7 @@ Partial Module SoilReinforcement
 
     Partial Public Class StrutChecker
 
-        Public Sub PerformRakerSTRchecks(ByRef TieRod As Support, ByRef WallPieceNumber As Integer, ByRef StageNo As Integer, ByRef PassProjectData As SummaryTableBuilder.DesignSection, ByRef PassDesignParameters As Boolean, ByRef PassMinDesignParameter As Double, ByRef PassTempData As CountryLookup.ProjectModel)
+        Public Sub PerformRakerSTRchecks(ByRef TieRod As Support, ByRef WallPieceNumber As Integer, ByRef StageNo As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef PassDesignParameters As Boolean, ByRef PassMinDesignParameter As Double, ByRef PassTempData As CountryLookup.ProjectModel)
             'This subroutine performs structural checks for raker tieback elements and returns overstress results as well as individual components of raker
             'load for Pult, MXX, MYY
 
@@ -16,14 +16,14 @@ Partial Module SoilReinforcement
             Dim Index As Integer = TieRod.Index
 
 
-            If PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).UseWallFS Then
-                SafetyFactor = PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).FS_STR_Wall
+            If designSection.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).UseWallFS Then
+                SafetyFactor = designSection.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).FS_STR_Wall
             End If
             If PassDesignParameters Then
                 SafetyFactor = PassMinDesignParameter
             End If
 
-            Dim UnitSystem As Integer = PassProjectData.ProjectInfo.UnitSystem
+            Dim UnitSystem As Integer = designSection.ProjectInfo.UnitSystem
             If TieRod.IsPile = False Then
 
 
@@ -37,17 +37,17 @@ Partial Module SoilReinforcement
                 BeamGeo.IsSwayFrame = BinaryResources.GetInt(0) <> 0
                 BeamGeo.AppliedLoad = TieRod.Angle
                 BeamGeo.IsBraced = BinaryResources.GetInt(0) <> 0
-                BeamGeo.IsLocalBuckling = PassProjectData.IsSeismic(WallPieceNumber)
+                BeamGeo.IsLocalBuckling = designSection.IsSeismic(WallPieceNumber)
 
                 Dim MydP As Double = BinaryResources.GetDouble(9)
-                If PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).SoilCode_Use _
-                    Or PassProjectData.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).UseMultipleCodes Then
+                If designSection.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).SoilCode_Use _
+                    Or designSection.Walls(BinaryResources.GetInt(1)).Stages(WallPieceNumber).UseMultipleCodes Then
                     Dim SingleCodetempDat As New SoilCodeDefaults.SoilCodeSet
-                    Dim tCode As Integer = PassProjectData.Return_CurrentUserSoilCode
+                    Dim tCode As Integer = designSection.Return_CurrentUserSoilCode
                     SoilCodeDefaults.Reset_SoilCode(SingleCodetempDat)
-                    PassProjectData.Return_TempUserCode(WallPieceNumber, tCode, SingleCodetempDat)
+                    designSection.Return_TempUserCode(WallPieceNumber, tCode, SingleCodetempDat)
                     MydP = SingleCodetempDat.Cases(BinaryResources.GetInt(1)).F_LV
-                    PassProjectData.SetBeamCheckOverstress(SingleCodetempDat.Cases(BinaryResources.GetInt(1)), BeamGeo)
+                    designSection.SetBeamCheckOverstress(SingleCodetempDat.Cases(BinaryResources.GetInt(1)), BeamGeo)
                 End If
 
 
@@ -55,22 +55,22 @@ Partial Module SoilReinforcement
                     '/************* GET TIEBACK LOADS ****************/
                     Select Case TieRod.StrutSectionType
                         Case 0 'STEEL
-                            Call PassThermalToStrut(WallPieceNumber, TieRod, PassTempData.Corners(TieRod.Index), PassProjectData.ProjectInfo, TieRod.MyXML(WallPieceNumber), PassTempData)
+                            Call PassThermalToStrut(WallPieceNumber, TieRod, PassTempData.Corners(TieRod.Index), designSection.ProjectInfo, TieRod.MyXML(WallPieceNumber), PassTempData)
 
-                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Corners(Index), SteelCodes.CodeRecords(PassProjectData.MySupportSteelCodeULT), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, PassProjectData.ProjectInfo, BinaryResources.GetInt(1) <> 0, PassProjectData, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, MydP)
+                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Corners(Index), SteelCodes.CodeRecords(designSection.MySupportSteelCodeULT), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, designSection.ProjectInfo, BinaryResources.GetInt(1) <> 0, designSection, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, MydP)
 
                         Case 1 'STEEL BIG PUNCH
-                            Call PassThermalToStrut(WallPieceNumber, TieRod, PassTempData.Hangers(TieRod.Index).MainStrutSection, PassProjectData.ProjectInfo, TieRod.MyXML(WallPieceNumber), PassTempData)
+                            Call PassThermalToStrut(WallPieceNumber, TieRod, PassTempData.Hangers(TieRod.Index).MainStrutSection, designSection.ProjectInfo, TieRod.MyXML(WallPieceNumber), PassTempData)
 
-                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Hangers(TieRod.Index).MainStrutSection, SteelCodes.CodeRecords(PassProjectData.MySupportSteelCodeULT) _
-                      , BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, PassProjectData.ProjectInfo, BinaryResources.GetInt(1) <> 0, PassProjectData, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, MydP)
-                            PassTempData.Hangers(TieRod.Index).CheckAgainstRatedStrengths(BeamGeo, BinaryResources.GetInt(1) <> 0, TieRod.Lfree, SteelCodes.CodeRecords(PassProjectData.MySupportSteelCodeULT).IsService, TimberForces) 'RE-DO RATED STRENGTHS
+                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Hangers(TieRod.Index).MainStrutSection, SteelCodes.CodeRecords(designSection.MySupportSteelCodeULT) _
+                      , BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, designSection.ProjectInfo, BinaryResources.GetInt(1) <> 0, designSection, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, MydP)
+                            PassTempData.Hangers(TieRod.Index).CheckAgainstRatedStrengths(BeamGeo, BinaryResources.GetInt(1) <> 0, TieRod.Lfree, SteelCodes.CodeRecords(designSection.MySupportSteelCodeULT).IsService, TimberForces) 'RE-DO RATED STRENGTHS
 
                         Case 2 'WOOD
                             Dim TR As New TimberDesignModule.DesignCalculator
-                            Call StrutSupportPassBeamLoads(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Stiffeners(TieRod.Index), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, StageNo, PassProjectData.ProjectInfo, BinaryResources.GetInt(0) <> 0, PassProjectData, TieRod.MyXML(WallPieceNumber), TieRod.IncludeSecondaryPY, MydP, SteelCodes.CodeRecords(PassProjectData.MySupportConcCodeULT).Weight, BinaryResources.GetDouble(8), PassTempData)
+                            Call StrutSupportPassBeamLoads(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Stiffeners(TieRod.Index), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, StageNo, designSection.ProjectInfo, BinaryResources.GetInt(0) <> 0, designSection, TieRod.MyXML(WallPieceNumber), TieRod.IncludeSecondaryPY, MydP, SteelCodes.CodeRecords(designSection.MySupportConcCodeULT).Weight, BinaryResources.GetDouble(8), PassTempData)
 
-                            TR.AnalyzePost(PassTempData.Stiffeners(TieRod.Index), TimberForces, BeamGeo, PassProjectData.ProjectInfo, PassTempData.StructuralMaterials(PassTempData.Stiffeners(TieRod.Index).TimbMatIndex), TimberDesignModule.TimberDesignCodes(PassProjectData.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, TieRod.MyXML(WallPieceNumber))
+                            TR.AnalyzePost(PassTempData.Stiffeners(TieRod.Index), TimberForces, BeamGeo, designSection.ProjectInfo, PassTempData.StructuralMaterials(PassTempData.Stiffeners(TieRod.Index).TimbMatIndex), TimberDesignModule.TimberDesignCodes(designSection.ConcCodeUlt), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, TieRod.MyXML(WallPieceNumber))
                     End Select
 
                     TieRod.ResultsExist(WallPieceNumber) = BinaryResources.GetInt(0) <> 0
@@ -82,12 +82,12 @@ Partial Module SoilReinforcement
                     TieRod.AxialForces2(WallPieceNumber) = BeamGeo.TorsionalDemand
 
                     '****************** CHECK STRENGTH USING ALLOWABLE STEEL CODE ************
-                    If PassProjectData.MySupportSteelCodeULT <> PassProjectData.MySupportSteelCodeALL And TieRod.StrutSectionType <> BinaryResources.GetInt(3) Then
+                    If designSection.MySupportSteelCodeULT <> designSection.MySupportSteelCodeALL And TieRod.StrutSectionType <> BinaryResources.GetInt(3) Then
                         If TieRod.StrutSectionType = 0 Then
-                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Corners(Index), SteelCodes.CodeRecords(PassProjectData.MySupportSteelCodeALL), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, PassProjectData.ProjectInfo, BinaryResources.GetInt(0) <> 0, PassProjectData, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9))
+                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Corners(Index), SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, designSection.ProjectInfo, BinaryResources.GetInt(0) <> 0, designSection, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9))
                         Else
-                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Hangers(TieRod.Index).MainStrutSection, SteelCodes.CodeRecords(PassProjectData.MySupportSteelCodeALL), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, PassProjectData.ProjectInfo, BinaryResources.GetInt(0) <> 0, PassProjectData, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9))
-                            PassTempData.Hangers(TieRod.Index).CheckAgainstRatedStrengths(BeamGeo, BinaryResources.GetInt(0) <> 0, TieRod.Lfree, SteelCodes.CodeRecords(PassProjectData.MySupportSteelCodeALL).IsService, TimberForces) 'RE-DO RATED STRENGTHS
+                            Call Check_Steel_Strut(WallPieceNumber, BeamGeo, TimberForces, TieRod, PassTempData.Hangers(TieRod.Index).MainStrutSection, SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL), BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, ErrString, UnitSystem, StageNo, designSection.ProjectInfo, BinaryResources.GetInt(0) <> 0, designSection, TieRod.MyXML(WallPieceNumber), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9))
+                            PassTempData.Hangers(TieRod.Index).CheckAgainstRatedStrengths(BeamGeo, BinaryResources.GetInt(0) <> 0, TieRod.Lfree, SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL).IsService, TimberForces) 'RE-DO RATED STRENGTHS
                         End If
                         TieRod.ResultsExist(WallPieceNumber) = BinaryResources.GetInt(0) <> 0
                         TieRod.FS_ULT(WallPieceNumber) = BinaryResources.GetDouble(9)

@@ -2,7 +2,7 @@ Partial Module SoilReinforcement
 
     Public Sub UpdateSingleSupportDesign(ByRef sup As Support, ByRef j As Integer, ByRef wall As WallAnalysis.RetainingWall, _
                                          ByRef boring As BoringHelpers.Boring, ByRef m As Integer, ByRef waleList As List(Of EarthPressure.SoilLayer2), _
-                                         ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef k As Integer, _
+                                         ByRef codeSet As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef k As Integer, _
                                          ByRef UseNewQs As Boolean, ByRef secondaryAdded As Boolean, ByRef FileResultsPath As String, _
                                          ByRef ResultsPath As String, ByRef model As CountryLookup.ProjectModel, Optional ByVal UseFE As Boolean = False)
 
@@ -22,7 +22,7 @@ Partial Module SoilReinforcement
         Dim FS_STR_WALE As Double = BinaryResources.GetDouble(9)
         Dim limitstates As Boolean
 
-        SetDesignFactorsForSupport(project, j, codeSet, fs, FS_Perm, FS_Temp, _
+        SetDesignFactorsForSupport(designSection, j, codeSet, fs, FS_Perm, FS_Temp, _
                                 UsePermanentSettings, Su, Su_D, Mu_u, Mu_p, FS_sliding, Mu_L, FS_STR_WALE, limitstates)
 
         sup.MyXML(j).Formulas.Clear()
@@ -60,18 +60,18 @@ Partial Module SoilReinforcement
                 Case 0
                     'Tieback
                     Dim tbk As New StrutChecker
-                    tbk.PerformTiebackChecks(sup, stg, j, project, FS_sliding, codeSet, secondaryAdded, fs, Mu_p, Mu_L, _
+                    tbk.PerformTiebackChecks(sup, stg, j, designSection, FS_sliding, codeSet, secondaryAdded, fs, Mu_p, Mu_L, _
                                              wall, waleList, boring, UseNewQs, _
                                              FileResultsPath, ResultsPath, name, CountryLookup.Project3D)
                 Case 1
                     'Independent strut
                     Dim strut As New StrutChecker
-                    strut.PerformStrutSTRchecks(sup, j, stg, project, limitstates, FS_STR_WALE, model)
+                    strut.PerformStrutSTRchecks(sup, j, stg, designSection, limitstates, FS_STR_WALE, model)
 
                 Case 2
                     'Raker
                     Dim strut As New StrutChecker
-                    strut.PerformRakerSTRchecks(sup, j, stg, project, limitstates, FS_STR_WALE, model)
+                    strut.PerformRakerSTRchecks(sup, j, stg, designSection, limitstates, FS_STR_WALE, model)
 
                 Case 3
                     'Slab Support
@@ -79,19 +79,19 @@ Partial Module SoilReinforcement
                     sup.ResultsExist(j) = False
                     sup.AuxValue11(j) = 0
                     Dim FS_STR As Double = 0.0#
-                    If project.Walls(0).Stages(j).UseWallFS = True Then FS_STR = project.Walls(0).Stages(j).FS_STR_Wall
+                    If designSection.Walls(0).Stages(j).UseWallFS = True Then FS_STR = designSection.Walls(0).Stages(j).FS_STR_Wall
                     If limitstates Then FS_STR = FS_STR_WALE
                     sup.FS_ULT(j) = FS_STR
 
                     If UseFE = False Then
-                        SlabSupportFactoredMomentsShears(sup, j, model.Slabs(sup.Index), Su, Su_D, project.ProjectInfo, model.Slabs, model.Concrete)
+                        SlabSupportFactoredMomentsShears(sup, j, model.Slabs(sup.Index), Su, Su_D, designSection.ProjectInfo, model.Slabs, model.Concrete)
                     Else
-                        SlabSupportFactoredMomentsShearsFEM(sup, j, model.Slabs(sup.Index), Su, Su_D, project.ProjectInfo, model.Concrete)
+                        SlabSupportFactoredMomentsShearsFEM(sup, j, model.Slabs(sup.Index), Su, Su_D, designSection.ProjectInfo, model.Concrete)
                     End If
 
 
                     Dim checker As New StrutChecker
-                    checker.GenerateFiles_SlabSupportOneStage(project, stg, model.Concrete, model.RebarSteel, SlabDesign.MaterialCodes(project.ConcCodeIndex), FileResultsPath, m, ResultsPath, j, (fs > 1), FS_STR, sup.MyXML(j), model.Slabs, sup)
+                    checker.GenerateFiles_SlabSupportOneStage(designSection, stg, model.Concrete, model.RebarSteel, SlabDesign.MaterialCodes(designSection.ConcCodeIndex), FileResultsPath, m, ResultsPath, j, (fs > 1), FS_STR, sup.MyXML(j), model.Slabs, sup)
 
 
                 Case 4
@@ -129,19 +129,19 @@ Partial Module SoilReinforcement
                     sup.UtilizationStr(j) = 0
                     sup.MomentsPrimary(j) = 0
                     Dim FS_STR As Double = 0.0#
-                    If project.Walls(0).Stages(j).UseWallFS = True Then FS_STR = project.Walls(0).Stages(j).FS_STR_Wall
+                    If designSection.Walls(0).Stages(j).UseWallFS = True Then FS_STR = designSection.Walls(0).Stages(j).FS_STR_Wall
                     If limitstates Then FS_STR = FS_STR_WALE
                     sup.FS_ULT(j) = FS_STR
 
-                    BeamDesignHelpers.Entries(sup.Index).CalculateSupportLoadsAndMoments(sup, j, model.DesignLoads, FS_STR, project)
+                    BeamDesignHelpers.Entries(sup.Index).CalculateSupportLoadsAndMoments(sup, j, model.DesignLoads, FS_STR, designSection)
 
                     'Determine the strength of the pullout for a given FS_str
-                    BeamDesignHelpers.Entries(sup.Index).CalculateCapacity(sup, model.DesignLoads, j, k, stg, SteelCodes.CodeRecords(project.MySupportSteelCodeALL), SlabDesign.MaterialCodes(project.ConcCodeIndex), model.Concrete, model.Steel, model.RebarSteel, project.ProjectInfo, project, FS_STR, model.Connectors2)
+                    BeamDesignHelpers.Entries(sup.Index).CalculateCapacity(sup, model.DesignLoads, j, k, stg, SteelCodes.CodeRecords(designSection.MySupportSteelCodeALL), SlabDesign.MaterialCodes(designSection.ConcCodeIndex), model.Concrete, model.Steel, model.RebarSteel, designSection.ProjectInfo, designSection, FS_STR, model.Connectors2)
 
                 Case 7
                     'Pile walls
-                    Dim stage As Integer = -project.Walls(sup.WallIndex).Stages(j).DR_Side
-                    Dim LAP = PileAnalysisModule.PileAnalyzer.PerformSupportPileAnalysisOneStage(project, sup, waleList, j, project.UseFE(), model, stage)
+                    Dim stage As Integer = -designSection.Walls(sup.WallIndex).Stages(j).DR_Side
+                    Dim LAP = PileAnalysisModule.PileAnalyzer.PerformSupportPileAnalysisOneStage(designSection, sup, waleList, j, designSection.UseFE(), model, stage)
 
                     sup.PallGEO(j) = LAP.PallGEO(j)
                     sup.PultGEO(j) = LAP.PultGEO(j)
@@ -156,19 +156,19 @@ Partial Module SoilReinforcement
                     LAP.CopyStageResults(sup.AnchorData, j)
 
                 Case 8
-                    sup.SetSoilReinforcementCapacities(j, project, codeSet, model, boring, sup.MyXML(j))
+                    sup.SetSoilReinforcementCapacities(j, designSection, codeSet, model, boring, sup.MyXML(j))
 
                     sup.ResultsExist(j) = False
 
                 Case 9
 
-                    sup.SetSoilReinforcementCapacities(j, project, codeSet, model, boring, sup.MyXML(j))
+                    sup.SetSoilReinforcementCapacities(j, designSection, codeSet, model, boring, sup.MyXML(j))
 
                     sup.ResultsExist(j) = False
 
                 Case 10
 
-                    sup.SetSoilReinforcementCapacities(j, project, codeSet, model, boring, sup.MyXML(j))
+                    sup.SetSoilReinforcementCapacities(j, designSection, codeSet, model, boring, sup.MyXML(j))
 
                     sup.ResultsExist(j) = False
 

@@ -2,12 +2,12 @@ Partial Module SoilSpringSetup
 
     Partial Public Class MseCalculator
 
-        Public Shared Sub CalculateNonHelicalPileEnvelopes(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateNonHelicalPileEnvelopes(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef d_i As CountryLookup.ProjectModel)
 
-            If MyProject.Supports2.Count > 0 Then
-                For Each pilec In MyProject.Supports2
+            If designSection.Supports2.Count > 0 Then
+                For Each pilec In designSection.Supports2
                     If pilec.Type = 7 Then
-                        PileAnalysisModule4.PileAnalyzer.CalculateNHsectionMNenvelopes(MyProject, Nothing, Nothing, d_i, False)
+                        PileAnalysisModule4.PileAnalyzer.CalculateNHsectionMNenvelopes(designSection, Nothing, Nothing, d_i, False)
                         Exit Sub
 
                     End If
@@ -15,25 +15,25 @@ Partial Module SoilSpringSetup
             End If
 
         End Sub
-        Public Function CheckFM(ByRef MyProject As SummaryTableBuilder.DesignSection) As Boolean
+        Public Function CheckFM(ByRef designSection As SummaryTableBuilder.DesignSection) As Boolean
 
             If Not UnitConversions.AutoSave = True Then
-                If MyProject.UseFE() = True Then
+                If designSection.UseFE() = True Then
 
-                    MyProject.UseConventional = True
-                    MyProject.IsLocked = False
+                    designSection.UseConventional = True
+                    designSection.IsLocked = False
                     CheckFM = True
                 End If
             End If
 
         End Function
-        Public Function CheckABT(ByRef MyProject As SummaryTableBuilder.DesignSection) As Boolean
+        Public Function CheckABT(ByRef designSection As SummaryTableBuilder.DesignSection) As Boolean
 
             Dim UseAnchors As Boolean
-            For i = 0 To MyProject.GetNumberOfWalls()
+            For i = 0 To designSection.GetNumberOfWalls()
 
-                If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).TieRods.FootingPiles.Count > 0 Then
+                If designSection.UseRT_Wall(i) = True Then
+                    If designSection.Walls(i).TieRods.FootingPiles.Count > 0 Then
                         UseAnchors = True
                         Exit For
                     End If
@@ -48,13 +48,13 @@ Partial Module SoilSpringSetup
 
             End If
         End Function
-        Public Function CheckGRV(ByRef MyProject As SummaryTableBuilder.DesignSection) As Boolean
+        Public Function CheckGRV(ByRef designSection As SummaryTableBuilder.DesignSection) As Boolean
 
             Dim UseAnchors As Boolean
-            For i = 0 To MyProject.GetNumberOfWalls()
+            For i = 0 To designSection.GetNumberOfWalls()
 
-                If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).TieRods.FootingPiles.Count = 0 Then
+                If designSection.UseRT_Wall(i) = True Then
+                    If designSection.Walls(i).TieRods.FootingPiles.Count = 0 Then
                         UseAnchors = True
                         Exit For
                     End If
@@ -68,23 +68,23 @@ Partial Module SoilSpringSetup
             End If
         End Function
 
-        Public Function CheckQuayModule(ByRef MyProject As SummaryTableBuilder.DesignSection) As Boolean
+        Public Function CheckQuayModule(ByRef designSection As SummaryTableBuilder.DesignSection) As Boolean
 
             Dim Encastered As Boolean
-            For i = 0 To MyProject.GetNumberOfWalls()
+            For i = 0 To designSection.GetNumberOfWalls()
 
-                If MyProject.UseRT_Wall(i) = True Then
-                    If MyProject.Walls(i).TieRods.GeneralType = 3 Or MyProject.Walls(i).TieRods.GeneralType = 4 Then
+                If designSection.UseRT_Wall(i) = True Then
+                    If designSection.Walls(i).TieRods.GeneralType = 3 Or designSection.Walls(i).TieRods.GeneralType = 4 Then
                         Encastered = True
                         Exit For
 
                     End If
                 End If
             Next
-            For i = 0 To MyProject.GetNumberOfWalls()
+            For i = 0 To designSection.GetNumberOfWalls()
 
-                For j = 0 To MyProject.GetNumberOfStages()
-                    If MyProject.Walls(i).Stages(j).WaveSettings.DesignMethod > 0 Then
+                For j = 0 To designSection.GetNumberOfStages()
+                    If designSection.Walls(i).Stages(j).WaveSettings.DesignMethod > 0 Then
                         Encastered = True
                         GoTo CodesChecked
                     End If
@@ -96,7 +96,7 @@ CodesChecked:
                 CheckQuayModule = True
             End If
         End Function
-        Public Function CheckEXTR(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef d_i As CountryLookup.ProjectModel) As Boolean
+        Public Function CheckEXTR(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef d_i As CountryLookup.ProjectModel) As Boolean
 
 
             If d_i.ExtrudedStructures.Count > 0 AndAlso Not UnitConversions.ShowSoil = True Then
@@ -107,20 +107,20 @@ CodesChecked:
 
 
         End Function
-        Public Function CheckMSER(ByRef MyProject As SummaryTableBuilder.DesignSection) As Boolean
+        Public Function CheckMSER(ByRef designSection As SummaryTableBuilder.DesignSection) As Boolean
 
             Dim CirclePiles As Boolean
 
-            If MyProject.Supports2.Count > 0 Then
+            If designSection.Supports2.Count > 0 Then
 
-                For i = 0 To MyProject.Supports2.Count - 1
+                For i = 0 To designSection.Supports2.Count - 1
 
-                    If MyProject.Supports2(i).Type = BinaryResources.GetInt(20) Or MyProject.Supports2(i).Type = BinaryResources.GetInt(21) Or MyProject.Supports2(i).Type = BinaryResources.GetInt(19) Then
+                    If designSection.Supports2(i).Type = BinaryResources.GetInt(20) Or designSection.Supports2(i).Type = BinaryResources.GetInt(21) Or designSection.Supports2(i).Type = BinaryResources.GetInt(19) Then
                         CirclePiles = True
                         Exit For
                     End If
                 Next
-                If MyProject.ControlPoints.Count > 0 Then
+                If designSection.ControlPoints.Count > 0 Then
                     CirclePiles = True
                 End If
                 If CirclePiles Then
@@ -134,27 +134,27 @@ CodesChecked:
             End If
             CheckMSER = False
         End Function
-        Public Shared Sub AnalyzeLEMspecificWall(ByRef MyProject As SummaryTableBuilder.DesignSection,
+        Public Shared Sub AnalyzeLEMspecificWall(ByRef designSection As SummaryTableBuilder.DesignSection,
                                                  ByRef Iw As Integer,
                                                  ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef AGS As SoilCodeDefaults.SoilCodeSet, ByRef Kprim As Integer, ByRef iExc As Integer, ByRef BeamPresentationMethod As ProjectInfoHelper.ProjectInfo2, ByRef TextBox6 As TextBox, ByRef TextBox7 As TextBox, ByRef pBarX As ProgressBar, ByRef CountHorHelp As Integer, ByRef FormMain As HelixPile.FormMainNew, ByRef ReportProgress As FileUtilities.LogFile, ByRef d_i As CountryLookup.ProjectModel)
 
 
-            If MyProject.UseConventional Then
-                CalculateLEM_WaterPressuresAndVerticalStressesAllStages(MyProject.Walls(Iw).Settings, MyProject, MyProject.Walls(Iw).Stages, MyProject.Walls(Iw).GroundWater, d_i.Borings(MyProject.BoringIndex), Results, AGS, MyProject.UseCustomLineMode, Iw, BeamPresentationMethod, MyProject.Walls(Iw).MyWall, ReportProgress, d_i)
+            If designSection.UseConventional Then
+                CalculateLEM_WaterPressuresAndVerticalStressesAllStages(designSection.Walls(Iw).Settings, designSection, designSection.Walls(Iw).Stages, designSection.Walls(Iw).GroundWater, d_i.Borings(designSection.BoringIndex), Results, AGS, designSection.UseCustomLineMode, Iw, BeamPresentationMethod, designSection.Walls(Iw).MyWall, ReportProgress, d_i)
 
 
             End If
 
 
-            SetUp_SoilSpringStrengthsDeepEX(d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).Settings, MyProject.Walls(Iw).Stages, MyProject.Walls(Iw).GroundWater, Results, AGS, MyProject,
-                False, Iw, MyProject.UseCustomLineMode, False, MyProject.Walls(Iw).MyWall, ReportProgress, d_i.Borings, d_i.Sleeves, d_i.SptRecords, d_i.CptRecords, d_i)
-            If MyProject.Walls(Iw).MyWall.UseRT_Wall Then
+            SetUp_SoilSpringStrengthsDeepEX(d_i.Borings(designSection.BoringIndex), designSection.Walls(Iw).Settings, designSection.Walls(Iw).Stages, designSection.Walls(Iw).GroundWater, Results, AGS, designSection,
+                False, Iw, designSection.UseCustomLineMode, False, designSection.Walls(Iw).MyWall, ReportProgress, d_i.Borings, d_i.Sleeves, d_i.SptRecords, d_i.CptRecords, d_i)
+            If designSection.Walls(Iw).MyWall.UseRT_Wall Then
                 Dim k As Integer = 0
-                WallStressCalculator.Place_RT_Wal_SoilP(k, d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).Stages(0), MyProject.Walls(Iw).MyWall, MyProject.Walls(Iw).TieRods, Results, AGS, MyProject.ProjectInfo.UnitSystem, MyProject, MyProject.UseCustomLineMode, d_i)
+                WallStressCalculator.Place_RT_Wal_SoilP(k, d_i.Borings(designSection.BoringIndex), designSection.Walls(Iw).Stages(0), designSection.Walls(Iw).MyWall, designSection.Walls(Iw).TieRods, Results, AGS, designSection.ProjectInfo.UnitSystem, designSection, designSection.UseCustomLineMode, d_i)
             End If
 
             Try
-                If MyProject.SoilChanges.Count - 1 >= 0 Then
+                If designSection.SoilChanges.Count - 1 >= 0 Then
 
 
                     UnitConversions.ProjectName = vbCrLf & "Modify Suggestive wall soil springs " & Iw & " character points according to the loaded custom lines."
@@ -164,37 +164,37 @@ CodesChecked:
                     End If
                     UnitConversions.Update_TXTbox(TextBox6, UnitConversions.ProjectName)
 
-                    SoilSpringSetup.MODIFY_WALLsprings_Change(Iw, MyProject.Walls(Iw).Settings, MyProject.SoilChanges, MyProject.Walls(Iw).Stages, MyProject.ProjectInfo.UnitSystem, Results, MyProject.ProjectInfo, d_i.Sleeves)
+                    SoilSpringSetup.MODIFY_WALLsprings_Change(Iw, designSection.Walls(Iw).Settings, designSection.SoilChanges, designSection.Walls(Iw).Stages, designSection.ProjectInfo.UnitSystem, Results, designSection.ProjectInfo, d_i.Sleeves)
 
                 End If
             Catch e As Exception
 
             End Try
-            SoilSpringSetup.SetUp_SoilSprings_AtRest(0, MyProject.Walls(Iw).Settings)
+            SoilSpringSetup.SetUp_SoilSprings_AtRest(0, designSection.Walls(Iw).Settings)
 
-            SoilSpringSetup.Reset_SoilSprings(0, MyProject.Walls(Iw).Settings)
+            SoilSpringSetup.Reset_SoilSprings(0, designSection.Walls(Iw).Settings)
 
-            Dim Nstages As Integer = MyProject.GetNumberOfStages()
+            Dim Nstages As Integer = designSection.GetNumberOfStages()
             For i = 0 To Nstages
 
-                If MyProject.UseConventional Then
+                If designSection.UseConventional Then
                     If ReportProgress IsNot Nothing Then
                         ReportProgress.WriteMSG("START Analysis on Stage " & i & " of Wall " & Iw & ", Unloaded by Design Stage " & i & ".")
                     End If
 
-                    MyProject.Walls(Iw).Stages(i).SpringIsCalculated = False
+                    designSection.Walls(Iw).Stages(i).SpringIsCalculated = False
 
-                    CalculateStage(i, MyProject.Walls(Iw).Settings, MyProject.Walls(Iw).Stages(i), MyProject.Supports2, MyProject.Walls(Iw).Stages(i).WaterData, d_i.Borings(MyProject.BoringIndex), BeamPresentationMethod, Iw, Results, AGS, MyProject, TextBox6, -1, iExc, TextBox7, pBarX, CountHorHelp, MyProject.UseCustomLineMode, FormMain, False, MyProject.FootingCount, MyProject.Walls(Iw).MyWall, CType(MyProject.GetWallSection(Iw, d_i), WallDesign.Wall), ReportProgress, d_i)
+                    CalculateStage(i, designSection.Walls(Iw).Settings, designSection.Walls(Iw).Stages(i), designSection.Supports2, designSection.Walls(Iw).Stages(i).WaterData, d_i.Borings(designSection.BoringIndex), BeamPresentationMethod, Iw, Results, AGS, designSection, TextBox6, -1, iExc, TextBox7, pBarX, CountHorHelp, designSection.UseCustomLineMode, FormMain, False, designSection.FootingCount, designSection.Walls(Iw).MyWall, CType(designSection.GetWallSection(Iw, d_i), WallDesign.Wall), ReportProgress, d_i)
 
 
                 End If
 
 
-                If MyProject.Walls(Iw).Stages(i).UseMultipleCodes Then
-                    If MyProject.UseSprings Then
-                        MyProject.Walls(Iw).Stages(i).Mult_CodesIsIncludedSet(Kprim, 0)
-                    ElseIf MyProject.UseConventional Then
-                        MyProject.Walls(Iw).Stages(i).Mult_CodesIsIncludedSet(Kprim, BinaryResources.GetDouble(3))
+                If designSection.Walls(Iw).Stages(i).UseMultipleCodes Then
+                    If designSection.UseSprings Then
+                        designSection.Walls(Iw).Stages(i).Mult_CodesIsIncludedSet(Kprim, 0)
+                    ElseIf designSection.UseConventional Then
+                        designSection.Walls(Iw).Stages(i).Mult_CodesIsIncludedSet(Kprim, BinaryResources.GetDouble(3))
                     End If
 
                 End If
@@ -204,7 +204,7 @@ CodesChecked:
 
 
         End Sub
-        Public Shared Sub AnalyzeAllFootingsWithPiles(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef Footings As List(Of FootingModule.Footing), ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub AnalyzeAllFootingsWithPiles(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef Footings As List(Of FootingModule.Footing), ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
 
             If Footings.Count = 0 Then
                 Exit Sub
@@ -213,30 +213,30 @@ CodesChecked:
             For Ifo = 0 To Footings.Count - 1
 
                 If Footings(Ifo).Piles.Count > 0 Then
-                    AnalyzeFootingsWithPiles(MyProject, Iw, Footings(Ifo), Ifo, Results, d_i)
+                    AnalyzeFootingsWithPiles(designSection, Iw, Footings(Ifo), Ifo, Results, d_i)
                 End If
 
             Next
 
         End Sub
 
-        Public Shared Sub AnalyzeFootingsWithPiles(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef CurrentFoot As FootingModule.Footing, ByRef index As Integer, ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub AnalyzeFootingsWithPiles(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef CurrentFoot As FootingModule.Footing, ByRef index As Integer, ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
 
-            If MyProject.FootingIsApplicableToDS(CurrentFoot) Then
+            If designSection.FootingIsApplicableToDS(CurrentFoot) Then
 
                 Dim newres As New FootingPileAnalysis.PileGroupLoadCalculator
 
                 Dim foot_index As Integer = CurrentFoot.Piles.Count - 1
-                MyProject.FootingResults.AddFooting(foot_index, index)
+                designSection.FootingResults.AddFooting(foot_index, index)
 
 
-                Dim result_index As Integer = MyProject.FootingResults.Footings.Count - 1
+                Dim result_index As Integer = designSection.FootingResults.Footings.Count - 1
             End If
 
         End Sub
-        Public Shared Sub AnalyzeAllFootingsWithPilesForSOEimpact(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef Footings As List(Of FootingModule.Footing), ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub AnalyzeAllFootingsWithPilesForSOEimpact(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef Footings As List(Of FootingModule.Footing), ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
 
-            If MyProject.UseSprings = False Then
+            If designSection.UseSprings = False Then
                 Exit Sub
             End If
             If Footings.Count = 0 Then
@@ -246,7 +246,7 @@ CodesChecked:
             For Ifo = 0 To Footings.Count - 1
 
                 If Footings(Ifo).Piles.Count > 0 Then
-                    AnalyzeSOEimpactOnPiles(MyProject, Iw, Footings(Ifo), Ifo, Results, d_i)
+                    AnalyzeSOEimpactOnPiles(designSection, Iw, Footings(Ifo), Ifo, Results, d_i)
 
 
                 End If
@@ -255,9 +255,9 @@ CodesChecked:
 
         End Sub
 
-        Public Shared Sub AnalyzeSOEimpactOnPiles(ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef CurrentFoot As FootingModule.Footing, ByRef index As Integer, ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub AnalyzeSOEimpactOnPiles(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Iw As Integer, ByRef CurrentFoot As FootingModule.Footing, ByRef index As Integer, ByRef Results As List(Of EarthPressure.SoilLayer2), ByRef d_i As CountryLookup.ProjectModel)
 
-            If MyProject.FootingIsApplicableToDS(CurrentFoot) = True Then
+            If designSection.FootingIsApplicableToDS(CurrentFoot) = True Then
 
                 Dim newFootingSOE As New FootingPileAnalysis.PileGroupLoadCalculator
 
@@ -265,8 +265,8 @@ CodesChecked:
 
 
                 Dim result_index As Integer
-                If MyProject.FootingResults.Footings.Count <> 0 Then
-                    result_index = MyProject.FootingResults.GetFootingResultIndex(index)
+                If designSection.FootingResults.Footings.Count <> 0 Then
+                    result_index = designSection.FootingResults.GetFootingResultIndex(index)
 
                 End If
 
@@ -274,7 +274,7 @@ CodesChecked:
 
         End Sub
 
-        Public Shared Sub CalculateVerticalImpactStresses(ByRef Wall As WallAnalysis.WallSolver, ByRef S As StageListHelpers.StageSettings, ByRef st As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef AGS As SoilCodeDefaults.SoilCodeSet, ByRef iw As Integer, ByRef title As String, ByRef rewrite As Integer, ByRef nojump As Boolean, ByRef pix As Double, ByRef foot_belongs_on_wall As Integer, ByRef Results1 As List(Of EarthPressure.SoilLayer2), ByRef MyWall As WallAnalysis.RetainingWall, ByRef BOR As BoringHelpers.Boring, ByRef IndexForce As Integer, ByVal IsAnchor As Boolean, ByRef FormReportProgress As FileUtilities.LogFile, ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateVerticalImpactStresses(ByRef Wall As WallAnalysis.WallSolver, ByRef S As StageListHelpers.StageSettings, ByRef st As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef AGS As SoilCodeDefaults.SoilCodeSet, ByRef iw As Integer, ByRef title As String, ByRef rewrite As Integer, ByRef nojump As Boolean, ByRef pix As Double, ByRef foot_belongs_on_wall As Integer, ByRef Results1 As List(Of EarthPressure.SoilLayer2), ByRef MyWall As WallAnalysis.RetainingWall, ByRef BOR As BoringHelpers.Boring, ByRef IndexForce As Integer, ByVal IsAnchor As Boolean, ByRef FormReportProgress As FileUtilities.LogFile, ByRef d_i As CountryLookup.ProjectModel)
 
             If IndexForce < 0 Then
 
@@ -284,7 +284,7 @@ CodesChecked:
             If foot_belongs_on_wall = 0 And rewrite <= 0 Then
                 Exit Sub
             End If
-            If foot_belongs_on_wall = MyProject.GetNumberOfWalls() And rewrite >= 0 Then
+            If foot_belongs_on_wall = designSection.GetNumberOfWalls() And rewrite >= 0 Then
                 Exit Sub
             End If
 
@@ -302,13 +302,13 @@ CodesChecked:
             If rewrite <= 0 Then
                 wall_iw = 0
                 wall_c = foot_belongs_on_wall - 1
-                cY_Limit = MyProject.ReturnActiveWallBottom(wall_c)
+                cY_Limit = designSection.ReturnActiveWallBottom(wall_c)
 
 
             Else
                 wall_iw = foot_belongs_on_wall + 1
-                wall_c = MyProject.GetNumberOfWalls()
-                cY_Limit = MyProject.ReturnActiveWallBottom(wall_iw)
+                wall_c = designSection.GetNumberOfWalls()
+                cY_Limit = designSection.ReturnActiveWallBottom(wall_iw)
 
             End If
 
@@ -316,32 +316,32 @@ CodesChecked:
 
                 For i1 = wall_iw To wall_c Step wall_step
 
-                    For it = 0 To MyProject.Walls(i1).Stages(st).LeftSurface.GetUpperBound(0)
+                    For it = 0 To designSection.Walls(i1).Stages(st).LeftSurface.GetUpperBound(0)
                         Dim nc As New GraphDrawing2.DataPoint
-                        nc.X = MyProject.Walls(i1).Stages(st).LeftSurface(it).X
-                        nc.Y = MyProject.Walls(i1).Stages(st).LeftSurface(it).Y
+                        nc.X = designSection.Walls(i1).Stages(st).LeftSurface(it).X
+                        nc.Y = designSection.Walls(i1).Stages(st).LeftSurface(it).Y
                         S_line.Add(nc)
                     Next
 
                 Next
 
-                If MyProject.Walls(wall_iw).MyWall.UseRT_Wall AndAlso MyProject.Walls(wall_iw).Stages(st).fa Then
+                If designSection.Walls(wall_iw).MyWall.UseRT_Wall AndAlso designSection.Walls(wall_iw).Stages(st).fa Then
                     Do
 
 
                         Dim indexx As Integer = S_line.Count - 1
-                        If S_line(indexx).X <= MyProject.Walls(wall_iw).TieRods.NodeX(0) Then
+                        If S_line(indexx).X <= designSection.Walls(wall_iw).TieRods.NodeX(0) Then
                             Exit Do
                         End If
                         S_line.RemoveAt(indexx)
                     Loop
                     Dim indexT As Integer = S_line.Count - 1
 
-                    If MyProject.Walls(wall_iw).TieRods.NodeX(0) > S_line(indexT).X Then
+                    If designSection.Walls(wall_iw).TieRods.NodeX(0) > S_line(indexT).X Then
 
                         Dim nc3 As New GraphDrawing2.DataPoint
-                        nc3.X = MyProject.Walls(wall_iw).TieRods.NodeX(0)
-                        nc3.Y = SurfaceCalculations.Y_SurfaceGeneral(st, nc3.X, MyProject, d_i)
+                        nc3.X = designSection.Walls(wall_iw).TieRods.NodeX(0)
+                        nc3.Y = SurfaceCalculations.Y_SurfaceGeneral(st, nc3.X, designSection, d_i)
                         S_line.Add(nc3)
                     End If
 
@@ -350,11 +350,11 @@ CodesChecked:
 
                 For i1 = wall_iw To wall_c Step wall_step
 
-                    For it = 0 To MyProject.Walls(i1).Stages(st).RightSurface.GetUpperBound(0)
+                    For it = 0 To designSection.Walls(i1).Stages(st).RightSurface.GetUpperBound(0)
                         Dim nc2 As New GraphDrawing2.DataPoint
 
-                        nc2.X = MyProject.Walls(i1).Stages(st).RightSurface(it).X
-                        nc2.Y = MyProject.Walls(i1).Stages(st).RightSurface(it).Y
+                        nc2.X = designSection.Walls(i1).Stages(st).RightSurface(it).X
+                        nc2.Y = designSection.Walls(i1).Stages(st).RightSurface(it).Y
 
                         S_line.Add(nc2)
 
@@ -380,10 +380,10 @@ CodesChecked:
                 SS1.Stages(st).Z2 = cY_Limit
 
 
-                SS1.Stages(st).qZ1 = MyProject.SVE_DS(st, SS1.GetX(0), Y_Limit, BOR, True, Results1, MyProject, True, AGS, False, d_i.Slabs, d_i, 0)
+                SS1.Stages(st).qZ1 = designSection.SVE_DS(st, SS1.GetX(0), Y_Limit, BOR, True, Results1, designSection, True, AGS, False, d_i.Slabs, d_i, 0)
 
 
-                SS1.Stages(st).qZ2 = MyProject.SVE_DS(st, SS1.GetX(1), Y_Limit, BOR, True, Results1, MyProject, True, AGS, False, d_i.Slabs, d_i, 0)
+                SS1.Stages(st).qZ2 = designSection.SVE_DS(st, SS1.GetX(1), Y_Limit, BOR, True, Results1, designSection, True, AGS, False, d_i.Slabs, d_i, 0)
 
                 SS1.Type = 0
                 SS1.ActiveIndices = New List(Of Integer)
@@ -409,7 +409,7 @@ CodesChecked:
 
                     If SurchargeS1(i).GetStageZ(0, st) <> 0 Or SurchargeS1(i).GetStageZ(1, st) <> 0 Then
 
-                        Calculate_StripSurcharge(st, Wall, S, foot_belongs_on_wall, MyProject, AnchorAGS, 0, title, rewrite, nojump, pix, False, False, False, False, FP, IndexForce, BOR, Results1, MyProject.Walls(foot_belongs_on_wall).MyWall, SurchargeS1(i), i, BinaryResources.GetDouble(9), FormReportProgress, d_i)
+                        Calculate_StripSurcharge(st, Wall, S, foot_belongs_on_wall, designSection, AnchorAGS, 0, title, rewrite, nojump, pix, False, False, False, False, FP, IndexForce, BOR, Results1, designSection.Walls(foot_belongs_on_wall).MyWall, SurchargeS1(i), i, BinaryResources.GetDouble(9), FormReportProgress, d_i)
                     End If
                 Next
 
@@ -444,7 +444,7 @@ CodesChecked:
 
                     If SurchargeS1(i).GetStageZ(0, st) <> 0 Or SurchargeS1(i).GetStageZ(1, st) <> 0 Then
 
-                        Calculate_StripSurcharge(st, Wall, S, foot_belongs_on_wall, MyProject, AGS, iw, title, rewrite, nojump, pix, False, False, False, False, FP, IndexForce, BOR, Results1, MyProject.Walls(foot_belongs_on_wall).MyWall, SurchargeS1(i), i, BinaryResources.GetDouble(9), FormReportProgress, d_i)
+                        Calculate_StripSurcharge(st, Wall, S, foot_belongs_on_wall, designSection, AGS, iw, title, rewrite, nojump, pix, False, False, False, False, FP, IndexForce, BOR, Results1, designSection.Walls(foot_belongs_on_wall).MyWall, SurchargeS1(i), i, BinaryResources.GetDouble(9), FormReportProgress, d_i)
                     End If
                 Next
 
@@ -452,7 +452,7 @@ CodesChecked:
 
         End Sub
 
-        Public Shared Sub CalculateVerticalImpactStressesWithLogic(ByRef Wall As WallAnalysis.WallSolver, ByRef S As StageListHelpers.StageSettings, ByRef st As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef AGS As SoilCodeDefaults.SoilCodeSet, ByRef iw As Integer, ByRef title As String, ByRef rewrite As Integer, ByRef nojump As Boolean, ByRef pix As Double, ByRef foot_belongs_on_wall As Integer, ByRef Results1 As List(Of EarthPressure.SoilLayer2), ByRef OwnerWall As WallAnalysis.RetainingWall, ByRef BOR As BoringHelpers.Boring, ByRef IndexForce As Integer, ByVal IsAnchor As Boolean, ByRef uwL As Boolean, ByRef MyWall As WallAnalysis.RetainingWall, ByRef FormReportProgress As FileUtilities.LogFile, ByRef d_i As CountryLookup.ProjectModel)
+        Public Shared Sub CalculateVerticalImpactStressesWithLogic(ByRef Wall As WallAnalysis.WallSolver, ByRef S As StageListHelpers.StageSettings, ByRef st As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef AGS As SoilCodeDefaults.SoilCodeSet, ByRef iw As Integer, ByRef title As String, ByRef rewrite As Integer, ByRef nojump As Boolean, ByRef pix As Double, ByRef foot_belongs_on_wall As Integer, ByRef Results1 As List(Of EarthPressure.SoilLayer2), ByRef OwnerWall As WallAnalysis.RetainingWall, ByRef BOR As BoringHelpers.Boring, ByRef IndexForce As Integer, ByVal IsAnchor As Boolean, ByRef uwL As Boolean, ByRef MyWall As WallAnalysis.RetainingWall, ByRef FormReportProgress As FileUtilities.LogFile, ByRef d_i As CountryLookup.ProjectModel)
 
             Dim UsePositive As Boolean = True
             If uwL = True And S.WedgeSettingsData.UseFixedStep = False AndAlso S.WedgeSettingsData.Index = 1 Then
@@ -463,10 +463,10 @@ CodesChecked:
 
                 Try
 
-                    If MyProject.GetNumberOfWalls() > 0 Then
+                    If designSection.GetNumberOfWalls() > 0 Then
 
 
-                        CalculateVerticalImpactStresses(Wall, S, st, MyProject, AGS, iw, NoTitle, rewrite, False, BinaryResources.GetDouble(9), foot_belongs_on_wall, Results1, MyWall, BOR, MyProject.PileCount, True, FormReportProgress, d_i)
+                        CalculateVerticalImpactStresses(Wall, S, st, designSection, AGS, iw, NoTitle, rewrite, False, BinaryResources.GetDouble(9), foot_belongs_on_wall, Results1, MyWall, BOR, designSection.PileCount, True, FormReportProgress, d_i)
                     End If
 
                 Catch ex As Exception

@@ -1,6 +1,6 @@
 Partial Module SoilSpringSetup
     Partial Public Class MseCalculator
-        Public Shared Function MSE_SlidingCheck(ByRef CoordY As Integer, ByRef Project As SummaryTableBuilder.DesignSection, ByRef Options As ProjectInfoHelper.ProjectInfo2, ByRef MSE_3DModel As StageListHelpers.StageSettings, ByRef CoordX As Integer, _
+        Public Shared Function MSE_SlidingCheck(ByRef CoordY As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Options As ProjectInfoHelper.ProjectInfo2, ByRef MSE_3DModel As StageListHelpers.StageSettings, ByRef CoordX As Integer, _
                                                     ByRef Side As Integer, ByRef PLE As CountryLookup.ProjectModel, ByRef physicalProperties As List(Of EarthPressure.SoilLayer2), ByRef Layering As SoilCodeDefaults.SoilCodeSet, _
                                                     ByRef Water As FlowBoundaryHelpers.AnalysisOptions, ByRef Loads As WallAnalysis.WallSolver, ByRef SurchargeIndex As Integer, ByRef ShowSurchargeCalcResults As Boolean, ByRef RDefault As Double, _
                                                   ByRef clsDoc As FormulaFormatting.FractionBuilder) As Double
@@ -10,21 +10,21 @@ Partial Module SoilSpringSetup
             Supports.Add(BinaryResources.GetInt(21))
 
             Dim Walls As New List(Of Integer)
-            Walls = Project.ReturnSupportList(CoordX, Supports, CoordY, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), Side)
+            Walls = designSection.ReturnSupportList(CoordX, Supports, CoordY, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), Side)
             If (Walls.Count = 0) Then Return BinaryResources.GetDouble(3)
 
-            Dim MSE_RL As SectionGeometry.RtLine = MSE_SetRlineAtEdge(CoordY, Project, Options, MSE_3DModel, CoordX, Side, PLE, physicalProperties, Layering, Water, Loads, SurchargeIndex, ShowSurchargeCalcResults, RDefault, CBool(BinaryResources.GetInt(1)))
+            Dim MSE_RL As SectionGeometry.RtLine = MSE_SetRlineAtEdge(CoordY, designSection, Options, MSE_3DModel, CoordX, Side, PLE, physicalProperties, Layering, Water, Loads, SurchargeIndex, ShowSurchargeCalcResults, RDefault, CBool(BinaryResources.GetInt(1)))
 
             Dim BottomEL As Double = MSE_3DModel.WallBottomActive
-            Dim DefBeta As Double = Project.AngleFromY * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+            Dim DefBeta As Double = designSection.AngleFromY * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
             clsDoc.Add_SimpleText("Sliding Check at Active Wall No. " & CoordX & ", Edge No. " & CoordY)
 
             ' set line on surface
             Dim X As Double = MSE_RL.xp(BinaryResources.GetInt(1))
-            SurfaceCalculations.Y_SurfaceGeneral(CoordY, X, Project, PLE)
+            SurfaceCalculations.Y_SurfaceGeneral(CoordY, X, designSection, PLE)
             Dim OnBackside As Boolean = CBool(BinaryResources.GetInt(0))
             If Side > BinaryResources.GetInt(1) Then OnBackside = CBool(BinaryResources.GetInt(1))
-            Dim Gsb As Double = SurfaceCalculations.SurfaceAngle_AtX(CoordY, Project.MyWall(CoordX), MSE_3DModel, OnBackside, X, PLE)
+            Dim Gsb As Double = SurfaceCalculations.SurfaceAngle_AtX(CoordY, designSection.MyWall(CoordX), MSE_3DModel, OnBackside, X, PLE)
             clsDoc.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, "Gsb", Math.Round(GeometryHelpers.DEG(Gsb), BinaryResources.GetInt(2)), "DEG")
 
             Dim DfCOS As Integer = BinaryResources.GetInt(0)
@@ -45,12 +45,12 @@ Partial Module SoilSpringSetup
             Dim UseIrregularSurcharge As Boolean
             For i = BinaryResources.GetInt(1) To MSE_RL.np Step BinaryResources.GetInt(0)
                 If MSE_3DModel.UseWallFRA = True Then
-                    daFRIa.Add(Return_ActiveWallFrictionDeltaRAD(Project.MyWall(CoordX), MSE_RL.fri(i)))
+                    daFRIa.Add(Return_ActiveWallFrictionDeltaRAD(designSection.MyWall(CoordX), MSE_RL.fri(i)))
                 Else
                     daFRIa.Add(BinaryResources.GetDouble(8))
                 End If
                 If MSE_3DModel.UseWallFRA = True Then
-                    daFRIi.Add(Return_ActiveWallFrictionDeltaRAD(Project.MyWall(CoordX), MSE_RL.frj(i)))
+                    daFRIi.Add(Return_ActiveWallFrictionDeltaRAD(designSection.MyWall(CoordX), MSE_RL.frj(i)))
                 Else
                     daFRIi.Add(BinaryResources.GetDouble(8))
                 End If
@@ -62,7 +62,7 @@ Partial Module SoilSpringSetup
                 End If
                 Dim X2 As Double = OffDist + Side * BinaryResources.GetDouble(17) * Math.Max(Math.Abs(MSE_RL.yp(BinaryResources.GetInt(1)) - MSE_RL.yp(i)), BinaryResources.GetDouble(16))
                 Dim AveHZ As Double = Math.Abs(MSE_RL.yp(BinaryResources.GetInt(1)) - MSE_RL.yp(i)) / Math.Max(i, BinaryResources.GetInt(0))
-                Dim GammaA As Double = SurfaceCalculations.AverageSurfaceAngle_X1X2(CoordY, OffDist, X2, MSE_3DModel, Project.Walls(CoordX).MyWall, PLE, AveHZ)
+                Dim GammaA As Double = SurfaceCalculations.AverageSurfaceAngle_X1X2(CoordY, OffDist, X2, MSE_3DModel, designSection.Walls(CoordX).MyWall, PLE, AveHZ)
                 Dim IP1 As Integer = Math.Min(i + BinaryResources.GetInt(0), MSE_RL.np)
                 cp.Add(EarthPressure.Coulomb_Ka(MSE_RL.fri(i), MSE_RL.an(i), GammaA, daFRIa(i), CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0))))
                 ca.Add(EarthPressure.Coulomb_Ka(MSE_RL.frj(i), MSE_RL.an(IP1), GammaA, daFRIi(i), CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0))))
@@ -75,14 +75,14 @@ Partial Module SoilSpringSetup
                     sxp(i, CoordY) = MSE_RL.sxj(i, CoordY) * Math.Cos(MSE_RL.an(i) - daFRIi(i)) / Math.Sin(MSE_RL.an(i) - daFRIi(i))
                 End If
                 Dim CoordStringer As Integer = CoordX
-                If (Project.GetNumberOfWalls() > BinaryResources.GetInt(1)) Then
-                    Dim WallList As List(Of Integer) = Project.ListOfWallsAtX(MSE_RL.xp(i), CoordY)
+                If (designSection.GetNumberOfWalls() > BinaryResources.GetInt(1)) Then
+                    Dim WallList As List(Of Integer) = designSection.ListOfWallsAtX(MSE_RL.xp(i), CoordY)
                     If (Not WallList Is Nothing AndAlso WallList.Count > BinaryResources.GetInt(1)) Then
                         If Side <= BinaryResources.GetInt(1) Then CoordStringer = WallList(BinaryResources.GetInt(1)) Else CoordStringer = WallList(WallList.Count - BinaryResources.GetInt(0))
                     End If
                 End If
-                Dim SX As Double = Calculate_SX3D_AtPoint(CoordY, PLE.FoundationElements, PLE.Footings, Project.LineLoads, Project.Surcharges, MSE_RL.xp(i), Project.MyWall(CoordX).Y, MSE_RL.yp(i), _
-                                                    MSE_RL.v(i), Project.Walls(CoordStringer).Stages(CoordY), Loads, Project, DfCOS, DefBeta, Layering, Side, SurchargeIndex, ShowSurchargeCalcResults, RDefault, _
+                Dim SX As Double = Calculate_SX3D_AtPoint(CoordY, PLE.FoundationElements, PLE.Footings, designSection.LineLoads, designSection.Surcharges, MSE_RL.xp(i), designSection.MyWall(CoordX).Y, MSE_RL.yp(i), _
+                                                    MSE_RL.v(i), designSection.Walls(CoordStringer).Stages(CoordY), Loads, designSection, DfCOS, DefBeta, Layering, Side, SurchargeIndex, ShowSurchargeCalcResults, RDefault, _
                                                     CBool(BinaryResources.GetInt(1)), UseIrregularSurcharge, PLE, BinaryResources.GetInt(1))
                 SX = Math.Max(-SX * BC, BinaryResources.GetDouble(8))
                 MSE_RL.qx(i, CoordY) = SX
@@ -118,10 +118,10 @@ Partial Module SoilSpringSetup
             If ((MSE_3DModel.EQ_Use = True) AndAlso (Layering.Cases(BinaryResources.GetInt(1)).F_EQ <> BinaryResources.GetDouble(8))) Then
                 Dim DistFromCrest As Double = MSE_RL.xp(BinaryResources.GetInt(1)) + Side * BinaryResources.GetDouble(199) * Math.Abs(MSE_RL.yp(BinaryResources.GetInt(1)) - MSE_RL.yp(MSE_RL.np))
                 Dim XDIS As Double = BinaryResources.GetDouble(11) * DistFromCrest / MSE_RL.np
-                Dim Gsb3D As Double = SurfaceCalculations.AverageSurfaceAngle_X1X2(CoordY, MSE_RL.xp(BinaryResources.GetInt(1)), DistFromCrest, MSE_3DModel, Project.Walls(CoordX).MyWall, PLE, XDIS)
+                Dim Gsb3D As Double = SurfaceCalculations.AverageSurfaceAngle_X1X2(CoordY, MSE_RL.xp(BinaryResources.GetInt(1)), DistFromCrest, MSE_3DModel, designSection.Walls(CoordX).MyWall, PLE, XDIS)
                 Gsb3D *= Side
-                PD_Eq = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(CoordY, Side, MSE_RL, MSE_3DModel, Project.Walls(CoordX).GroundWater, Project.ProjectInfo, MSE_3DModel.EQ_kFlag, Gsb3D, EQ_Calc, _
-                                                TextDecoder.Decode("", 63342), CBool(BinaryResources.GetInt(1)), Nothing, Project.Walls(CoordX).MyWall, physicalProperties)
+                PD_Eq = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(CoordY, Side, MSE_RL, MSE_3DModel, designSection.Walls(CoordX).GroundWater, designSection.ProjectInfo, MSE_3DModel.EQ_kFlag, Gsb3D, EQ_Calc, _
+                                                TextDecoder.Decode("", 63342), CBool(BinaryResources.GetInt(1)), Nothing, designSection.Walls(CoordX).MyWall, physicalProperties)
                 clsDoc.Add_SimpleEqual("Pdae", "Pdae", Math.Round(PD_Eq, SliceN), Options.Pigment & TextDecoder.Decode("", 62444))
                 clsDoc.Add_SimpleEqual("F.S.eq", "F.S.eq", Math.Round(Layering.Cases(BinaryResources.GetInt(1)).F_EQ, BinaryResources.GetInt(2)), "Design Seismic FS")
             End If
@@ -138,11 +138,11 @@ Partial Module SoilSpringSetup
             Dim RT_WedgeLine As New SectionGeometry.RtLine
             Dim LastIndex As Integer = Walls.Count - BinaryResources.GetInt(0)
             Dim X1 As Double = MSE_RL.xp(MSE_RL.np)
-            Dim np As Integer = CInt(Math.Max(Math.Abs(Project.Supports2(Walls(LastIndex)).BaseOffset - X1) / Project.ReferenceDepth, BinaryResources.GetDouble(9)))
+            Dim np As Integer = CInt(Math.Max(Math.Abs(designSection.Supports2(Walls(LastIndex)).BaseOffset - X1) / designSection.ReferenceDepth, BinaryResources.GetDouble(9)))
             RT_WedgeLine.np = np
             WallStressCalculator.Redim_RT_Line(RT_WedgeLine, CoordY, CBool(BinaryResources.GetInt(0)))
             Dim sx4 As Double
-            Dim sx3 As Double = MSE_RTline_FY_MOM_FromValues(MSE_RL, CoordY, BinaryResources.GetInt(1), BottomEL, sx4, Project.Supports2(Walls(LastIndex)).BaseOffset, sxa, sxp)
+            Dim sx3 As Double = MSE_RTline_FY_MOM_FromValues(MSE_RL, CoordY, BinaryResources.GetInt(1), BottomEL, sx4, designSection.Supports2(Walls(LastIndex)).BaseOffset, sxa, sxp)
             sx4 = Math.Abs(sx4)
             clsDoc.Add_SimpleEqual(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 63330), "sx3", Math.Round(sx3, SliceN), "kN/m" & Chr(178))
             clsDoc.Add_SimpleEqual(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 59594), "sx'3", Math.Round(sx4, SliceN), "kN/m" & Chr(178))
@@ -151,36 +151,36 @@ Partial Module SoilSpringSetup
             Rnew.np = RT_WedgeLine.np
             WallStressCalculator.Redim_RT_Line(Rnew, CoordY, CBool(BinaryResources.GetInt(0)))
             For i = BinaryResources.GetInt(1) To RT_WedgeLine.np Step BinaryResources.GetInt(0)
-                RT_WedgeLine.xp(i) = Project.Supports2(Walls(LastIndex)).BaseOffset + (X1 - Project.Supports2(Walls(LastIndex)).BaseOffset) * i / RT_WedgeLine.np
+                RT_WedgeLine.xp(i) = designSection.Supports2(Walls(LastIndex)).BaseOffset + (X1 - designSection.Supports2(Walls(LastIndex)).BaseOffset) * i / RT_WedgeLine.np
                 RT_WedgeLine.yp(i) = BottomEL
                 Rnew.xp(i) = RT_WedgeLine.xp(i)
                 Rnew.yp(i) = RT_WedgeLine.yp(i)
 
                 Dim SoilTop As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
-                Dim BoringAtLine As BoringHelpers.Boring = Project.BoringAtX(RT_WedgeLine.xp(i), CoordY, physicalProperties, PLE.Borings, PLE, CBool(BinaryResources.GetInt(1)))
-                SoilTop = UnitConversions.SoilAt_XYZ(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), MSE_3DModel, BoringAtLine, Project.MyWall(CoordX), physicalProperties, Layering, CBool(BinaryResources.GetInt(1)), Project, _
+                Dim BoringAtLine As BoringHelpers.Boring = designSection.BoringAtX(RT_WedgeLine.xp(i), CoordY, physicalProperties, PLE.Borings, PLE, CBool(BinaryResources.GetInt(1)))
+                SoilTop = UnitConversions.SoilAt_XYZ(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), MSE_3DModel, BoringAtLine, designSection.MyWall(CoordX), physicalProperties, Layering, CBool(BinaryResources.GetInt(1)), designSection, _
                                                      CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), PLE.Slabs, PLE, BinaryResources.GetDouble(8))
                 Rnew.fri(i) = SoilTop.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 Rnew.frj(i) = Rnew.fri(i)
-                Rnew.ci(i) = SoilTop.Cohesion * Project.ProjectInfo.Offset
+                Rnew.ci(i) = SoilTop.Cohesion * designSection.ProjectInfo.Offset
                 Rnew.cj(i) = Rnew.ci(i)
                 Rnew.SoilType(i) = SoilTop.SoilType
 
                 Dim Ru As New EarthPressure.SoilLayer2(CBool(BinaryResources.GetInt(1)))
-                Ru = UnitConversions.SoilAt_XYZ(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i) - BinaryResources.GetDouble(241), MSE_3DModel, BoringAtLine, Project.MyWall(CoordX), physicalProperties, Layering, CBool(BinaryResources.GetInt(1)), Project, _
+                Ru = UnitConversions.SoilAt_XYZ(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i) - BinaryResources.GetDouble(241), MSE_3DModel, BoringAtLine, designSection.MyWall(CoordX), physicalProperties, Layering, CBool(BinaryResources.GetInt(1)), designSection, _
                                                 CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), PLE.Slabs, PLE, BinaryResources.GetDouble(8))
                 RT_WedgeLine.fri(i) = Ru.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
                 RT_WedgeLine.frj(i) = RT_WedgeLine.fri(i)
-                RT_WedgeLine.ci(i) = Ru.Cohesion * Project.ProjectInfo.Offset
+                RT_WedgeLine.ci(i) = Ru.Cohesion * designSection.ProjectInfo.Offset
                 RT_WedgeLine.cj(i) = RT_WedgeLine.ci(i)
                 RT_WedgeLine.SoilType(i) = Ru.SoilType
                 RT_WedgeLine.Kx(i) = Ru.ShearStiffnessX
                 RT_WedgeLine.gd(i) = Ru.UnitWeightDry
                 RT_WedgeLine.gt(i) = Ru.UnitWeightTotal
 
-                FlowBoundaryHelpers.Water_EL(CoordY, Water, RT_WedgeLine.xp(i), Project.MyWall(CoordX).X, Project.Walls(BinaryResources.GetInt(1)).Stages(CoordY))
-                RT_WedgeLine.up(i, CoordY) = FlowBoundaryHelpers.Water_UatXYZ(CoordY, Water, Project.MyWall(CoordX), MSE_3DModel, MSE_3DModel, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), BinaryResources.GetDouble(8), Project.ProjectInfo.UnitSystem, Project.ProjectInfo, Project, Loads, PLE)
-                RT_WedgeLine.sve(i, CoordY) = SurfaceCalculations.SVE_QUICK(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), BoringAtLine, physicalProperties, Project, CBool(BinaryResources.GetInt(0)), Layering, PLE)
+                FlowBoundaryHelpers.Water_EL(CoordY, Water, RT_WedgeLine.xp(i), designSection.MyWall(CoordX).X, designSection.Walls(BinaryResources.GetInt(1)).Stages(CoordY))
+                RT_WedgeLine.up(i, CoordY) = FlowBoundaryHelpers.Water_UatXYZ(CoordY, Water, designSection.MyWall(CoordX), MSE_3DModel, MSE_3DModel, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), BinaryResources.GetDouble(8), designSection.ProjectInfo.UnitSystem, designSection.ProjectInfo, designSection, Loads, PLE)
+                RT_WedgeLine.sve(i, CoordY) = SurfaceCalculations.SVE_QUICK(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), BoringAtLine, physicalProperties, designSection, CBool(BinaryResources.GetInt(0)), Layering, PLE)
             Next
 
             GeometryHelpers.ArraySetVal(RT_WedgeLine.IsAtBot, BinaryResources.GetDouble(3))
@@ -220,11 +220,11 @@ Partial Module SoilSpringSetup
                 Dim Slip As SlopeStability2.SlipPoint = Nothing
                 Dim GR() As Double
                 Dim NL() As Double
-                SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(CoordY, Project, GR, NL, CBool(BinaryResources.GetInt(0)))
+                SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(CoordY, designSection, GR, NL, CBool(BinaryResources.GetInt(0)))
                 Dim TempB As New BoringHelpers.Boring(CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
-                CountryLookup.Project3D.Borings(Project.BoringIndex).CopyTo(TempB, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
-                Old.SetSlicesCustomLimits(CoordY, Side, Project, TempB, physicalProperties, Project.Supports(BinaryResources.GetInt(1)), Slip, BinaryResources.GetDouble(60), CoordX, Layering, CBool(BinaryResources.GetInt(1)), _
-                                          GR, NL, Project.UseCustomLineMode, Old_PS, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(17), CBool(BinaryResources.GetInt(0)), PLE, CBool(BinaryResources.GetInt(1)))
+                CountryLookup.Project3D.Borings(designSection.BoringIndex).CopyTo(TempB, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
+                Old.SetSlicesCustomLimits(CoordY, Side, designSection, TempB, physicalProperties, designSection.Supports(BinaryResources.GetInt(1)), Slip, BinaryResources.GetDouble(60), CoordX, Layering, CBool(BinaryResources.GetInt(1)), _
+                                          GR, NL, designSection.UseCustomLineMode, Old_PS, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(17), CBool(BinaryResources.GetInt(0)), PLE, CBool(BinaryResources.GetInt(1)))
 
                 Dim HorQ As Double = Old.SumSliceHorizontalSeismicForce()
                 Dim Q_Shear As Double = Old.SumSliceSeismicBaseShearChangeOnFrictionHorizontal()
@@ -239,29 +239,29 @@ Partial Module SoilSpringSetup
             End If
 
             Dim LoadNote As String
-            If Project.LineLoads.Count > BinaryResources.GetInt(1) Then
-                For j = BinaryResources.GetInt(1) To Project.LineLoads.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    If Project.LineLoads(j).IsActive(CoordY) Then
-                        If Project.LineLoads(j).IsOnWall And Project.LineLoads(j).WallIndex = CoordX Then
-                            Dim OnWallFactor As Double = FootingLoadFactors.LoadFactor_LineLoad(CoordY, Project.LineLoads(j), j, Project, MSE_3DModel, Layering, SurchargeIndex, LoadNote, Side, ShowSurchargeCalcResults, RDefault, TextDecoder.Decode("", 63342))
-                            TH += OnWallFactor * Project.LineLoads(j).PxLoads(CoordY)
+            If designSection.LineLoads.Count > BinaryResources.GetInt(1) Then
+                For j = BinaryResources.GetInt(1) To designSection.LineLoads.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    If designSection.LineLoads(j).IsActive(CoordY) Then
+                        If designSection.LineLoads(j).IsOnWall And designSection.LineLoads(j).WallIndex = CoordX Then
+                            Dim OnWallFactor As Double = FootingLoadFactors.LoadFactor_LineLoad(CoordY, designSection.LineLoads(j), j, designSection, MSE_3DModel, Layering, SurchargeIndex, LoadNote, Side, ShowSurchargeCalcResults, RDefault, TextDecoder.Decode("", 63342))
+                            TH += OnWallFactor * designSection.LineLoads(j).PxLoads(CoordY)
                             clsDoc.Add_ThreeParameterMerge(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 63330), TextDecoder.Decode("", 60646), GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 63330), TextDecoder.Decode("", 60646), "", TextDecoder.Decode("", 61346), "", _
-                                                           TextDecoder.Decode("", 57614), TextDecoder.Decode("", 60918), "", "", Math.Round(Project.LineLoads(j).PxLoads(CoordY), SliceN), "", "", "", Math.Round(TH, SliceN), _
-                                                           TextDecoder.Decode("", 59148) & Project.LineLoads(j).name)
-                        ElseIf PointIsWithinMSElines(Project.LineLoads(j).XPosition, Project.LineLoads(j).ZPositions(CoordY), MSE_RL, RT_WedgeLine, MSE_3DModel, Side) Then
-                            Dim WithinFactor As Double = FootingLoadFactors.LoadFactor_LineLoad(CoordY, Project.LineLoads(j), j, Project, MSE_3DModel, Layering, SurchargeIndex, LoadNote, Side, ShowSurchargeCalcResults, RDefault, TextDecoder.Decode("", 63342))
-                            TH += WithinFactor * Project.LineLoads(j).PxLoads(CoordY)
+                                                           TextDecoder.Decode("", 57614), TextDecoder.Decode("", 60918), "", "", Math.Round(designSection.LineLoads(j).PxLoads(CoordY), SliceN), "", "", "", Math.Round(TH, SliceN), _
+                                                           TextDecoder.Decode("", 59148) & designSection.LineLoads(j).name)
+                        ElseIf PointIsWithinMSElines(designSection.LineLoads(j).XPosition, designSection.LineLoads(j).ZPositions(CoordY), MSE_RL, RT_WedgeLine, MSE_3DModel, Side) Then
+                            Dim WithinFactor As Double = FootingLoadFactors.LoadFactor_LineLoad(CoordY, designSection.LineLoads(j), j, designSection, MSE_3DModel, Layering, SurchargeIndex, LoadNote, Side, ShowSurchargeCalcResults, RDefault, TextDecoder.Decode("", 63342))
+                            TH += WithinFactor * designSection.LineLoads(j).PxLoads(CoordY)
                             clsDoc.Add_ThreeParameterMerge(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 63330), TextDecoder.Decode("", 60646), GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 63330), TextDecoder.Decode("", 60646), "", TextDecoder.Decode("", 61346), "", _
-                                                           TextDecoder.Decode("", 57614), TextDecoder.Decode("", 60918), "", "", Math.Round(Project.LineLoads(j).PxLoads(CoordY), SliceN), "", "", "", Math.Round(TH, SliceN), _
-                                                           TextDecoder.Decode("", 60587) & Project.LineLoads(j).name)
+                                                           TextDecoder.Decode("", 57614), TextDecoder.Decode("", 60918), "", "", Math.Round(designSection.LineLoads(j).PxLoads(CoordY), SliceN), "", "", "", Math.Round(TH, SliceN), _
+                                                           TextDecoder.Decode("", 60587) & designSection.LineLoads(j).name)
                         End If
                     End If
                 Next
             End If
 
             Dim PassFlag As Boolean = CBool(BinaryResources.GetInt(1))
-            MSE_PassSurchargesToRTline(MSE_RL, CoordY, MSE_3DModel, Project.MyWall(CoordX), Project, PLE, BinaryResources.GetDouble(9), Loads, CoordX, Water, physicalProperties, Layering, SurchargeIndex, ShowSurchargeCalcResults, RDefault, CBool(BinaryResources.GetInt(1)), Side, PassFlag)
-            MSE_PassSurchargesToRTline(RT_WedgeLine, CoordY, MSE_3DModel, Project.MyWall(CoordX), Project, PLE, BinaryResources.GetDouble(9), Loads, CoordX, Water, physicalProperties, Layering, SurchargeIndex, ShowSurchargeCalcResults, RDefault, CBool(BinaryResources.GetInt(1)), Side, PassFlag)
+            MSE_PassSurchargesToRTline(MSE_RL, CoordY, MSE_3DModel, designSection.MyWall(CoordX), designSection, PLE, BinaryResources.GetDouble(9), Loads, CoordX, Water, physicalProperties, Layering, SurchargeIndex, ShowSurchargeCalcResults, RDefault, CBool(BinaryResources.GetInt(1)), Side, PassFlag)
+            MSE_PassSurchargesToRTline(RT_WedgeLine, CoordY, MSE_3DModel, designSection.MyWall(CoordX), designSection, PLE, BinaryResources.GetDouble(9), Loads, CoordX, Water, physicalProperties, Layering, SurchargeIndex, ShowSurchargeCalcResults, RDefault, CBool(BinaryResources.GetInt(1)), Side, PassFlag)
 
             Dim SumR As Double
             Dim SumN As Double
@@ -302,10 +302,10 @@ Partial Module SoilSpringSetup
             Dim LIST1 As New List(Of Integer)
             Supports.Clear()
             Supports.Add(BinaryResources.GetInt(1))
-            LIST1 = Project.ReturnSupportList(CoordX, Supports, CoordY, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), Side)
+            LIST1 = designSection.ReturnSupportList(CoordX, Supports, CoordY, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(0)), Side)
             If (Not LIST1 Is Nothing AndAlso LIST1.Count > BinaryResources.GetInt(1)) Then
                 For Each I As Integer In LIST1
-                    Dim SM As Double = MSE_SoilMassBlock_ResistingForce(Project.Supports2(I), MSE_RL, RT_WedgeLine, CoordY, Project, CoordX, MSE_3DModel, Side, physicalProperties, Layering, EQ_Calc, PLE, CBool(BinaryResources.GetInt(0)), MSE_3DModel.RTLineDefault)
+                    Dim SM As Double = MSE_SoilMassBlock_ResistingForce(designSection.Supports2(I), MSE_RL, RT_WedgeLine, CoordY, designSection, CoordX, MSE_3DModel, Side, physicalProperties, Layering, EQ_Calc, PLE, CBool(BinaryResources.GetInt(0)), MSE_3DModel.RTLineDefault)
                     clsDoc.Add_SimpleEqual(TextDecoder.Decode("", 62120), TextDecoder.Decode("", 62439) & I, Math.Round(SM, SliceN), "kN/m" & Chr(178))
                     SumR += SM
                 Next
@@ -313,7 +313,7 @@ Partial Module SoilSpringSetup
             End If
 
             ' add loads that are within Rnew and RL
-            Dim f3 As Double = MSE_FootingLoadFxComponentsWithin(MSE_RL, RT_WedgeLine, Project, CoordY, PLE.Footings, Side, MSE_3DModel, PLE, Loads, Layering, SurchargeIndex, ShowSurchargeCalcResults, RDefault)
+            Dim f3 As Double = MSE_FootingLoadFxComponentsWithin(MSE_RL, RT_WedgeLine, designSection, CoordY, PLE.Footings, Side, MSE_3DModel, PLE, Loads, Layering, SurchargeIndex, ShowSurchargeCalcResults, RDefault)
             TH += Math.Abs(f3)
             If f3 <> BinaryResources.GetDouble(8) Then
                 clsDoc.Add_SimpleEqual(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 63330), "Pf", Math.Round(f3, SliceN), "kN/m")

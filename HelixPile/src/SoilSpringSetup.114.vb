@@ -3,7 +3,7 @@ Partial Module SoilSpringSetup
     Partial Public Class MseCalculator
 
 
-        Public Shared Function MSE_BearingCapacityCheck(ByRef ProjectID As Integer, ByRef Project As SummaryTableBuilder.DesignSection, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef MSE As StageListHelpers.StageSettings, ByRef Wall_Index As Integer, ByRef Wall_MSEside As Integer, ByRef PD As CountryLookup.ProjectModel, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef LG As SoilCodeDefaults.SoilCodeSet, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Solver As WallAnalysis.WallSolver, ByRef Stage As Integer, ByRef kh_is_Zero As Boolean, ByRef kh As Double, ByRef ProgressMessage As FormulaFormatting.FractionBuilder, ByRef FS_Result As Double) As Double
+        Public Shared Function MSE_BearingCapacityCheck(ByRef ProjectID As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef MSE As StageListHelpers.StageSettings, ByRef Wall_Index As Integer, ByRef Wall_MSEside As Integer, ByRef PD As CountryLookup.ProjectModel, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef LG As SoilCodeDefaults.SoilCodeSet, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Solver As WallAnalysis.WallSolver, ByRef Stage As Integer, ByRef kh_is_Zero As Boolean, ByRef kh As Double, ByRef ProgressMessage As FormulaFormatting.FractionBuilder, ByRef FS_Result As Double) As Double
 
             Dim IncludeSupportList As New List(Of Integer)
 
@@ -13,7 +13,7 @@ Partial Module SoilSpringSetup
 
             Dim ReturnSupports As New List(Of Integer)
 
-            ReturnSupports = Project.ReturnSupportList(Wall_Index, IncludeSupportList, ProjectID, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, Wall_MSEside)
+            ReturnSupports = designSection.ReturnSupportList(Wall_Index, IncludeSupportList, ProjectID, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, Wall_MSEside)
 
             If ReturnSupports.Count = 0 Then
                 Return BinaryResources.GetDouble(3)
@@ -24,22 +24,22 @@ Partial Module SoilSpringSetup
 
             Dim Blank_RT As SectionGeometry.RtLine
 
-            Blank_RT = MSE_SetRlineAtEdge(ProjectID, Project, ProjInfo, MSE, Wall_Index, Wall_MSEside, PD, SoilLayers, LG, Options, Solver, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0)
+            Blank_RT = MSE_SetRlineAtEdge(ProjectID, designSection, ProjInfo, MSE, Wall_Index, Wall_MSEside, PD, SoilLayers, LG, Options, Solver, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0)
 
             GeometryHelpers.ArraySetVal(Blank_RT.xDir, BinaryResources.GetInt(1) - Wall_MSEside)
 
             Dim RT_Z_Offset As Double = MSE.WallBottomActive
 
-            Dim Theta As Double = Project.AngleFromY * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+            Dim Theta As Double = designSection.AngleFromY * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             Dim Repeat_X As Double = Blank_RT.xp(BinaryResources.GetInt(1))
 
-            SurfaceCalculations.Y_SurfaceGeneral(ProjectID, Repeat_X, Project, PD)
+            SurfaceCalculations.Y_SurfaceGeneral(ProjectID, Repeat_X, designSection, PD)
 
             Dim uIsAtNeg As Boolean = BinaryResources.GetInt(0) <> 0
             If Wall_MSEside > BinaryResources.GetInt(1) Then uIsAtNeg = BinaryResources.GetInt(1) <> 0
 
-            Dim Wall_Theta As Double = SurfaceCalculations.SurfaceAngle_AtX(ProjectID, Project.MyWall(Wall_Index), MSE, uIsAtNeg, Repeat_X, PD)
+            Dim Wall_Theta As Double = SurfaceCalculations.SurfaceAngle_AtX(ProjectID, designSection.MyWall(Wall_Index), MSE, uIsAtNeg, Repeat_X, PD)
 
             Dim dAng_ActiveZon As Integer = ProjInfo.Style + BinaryResources.GetInt(3)
 
@@ -73,13 +73,13 @@ Partial Module SoilSpringSetup
             For dPi As Integer = BinaryResources.GetInt(1) To Blank_RT.np Step BinaryResources.GetInt(0)
 
                 If MSE.UseWallFRA = True Then
-                    Kui.Add(SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(Project.MyWall(Wall_Index), Blank_RT.fri(dPi)))
+                    Kui.Add(SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(designSection.MyWall(Wall_Index), Blank_RT.fri(dPi)))
                 Else
                     Kui.Add(BinaryResources.GetDouble(8))
                 End If
 
                 If MSE.UseWallFRA = True Then
-                    Kuj.Add(SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(Project.MyWall(Wall_Index), Blank_RT.frj(dPi)))
+                    Kuj.Add(SoilSpringSetup.Return_ActiveWallFrictionDeltaRAD(designSection.MyWall(Wall_Index), Blank_RT.frj(dPi)))
                 Else
                     Kuj.Add(BinaryResources.GetDouble(8))
                 End If
@@ -97,7 +97,7 @@ Partial Module SoilSpringSetup
 
                 QyxUi = Math.Abs(Blank_RT.yp(BinaryResources.GetInt(1)) - Blank_RT.yp(dPi)) / Math.Max(dPi, BinaryResources.GetInt(0))
 
-                rGAng = CDbl(SurfaceCalculations.AverageSurfaceAngle_X1X2(ProjectID, hX0, hX1, MSE, Project.Walls(Wall_Index).MyWall, PD, QyxUi))
+                rGAng = CDbl(SurfaceCalculations.AverageSurfaceAngle_X1X2(ProjectID, hX0, hX1, MSE, designSection.Walls(Wall_Index).MyWall, PD, QyxUi))
 
                 ' Calculate Ka using Coulomb Ka equn
 
@@ -122,8 +122,8 @@ Partial Module SoilSpringSetup
                 ' Use the wall that holds the point on the RT-line
 
                 Dim SeeWall As Integer = Wall_Index
-                If Project.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                    Dim ListOfWalls As List(Of Integer) = Project.ListOfWallsAtX(Blank_RT.xp(dPi), ProjectID)
+                If designSection.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
+                    Dim ListOfWalls As List(Of Integer) = designSection.ListOfWallsAtX(Blank_RT.xp(dPi), ProjectID)
                     If ListOfWalls IsNot Nothing AndAlso ListOfWalls.Count > BinaryResources.GetInt(1) Then
                         If Wall_MSEside <= BinaryResources.GetInt(1) Then
                             SeeWall = ListOfWalls(BinaryResources.GetInt(1))
@@ -133,7 +133,7 @@ Partial Module SoilSpringSetup
                     End If
                 End If
 
-                dR = Calculate_SX3D_AtPoint(ProjectID, PD.FoundationElements, PD.Footings, Project.LineLoads, Project.Surcharges, Blank_RT.xp(dPi), Project.MyWall(Wall_Index).Y, Blank_RT.yp(dPi), Blank_RT.v(dPi), Project.Walls(SeeWall).Stages(ProjectID), Solver, Project, Kak_Wall, Theta, LG, Wall_MSEside, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, SxFlag, PD, BinaryResources.GetInt(1))
+                dR = Calculate_SX3D_AtPoint(ProjectID, PD.FoundationElements, PD.Footings, designSection.LineLoads, designSection.Surcharges, Blank_RT.xp(dPi), designSection.MyWall(Wall_Index).Y, Blank_RT.yp(dPi), Blank_RT.v(dPi), designSection.Walls(SeeWall).Stages(ProjectID), Solver, designSection, Kak_Wall, Theta, LG, Wall_MSEside, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, SxFlag, PD, BinaryResources.GetInt(1))
 
 
                 dR = Math.Max(-dR * Pi_Prev, BinaryResources.GetDouble(8))
@@ -198,9 +198,9 @@ Partial Module SoilSpringSetup
 
                 Dim Community_T As Double = BinaryResources.GetDouble(11) * QL2_QAE / Blank_RT.np
 
-                Dim Community_Theta As Double = CDbl(SurfaceCalculations.AverageSurfaceAngle_X1X2(ProjectID, Blank_RT.xp(BinaryResources.GetInt(1)), QL2_QAE, MSE, Project.Walls(Wall_Index).MyWall, PD, Community_T))
+                Dim Community_Theta As Double = CDbl(SurfaceCalculations.AverageSurfaceAngle_X1X2(ProjectID, Blank_RT.xp(BinaryResources.GetInt(1)), QL2_QAE, MSE, designSection.Walls(Wall_Index).MyWall, PD, Community_T))
 
-                EQ_MyPiAE = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(ProjectID, Wall_MSEside, Blank_RT, MSE, Project.Walls(Wall_Index).GroundWater, Project.ProjectInfo, MSE.EQ_kFlag, Community_Theta, kRN, TextDecoder.Decode("", 57494), BinaryResources.GetInt(1) <> 0, Nothing, Project.Walls(Wall_Index).MyWall, SoilLayers)
+                EQ_MyPiAE = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(ProjectID, Wall_MSEside, Blank_RT, MSE, designSection.Walls(Wall_Index).GroundWater, designSection.ProjectInfo, MSE.EQ_kFlag, Community_Theta, kRN, TextDecoder.Decode("", 57494), BinaryResources.GetInt(1) <> 0, Nothing, designSection.Walls(Wall_Index).MyWall, SoilLayers)
 
                 MSE_RTline_FX_MOM_FromValues(Blank_RT, ProjectID, BinaryResources.GetInt(1), RT_Z, EQR_MyPiAE, RT_Z_Offset, Blank_RT.EQx)
 
@@ -230,7 +230,7 @@ Partial Module SoilSpringSetup
             Dim MyPhiA As Double
             Dim MyPhiQ As Double
 
-            MyPhiA = MSE_RTline_FY_MOM_FromValues(Blank_RT, ProjectID, BinaryResources.GetInt(1), RT_Z, MyPhiQ, Project.Supports2(ReturnSupports(LastSupport)).BaseOffset, SgyT, SgxT)
+            MyPhiA = MSE_RTline_FY_MOM_FromValues(Blank_RT, ProjectID, BinaryResources.GetInt(1), RT_Z, MyPhiQ, designSection.Supports2(ReturnSupports(LastSupport)).BaseOffset, SgyT, SgxT)
             MyPhiQ = Math.Abs(MyPhiQ)
 
             ProgressMessage.Add_SimpleEqual(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 60593), CStr(Math.Round(MyPhiA, dAng_ActiveZon)), TextDecoder.Decode("", 60714))
@@ -239,11 +239,11 @@ Partial Module SoilSpringSetup
             Dim WITH_EdgeRTBase As SectionGeometry.RtLine = Nothing
 
             Dim BaseX As Double = Blank_RT.xp(Blank_RT.np)
-            Dim Width_B As Double = Math.Abs(Project.Supports2(ReturnSupports(LastSupport)).BaseOffset - BaseX)
-            Dim Footing_dx As Double = Project.ReferenceDepth
+            Dim Width_B As Double = Math.Abs(designSection.Supports2(ReturnSupports(LastSupport)).BaseOffset - BaseX)
+            Dim Footing_dx As Double = designSection.ReferenceDepth
 
             Dim Draw_QS As Integer = CInt(Math.Max(Width_B / Footing_dx, BinaryResources.GetDouble(9)))
-            WITH_EdgeRTBase = MSE_SetBaseRTline(ProjectID, Project.Supports2(ReturnSupports(LastSupport)).BaseOffset, BaseX, Footing_dx, RT_Z, SoilLayers, Project, Wall_Index, MSE, Options, LG, PD, Solver, Wall_MSEside)
+            WITH_EdgeRTBase = MSE_SetBaseRTline(ProjectID, designSection.Supports2(ReturnSupports(LastSupport)).BaseOffset, BaseX, Footing_dx, RT_Z, SoilLayers, designSection, Wall_Index, MSE, Options, LG, PD, Solver, Wall_MSEside)
 
             GeometryHelpers.ArraySetVal(WITH_EdgeRTBase.IsAtBot, BinaryResources.GetDouble(3))
 
@@ -289,12 +289,12 @@ Partial Module SoilSpringSetup
                 Dim GroundX() As Double = Nothing
                 Dim GroundY() As Double = Nothing
 
-                SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(ProjectID, Project, GroundX, GroundY, BinaryResources.GetInt(0) <> 0)
+                SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(ProjectID, designSection, GroundX, GroundY, BinaryResources.GetInt(0) <> 0)
 
                 Dim SeismicBoring As New BoringHelpers.Boring(BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
-                CountryLookup.Project3D.Borings(Project.BoringIndex).CopyTo(SeismicBoring, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                CountryLookup.Project3D.Borings(designSection.BoringIndex).CopyTo(SeismicBoring, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
 
-                SlopeObj.SetSlicesCustomLimits(ProjectID, Wall_MSEside, Project, SeismicBoring, SoilLayers, Project.Supports(BinaryResources.GetInt(1)), SlipPt, BinaryResources.GetDouble(60), Wall_Index, LG, BinaryResources.GetInt(1) <> 0, GroundX, GroundY, Project.UseCustomLineMode, EdgeLine, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(17), BinaryResources.GetInt(0) <> 0, PD, BinaryResources.GetInt(1) <> 0)
+                SlopeObj.SetSlicesCustomLimits(ProjectID, Wall_MSEside, designSection, SeismicBoring, SoilLayers, designSection.Supports(BinaryResources.GetInt(1)), SlipPt, BinaryResources.GetDouble(60), Wall_Index, LG, BinaryResources.GetInt(1) <> 0, GroundX, GroundY, designSection.UseCustomLineMode, EdgeLine, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(17), BinaryResources.GetInt(0) <> 0, PD, BinaryResources.GetInt(1) <> 0)
 
                 Dim EQ_SumH As Double = SlopeObj.SumSliceHorizontalSeismicForce()
                 Dim EQ_SumUp As Double = SlopeObj.SumSliceUpSeismicForce()
@@ -326,8 +326,8 @@ Partial Module SoilSpringSetup
             ' Pass the surcharges to both RT-lines
             Dim PassEQ As Boolean = BinaryResources.GetInt(1) <> 0
 
-            MSE_PassSurchargesToRTline(Blank_RT, ProjectID, MSE, Project.MyWall(Wall_Index), Project, PD, BinaryResources.GetDouble(9), Solver, Wall_Index, Options, SoilLayers, LG, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, Wall_MSEside, PassEQ)
-            MSE_PassSurchargesToRTline(WITH_EdgeRTBase, ProjectID, MSE, Project.MyWall(Wall_Index), Project, PD, BinaryResources.GetDouble(9), Solver, Wall_Index, Options, SoilLayers, LG, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, Wall_MSEside, PassEQ)
+            MSE_PassSurchargesToRTline(Blank_RT, ProjectID, MSE, designSection.MyWall(Wall_Index), designSection, PD, BinaryResources.GetDouble(9), Solver, Wall_Index, Options, SoilLayers, LG, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, Wall_MSEside, PassEQ)
+            MSE_PassSurchargesToRTline(WITH_EdgeRTBase, ProjectID, MSE, designSection.MyWall(Wall_Index), designSection, PD, BinaryResources.GetDouble(9), Solver, Wall_Index, Options, SoilLayers, LG, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, Wall_MSEside, PassEQ)
 
             Dim Results42 As Double = BinaryResources.GetDouble(8)
 
@@ -421,58 +421,58 @@ Partial Module SoilSpringSetup
             Dim LL_VertMoment As Double = BinaryResources.GetDouble(8)
             Dim LL_Msg As String = Nothing
 
-            If Project.LineLoads.Count > BinaryResources.GetInt(1) Then
+            If designSection.LineLoads.Count > BinaryResources.GetInt(1) Then
 
-                For iLL As Integer = BinaryResources.GetInt(1) To Project.LineLoads.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                For iLL As Integer = BinaryResources.GetInt(1) To designSection.LineLoads.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-                    If Project.LineLoads(iLL).IsActive(ProjectID) Then
+                    If designSection.LineLoads(iLL).IsActive(ProjectID) Then
 
-                        If Project.LineLoads(iLL).IsOnWall And Project.LineLoads(iLL).WallIndex = Wall_Index Then
+                        If designSection.LineLoads(iLL).IsOnWall And designSection.LineLoads(iLL).WallIndex = Wall_Index Then
 
-                            Dim LF_OnWall As Double = FootingLoadFactors.LoadFactor_LineLoad(ProjectID, Project.LineLoads(iLL), iLL, Project, MSE, LG, Stage, LL_Msg, Wall_MSEside, kh_is_Zero, kh, TextDecoder.Decode("", 57494))
+                            Dim LF_OnWall As Double = FootingLoadFactors.LoadFactor_LineLoad(ProjectID, designSection.LineLoads(iLL), iLL, designSection, MSE, LG, Stage, LL_Msg, Wall_MSEside, kh_is_Zero, kh, TextDecoder.Decode("", 57494))
                             Dim M_OnWall As Double = BinaryResources.GetDouble(8)
 
-                            TempHaz += LF_OnWall * Project.LineLoads(iLL).PxLoads(ProjectID)
+                            TempHaz += LF_OnWall * designSection.LineLoads(iLL).PxLoads(ProjectID)
 
-                            ProgressMessage.Add_ThreeParameterMerge(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), "", TextDecoder.Decode("", 57928), "", TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", CStr(Math.Round(Project.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon)), "", "", "", CStr(Math.Round(TempHaz, dAng_ActiveZon)), TextDecoder.Decode("", 60785) & Project.LineLoads(iLL).name)
+                            ProgressMessage.Add_ThreeParameterMerge(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), "", TextDecoder.Decode("", 57928), "", TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", CStr(Math.Round(designSection.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon)), "", "", "", CStr(Math.Round(TempHaz, dAng_ActiveZon)), TextDecoder.Decode("", 60785) & designSection.LineLoads(iLL).name)
 
-                            M_OnWall = LF_OnWall * Project.LineLoads(iLL).PxLoads(ProjectID) * (Project.LineLoads(iLL).ZPositions(ProjectID) - RT_Z_Offset)
+                            M_OnWall = LF_OnWall * designSection.LineLoads(iLL).PxLoads(ProjectID) * (designSection.LineLoads(iLL).ZPositions(ProjectID) - RT_Z_Offset)
 
-                            ProgressMessage.Add_ThreeParameterAdd(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 60413) & iLL, TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", TextDecoder.Decode("", 62488) & Math.Round(Project.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment, "", "", TextDecoder.Decode("", 57845), Math.Round(Project.LineLoads(iLL).ZPositions(ProjectID), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 59903) & Math.Round(RT_Z_Offset, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", CStr(Math.Round(M_OnWall, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 61618))
+                            ProgressMessage.Add_ThreeParameterAdd(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 60413) & iLL, TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", TextDecoder.Decode("", 62488) & Math.Round(designSection.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment, "", "", TextDecoder.Decode("", 57845), Math.Round(designSection.LineLoads(iLL).ZPositions(ProjectID), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 59903) & Math.Round(RT_Z_Offset, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", CStr(Math.Round(M_OnWall, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 61618))
 
                             LL_Moment += M_OnWall
 
-                        ElseIf PointIsWithinMSElines(Project.LineLoads(iLL).XPosition, Project.LineLoads(iLL).ZPositions(ProjectID), Blank_RT, WITH_EdgeRTBase, MSE, Wall_MSEside) Then
+                        ElseIf PointIsWithinMSElines(designSection.LineLoads(iLL).XPosition, designSection.LineLoads(iLL).ZPositions(ProjectID), Blank_RT, WITH_EdgeRTBase, MSE, Wall_MSEside) Then
 
-                            Dim LF_Within As Double = FootingLoadFactors.LoadFactor_LineLoad(ProjectID, Project.LineLoads(iLL), iLL, Project, MSE, LG, Stage, LL_Msg, Wall_MSEside, kh_is_Zero, kh, TextDecoder.Decode("", 57494))
+                            Dim LF_Within As Double = FootingLoadFactors.LoadFactor_LineLoad(ProjectID, designSection.LineLoads(iLL), iLL, designSection, MSE, LG, Stage, LL_Msg, Wall_MSEside, kh_is_Zero, kh, TextDecoder.Decode("", 57494))
 
-                            TempHaz += LF_Within * Project.LineLoads(iLL).PxLoads(ProjectID)
+                            TempHaz += LF_Within * designSection.LineLoads(iLL).PxLoads(ProjectID)
 
                             Dim M_Within As Double = BinaryResources.GetDouble(8)
 
-                            ProgressMessage.Add_ThreeParameterMerge(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), "", TextDecoder.Decode("", 57928), "", TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", CStr(Math.Round(Project.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon)), "", "", "", CStr(Math.Round(TempHaz, dAng_ActiveZon)), TextDecoder.Decode("", 60785) & Project.LineLoads(iLL).name & TextDecoder.Decode("", 61458))
+                            ProgressMessage.Add_ThreeParameterMerge(GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), GeometryHelpers.PrimaryLabel & TextDecoder.Decode("", 60936), TextDecoder.Decode("", 57526), "", TextDecoder.Decode("", 57928), "", TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", CStr(Math.Round(designSection.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon)), "", "", "", CStr(Math.Round(TempHaz, dAng_ActiveZon)), TextDecoder.Decode("", 60785) & designSection.LineLoads(iLL).name & TextDecoder.Decode("", 61458))
 
-                            M_Within = LF_Within * Project.LineLoads(iLL).PxLoads(ProjectID) * (Project.LineLoads(iLL).ZPositions(ProjectID) - RT_Z_Offset)
+                            M_Within = LF_Within * designSection.LineLoads(iLL).PxLoads(ProjectID) * (designSection.LineLoads(iLL).ZPositions(ProjectID) - RT_Z_Offset)
 
                             LL_Moment += M_Within
 
-                            ProgressMessage.Add_ThreeParameterAdd(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 60413) & iLL, TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", TextDecoder.Decode("", 62488) & Math.Round(Project.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment, "", "", TextDecoder.Decode("", 57845), Math.Round(Project.LineLoads(iLL).ZPositions(ProjectID), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 59903) & Math.Round(RT_Z_Offset, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", CStr(Math.Round(M_Within, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 60640))
+                            ProgressMessage.Add_ThreeParameterAdd(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 60413) & iLL, TextDecoder.Decode("", 61209), TextDecoder.Decode("", 63600), "", "", TextDecoder.Decode("", 62488) & Math.Round(designSection.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment, "", "", TextDecoder.Decode("", 57845), Math.Round(designSection.LineLoads(iLL).ZPositions(ProjectID), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 59903) & Math.Round(RT_Z_Offset, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", CStr(Math.Round(M_Within, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 60640))
 
-                            If Project.LineLoads(iLL).PzLoads(ProjectID) >= BinaryResources.GetDouble(8) Then
+                            If designSection.LineLoads(iLL).PzLoads(ProjectID) >= BinaryResources.GetDouble(8) Then
 
-                                M_Within = Project.LineLoads(iLL).PzLoads(ProjectID) * Math.Abs(Project.LineLoads(iLL).XPosition - Blank_RT.xp(BinaryResources.GetInt(1)))
+                                M_Within = designSection.LineLoads(iLL).PzLoads(ProjectID) * Math.Abs(designSection.LineLoads(iLL).XPosition - Blank_RT.xp(BinaryResources.GetInt(1)))
 
-                                ProgressMessage.Add_ThreeParameterMerge(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 57620) & iLL, TextDecoder.Decode("", 60116), "", "", "", TextDecoder.Decode("", 62488), Math.Round(Project.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment & TextDecoder.Decode("", 61331), "", "", "", TextDecoder.Decode("", 62488) & Math.Round(Project.LineLoads(iLL).XPosition, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 58396) & Math.Round(Blank_RT.xp(BinaryResources.GetInt(1)), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", "", CStr(Math.Round(M_Within, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 57643))
+                                ProgressMessage.Add_ThreeParameterMerge(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 57620) & iLL, TextDecoder.Decode("", 60116), "", "", "", TextDecoder.Decode("", 62488), Math.Round(designSection.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment & TextDecoder.Decode("", 61331), "", "", "", TextDecoder.Decode("", 62488) & Math.Round(designSection.LineLoads(iLL).XPosition, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 58396) & Math.Round(Blank_RT.xp(BinaryResources.GetInt(1)), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", "", CStr(Math.Round(M_Within, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 57643))
 
                                 LL_VertMoment += M_Within
 
                             Else
 
-                                M_Within = LF_Within * Project.LineLoads(iLL).PzLoads(ProjectID) * Math.Abs(Project.LineLoads(iLL).XPosition - Blank_RT.xp(BinaryResources.GetInt(1)))
+                                M_Within = LF_Within * designSection.LineLoads(iLL).PzLoads(ProjectID) * Math.Abs(designSection.LineLoads(iLL).XPosition - Blank_RT.xp(BinaryResources.GetInt(1)))
 
-                                LL_Moment += LF_Within * Project.LineLoads(iLL).PzLoads(ProjectID) * Math.Abs(Project.LineLoads(iLL).XPosition - Blank_RT.xp(BinaryResources.GetInt(1)))
+                                LL_Moment += LF_Within * designSection.LineLoads(iLL).PzLoads(ProjectID) * Math.Abs(designSection.LineLoads(iLL).XPosition - Blank_RT.xp(BinaryResources.GetInt(1)))
 
-                                ProgressMessage.Add_ThreeParameterMerge(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 57620) & iLL, CStr(Math.Round(LF_Within, BinaryResources.GetInt(2))), "", "", "", TextDecoder.Decode("", 62488), Math.Round(Project.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment & TextDecoder.Decode("", 61331), "", "", "", TextDecoder.Decode("", 62488) & Math.Round(Project.LineLoads(iLL).XPosition, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 58396) & Math.Round(Blank_RT.xp(BinaryResources.GetInt(1)), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", "", CStr(Math.Round(M_Within, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 59923))
+                                ProgressMessage.Add_ThreeParameterMerge(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 57620) & iLL, CStr(Math.Round(LF_Within, BinaryResources.GetInt(2))), "", "", "", TextDecoder.Decode("", 62488), Math.Round(designSection.LineLoads(iLL).PxLoads(ProjectID), dAng_ActiveZon) & ProjInfo.Pigment & TextDecoder.Decode("", 61331), "", "", "", TextDecoder.Decode("", 62488) & Math.Round(designSection.LineLoads(iLL).XPosition, BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 58396) & Math.Round(Blank_RT.xp(BinaryResources.GetInt(1)), BinaryResources.GetInt(2)) & ProjInfo.Panel & TextDecoder.Decode("", 61331), "", "", "", CStr(Math.Round(M_Within, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 59923))
 
                             End If
 
@@ -493,7 +493,7 @@ Partial Module SoilSpringSetup
             IncludeSupportList.Clear()
             IncludeSupportList.Add(BinaryResources.GetInt(1))
 
-            SupportList = Project.ReturnSupportList(Wall_Index, IncludeSupportList, ProjectID, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, Wall_MSEside)
+            SupportList = designSection.ReturnSupportList(Wall_Index, IncludeSupportList, ProjectID, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, Wall_MSEside)
 
             Dim SupportH As Double
             Dim SupportV As Double
@@ -503,23 +503,23 @@ Partial Module SoilSpringSetup
 
                 For Each iSup As Integer In SupportList
 
-                    Dim Res_F As Double = MSE_SoilMassBlock_ResistingForce(Project.Supports2(iSup), Blank_RT, WITH_EdgeRTBase, ProjectID, Project, Wall_Index, MSE, Wall_MSEside, SoilLayers, LG, kRN, PD, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1))
+                    Dim Res_F As Double = MSE_SoilMassBlock_ResistingForce(designSection.Supports2(iSup), Blank_RT, WITH_EdgeRTBase, ProjectID, designSection, Wall_Index, MSE, Wall_MSEside, SoilLayers, LG, kRN, PD, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1))
 
-                    Dim Res_H As Double = Res_F * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(Project.Supports2(iSup).Angle)))
-                    Dim Res_V As Double = Res_F * Math.Sin(GeometryHelpers.ToRadians(Project.Supports2(iSup).Angle))
+                    Dim Res_H As Double = Res_F * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(designSection.Supports2(iSup).Angle)))
+                    Dim Res_V As Double = Res_F * Math.Sin(GeometryHelpers.ToRadians(designSection.Supports2(iSup).Angle))
 
                     ProgressMessage.Add_SimpleEqual(TextDecoder.Decode("", 57901), TextDecoder.Decode("", 61144) & iSup, CStr(Math.Round(Res_F, dAng_ActiveZon)), TextDecoder.Decode("", 60740))
 
-                    ProgressMessage.Add_TwoParameterMultiply(TextDecoder.Decode("", 57901), TextDecoder.Decode("", 59802) & iSup, TextDecoder.Decode("", 57901), TextDecoder.Decode("", 61144), TextDecoder.Decode("", 59885) & Math.Round(Project.Supports2(iSup).Angle, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61331), "", CStr(Math.Round(Res_H, dAng_ActiveZon)), TextDecoder.Decode("", 60735))
+                    ProgressMessage.Add_TwoParameterMultiply(TextDecoder.Decode("", 57901), TextDecoder.Decode("", 59802) & iSup, TextDecoder.Decode("", 57901), TextDecoder.Decode("", 61144), TextDecoder.Decode("", 59885) & Math.Round(designSection.Supports2(iSup).Angle, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61331), "", CStr(Math.Round(Res_H, dAng_ActiveZon)), TextDecoder.Decode("", 60735))
 
-                    ProgressMessage.Add_TwoParameterMultiply(TextDecoder.Decode("", 57901), TextDecoder.Decode("", 59833) & iSup, TextDecoder.Decode("", 57901), TextDecoder.Decode("", 61144), TextDecoder.Decode("", 60285) & Math.Round(Project.Supports2(iSup).Angle, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61331), "", CStr(Math.Round(Res_V, dAng_ActiveZon)), TextDecoder.Decode("", 63583))
+                    ProgressMessage.Add_TwoParameterMultiply(TextDecoder.Decode("", 57901), TextDecoder.Decode("", 59833) & iSup, TextDecoder.Decode("", 57901), TextDecoder.Decode("", 61144), TextDecoder.Decode("", 60285) & Math.Round(designSection.Supports2(iSup).Angle, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61331), "", CStr(Math.Round(Res_V, dAng_ActiveZon)), TextDecoder.Decode("", 63583))
 
                     SupportH += Res_H
                     SupportV += Res_V
 
-                    Dim Res_M As Double = Res_H * (Project.Supports2(iSup).Elevation - RT_Z_Offset)
+                    Dim Res_M As Double = Res_H * (designSection.Supports2(iSup).Elevation - RT_Z_Offset)
 
-                    ProgressMessage.Add_ThreeParameterMerge(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 59316) & iSup, TextDecoder.Decode("", 57901), TextDecoder.Decode("", 59802) & iSup, "", "", TextDecoder.Decode("", 62488), Math.Round(Project.Supports2(iSup).Elevation, BinaryResources.GetInt(2)) & ProjInfo.Panel, "", "", TextDecoder.Decode("", 58396), Math.Round(RT_Z_Offset, BinaryResources.GetInt(2)) & ProjInfo.Panel, "", "", TextDecoder.Decode("", 61331), CStr(Math.Round(Res_M, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 61782))
+                    ProgressMessage.Add_ThreeParameterMerge(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 59316) & iSup, TextDecoder.Decode("", 57901), TextDecoder.Decode("", 59802) & iSup, "", "", TextDecoder.Decode("", 62488), Math.Round(designSection.Supports2(iSup).Elevation, BinaryResources.GetInt(2)) & ProjInfo.Panel, "", "", TextDecoder.Decode("", 58396), Math.Round(RT_Z_Offset, BinaryResources.GetInt(2)) & ProjInfo.Panel, "", "", TextDecoder.Decode("", 61331), CStr(Math.Round(Res_M, dAng_ActiveZon)), ProjInfo.Packaging & TextDecoder.Decode("", 61782))
 
                     SupportM += Res_M
 
@@ -539,7 +539,7 @@ Partial Module SoilSpringSetup
             Dim M_OD As Double
             Dim M_OV As Double
 
-            Dim RT_Resisting_Force As Double = MSE_FootingLoadFxComponentsWithinAndMoment(Blank_RT, WITH_EdgeRTBase, Project, ProjectID, PD.Footings, Wall_MSEside, MSE, PD, Solver, LG, Stage, kh_is_Zero, kh, Project.Supports2(ReturnSupports(LastSupport)).BaseOffset, RT_Z_Offset, M_OD, M_OV)
+            Dim RT_Resisting_Force As Double = MSE_FootingLoadFxComponentsWithinAndMoment(Blank_RT, WITH_EdgeRTBase, designSection, ProjectID, PD.Footings, Wall_MSEside, MSE, PD, Solver, LG, Stage, kh_is_Zero, kh, designSection.Supports2(ReturnSupports(LastSupport)).BaseOffset, RT_Z_Offset, M_OD, M_OV)
 
             ProgressMessage.Add_SimpleEqual(TextDecoder.Decode("", 57901), TextDecoder.Decode("", 61213), CStr(Math.Round(RT_Resisting_Force, dAng_ActiveZon)), ProjInfo.Pigment & TextDecoder.Decode("", 59945))
             ProgressMessage.Add_SimpleEqual(TextDecoder.Decode("", 60179), TextDecoder.Decode("", 63169), CStr(Math.Round(RT_Resisting_Force, dAng_ActiveZon)), ProjInfo.Pigment & TextDecoder.Decode("", 61530))
@@ -597,7 +597,7 @@ Partial Module SoilSpringSetup
 
             Dim QB, GB, BF As Double
 
-            QB = WallStressCalculator.Calc_RT_Wall_BaseStressesOnRTLine(ProjectID, WITH_EdgeRTBase, Wall_MSEside, TempHM, M_Resist, V_Total, Y_mso, Y_max, BF, Width_B, ProgressMessage, Project.ProjectInfo)
+            QB = WallStressCalculator.Calc_RT_Wall_BaseStressesOnRTLine(ProjectID, WITH_EdgeRTBase, Wall_MSEside, TempHM, M_Resist, V_Total, Y_mso, Y_max, BF, Width_B, ProgressMessage, designSection.ProjectInfo)
 
             GB = BinaryResources.GetDouble(17) * (Y_max + Y_mso)
 
@@ -613,7 +613,7 @@ Partial Module SoilSpringSetup
             End If
 
             Dim BearingBoring As New BoringHelpers.Boring(BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
-            CountryLookup.Project3D.Borings(Project.BoringIndex).CopyTo(BearingBoring, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+            CountryLookup.Project3D.Borings(designSection.BoringIndex).CopyTo(BearingBoring, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
 
             Dim V_Base As Double = V_Total
 
@@ -650,7 +650,7 @@ Partial Module SoilSpringSetup
             End If
 
             ' Ultimate bearing capacity
-            Dim Q_Ult As Double = CDbl(RT_Line_BearingCapacity_qU(ProjectID, GB, Ey, RT_Z_Offset, X_Edge, Project.MyWall(Wall_Index), WITH_EdgeRTBase, BinaryResources.GetDouble(8), MSE, Options, SoilLayers, BearingBoring, LG, Project, Project.UseCustomLineMode, B_Eff, BinaryResources.GetDouble(8), TempHaz, V_Base, ProgressMessage, PD))
+            Dim Q_Ult As Double = CDbl(RT_Line_BearingCapacity_qU(ProjectID, GB, Ey, RT_Z_Offset, X_Edge, designSection.MyWall(Wall_Index), WITH_EdgeRTBase, BinaryResources.GetDouble(8), MSE, Options, SoilLayers, BearingBoring, LG, designSection, designSection.UseCustomLineMode, B_Eff, BinaryResources.GetDouble(8), TempHaz, V_Base, ProgressMessage, PD))
 
             If LG.Cases(BinaryResources.GetInt(1)).F_BearingMSE <> BinaryResources.GetDouble(9) Then
 

@@ -22,7 +22,7 @@ Partial Module SoilSpringSetup
         ''' for one stage, then sets the activity and water flags. Nodes run from 1 to NodeCount,
         ''' and Layers is read from 1 to n.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_BASE(ByRef stage As Integer, ByRef profile As BoringHelpers.Boring, ByRef ss As WallAnalysis.WallSolver, ByRef DOMAIN_Spring As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef soilParams As List(Of EarthPressure.SoilLayer2), ByRef GlobalStage As SoilCodeDefaults.SoilCodeSet, ByRef Project As SummaryTableBuilder.DesignSection, ByRef profileSectionIndex As Integer, ByRef wall As WallAnalysis.RetainingWall, ByRef Soils_Deformation As List(Of EarthPressure.SoilLayer2))
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_BASE(ByRef stage As Integer, ByRef profile As BoringHelpers.Boring, ByRef ss As WallAnalysis.WallSolver, ByRef DOMAIN_Spring As StageListHelpers.StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef soilParams As List(Of EarthPressure.SoilLayer2), ByRef GlobalStage As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef profileSectionIndex As Integer, ByRef wall As WallAnalysis.RetainingWall, ByRef Soils_Deformation As List(Of EarthPressure.SoilLayer2))
 
             Dim S As Integer
             Dim n As Integer = profile.Nlayers()
@@ -40,9 +40,9 @@ Partial Module SoilSpringSetup
             ' Dividing by Xsw equals multiplying by ProjectInfo.w. With w = 2, Xsw = 0.5 and a
             ' cohesion of 10 becomes 20. Cohesion, undrained strength, unit weights and kReese all
             ' pass through this.
-            Xsw = 1 / Project.ProjectInfo.w
+            Xsw = 1 / designSection.ProjectInfo.w
             ' Xe scales only the kReese values.
-            Xe = Math.Pow(Project.ProjectInfo.z, BinaryResources.GetDouble(11))
+            Xe = Math.Pow(designSection.ProjectInfo.z, BinaryResources.GetDouble(11))
             Dim z As Integer = 1
 
             ' With one layer, a single loop fills all four spring sets from layer 1. With more
@@ -487,7 +487,7 @@ Partial Module SoilSpringSetup
                 ' above are stored under the stage while IsActive and v below are stored under
                 ' this index. If reading Count throws, S keeps the stage value; an empty list
                 ' gives -1.
-                S = Project.SoilChanges.Count - 1
+                S = designSection.SoilChanges.Count - 1
             Catch ex As Exception
 
             End Try

@@ -7,7 +7,7 @@ Partial Module SoilSpringSetup
         ''' the strip into steps and summing what DH_StripLoad gives for each step. Any exception
         ''' inside the main block makes the result zero.
         ''' </summary>
-        Public Shared Function SH_StripLoad(ByVal Wall As SurchargeCalculations.Surcharge, ByVal wsIndx As Integer, ByVal zp As GraphDrawing2.DataPoint, ByVal wLoad As Double, ByVal vertOrHoriz As Boolean, ByRef Soils As StageListHelpers.StageSettings, ByRef GridLines As WallAnalysis.RetainingWall, ByRef Project_Settings As SummaryTableBuilder.DesignSection, ByRef wsFlag As Boolean, ByRef BuildLoad As Double, ByRef LoadBuildupMethod As CountryLookup.ProjectModel, Optional ByVal starttype As Integer = 0) As Double
+        Public Shared Function SH_StripLoad(ByVal Wall As SurchargeCalculations.Surcharge, ByVal wsIndx As Integer, ByVal zp As GraphDrawing2.DataPoint, ByVal wLoad As Double, ByVal vertOrHoriz As Boolean, ByRef Soils As StageListHelpers.StageSettings, ByRef GridLines As WallAnalysis.RetainingWall, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef wsFlag As Boolean, ByRef BuildLoad As Double, ByRef LoadBuildupMethod As CountryLookup.ProjectModel, Optional ByVal starttype As Integer = 0) As Double
 
             Dim ZAve As GraphDrawing2.DataPoint
             Dim ZAveNext As GraphDrawing2.DataPoint
@@ -42,7 +42,7 @@ Partial Module SoilSpringSetup
                 strpLen = BinaryResources.GetDouble(17)
 
                 ' The step length depends on the project's unit system.
-                If Project_Settings.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
+                If designSection.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
 
                     strpLen = BinaryResources.GetDouble(1)
 
@@ -197,7 +197,7 @@ Partial Module SoilSpringSetup
                             wDirInfluenceNext.X = Wall.GetStageX(BinaryResources.GetInt(1), wsIndx) + dxdh_At0 * (xDistance - Wall.GetX(BinaryResources.GetInt(1))) 'x
                             wDirInfluenceNext.Y = Wall.GetStageZ(BinaryResources.GetInt(1), wsIndx) + dxdh_AtLast * (xDistance - Wall.GetX(BinaryResources.GetInt(1))) 'z
 
-                            forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth, wsFlag, boundaryParameter, BinaryResources.GetInt(1), Project_Settings.ProjectInfo)
+                            forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth, wsFlag, boundaryParameter, BinaryResources.GetInt(1), designSection.ProjectInfo)
 
                             ' The step's end becomes the next step's start, so neighbouring steps
                             ' share a point and no length is counted twice.
@@ -301,11 +301,11 @@ Partial Module SoilSpringSetup
                                     ' start of the step.
                                     If Not Wall.IsSurface = True Then
 
-                                        EmbedDepth = SurfaceCalculations.Y_SurfaceGeneral(wsIndx, ZAve.X, Project_Settings, LoadBuildupMethod) - ZAve.Y
+                                        EmbedDepth = SurfaceCalculations.Y_SurfaceGeneral(wsIndx, ZAve.X, designSection, LoadBuildupMethod) - ZAve.Y
 
                                     End If
 
-                                    forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetInt(1), Project_Settings.ProjectInfo)
+                                    forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BinaryResources.GetInt(1), designSection.ProjectInfo)
 
                                     ' ZAve first takes the strip's start point and afterwards the
                                     ' previous step's end.
@@ -352,7 +352,7 @@ Partial Module SoilSpringSetup
                             ' subtracts its own Z from it.
                             If Not Wall.IsSurface = True Then
 
-                                EmbedDepth = SurfaceCalculations.Y_SurfaceGeneral(wsIndx, ZAve.X, Project_Settings, LoadBuildupMethod)
+                                EmbedDepth = SurfaceCalculations.Y_SurfaceGeneral(wsIndx, ZAve.X, designSection, LoadBuildupMethod)
 
                             End If
 
@@ -370,7 +370,7 @@ Partial Module SoilSpringSetup
                                 wDirInfluenceNext.Y = Wall.GetStageZ(BinaryResources.GetInt(1), wsIndx) + dxdh_AtLast * (zPosition - Wall.GetZ(BinaryResources.GetInt(1), wsIndx)) 'z
                                 If YValue >= ZAveNext.Y Then
 
-                                    forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth - ZAveNext.Y, CBool(BinaryResources.GetInt(1)), boundaryParameter, BinaryResources.GetInt(1), Project_Settings.ProjectInfo)
+                                    forceTotal = forceTotal + DH_StripLoad(wDirInfluence, wDirInfluenceNext, ZAve, ZAveNext, zp, wLoad, vertOrHoriz, EmbedDepth - ZAveNext.Y, CBool(BinaryResources.GetInt(1)), boundaryParameter, BinaryResources.GetInt(1), designSection.ProjectInfo)
 
                                 End If
 

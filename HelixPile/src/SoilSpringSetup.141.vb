@@ -64,7 +64,7 @@ Partial Module SoilSpringSetup
                                           ByRef z As Double,
                                           ByRef Z_Levels As Double,
                                           ByRef myStageA As StageListHelpers.StageSettings,
-                                          ByRef myThisProjectInfo As SummaryTableBuilder.DesignSection,
+                                          ByRef designSection As SummaryTableBuilder.DesignSection,
                                           ByRef AppliedSurcahrge As Double,
                                           ByRef SoilCase As SoilCodeDefaults.SoilCodeCase) As Double
 
@@ -112,7 +112,7 @@ Partial Module SoilSpringSetup
                                    ByRef Z_Levels As Double,
                                    ByRef myStage As StageListHelpers.StageSettings,
                                    ByRef myStageA As WallAnalysis.WallSolver,
-                                   ByRef myThisProjectInfo As SummaryTableBuilder.DesignSection,
+                                   ByRef designSection As SummaryTableBuilder.DesignSection,
                                    ByRef ActiveLineLoadDir As Integer,
                                    ByRef SoilCase As SoilCodeDefaults.SoilCodeCase,
                                    ByRef AppliedSurcahrge As Double,
@@ -171,7 +171,7 @@ Partial Module SoilSpringSetup
                         Surface = 0
 
                         If Not LineLoads(i).IsSurface Then
-                            Surface = SurfaceCalculations.Y_SurfaceGeneral([j], LineLoads(i).XPosition, myThisProjectInfo, MyProjectInfo) - myThisProjectInfo.LineLoads(i).ZPositions([j])
+                            Surface = SurfaceCalculations.Y_SurfaceGeneral([j], LineLoads(i).XPosition, designSection, MyProjectInfo) - designSection.LineLoads(i).ZPositions([j])
                         End If
 
                         Dim YSurfMod = LineLoads(i).IsSurface
@@ -192,7 +192,7 @@ Partial Module SoilSpringSetup
 
                         End If
 
-                        qIntensity = SH_LineLoad(LineLoads(i).PxLoads([j]), LineLoads(i).PzLoads([j]), Z_Levels, mZdist, mXdist, YSurfMod, Surface, L, InActive, LineLoads(i).ElasticityEquation, myThisProjectInfo.ProjectInfo)
+                        qIntensity = SH_LineLoad(LineLoads(i).PxLoads([j]), LineLoads(i).PzLoads([j]), Z_Levels, mZdist, mXdist, YSurfMod, Surface, L, InActive, LineLoads(i).ElasticityEquation, designSection.ProjectInfo)
 
                         SoilCodeDefaults.SetSoilCaseLoadFactors(LineLoads(i).Type, SoilCase, LHS_ForceFactor, RHS_ForceFactor, False, False)
 
@@ -209,14 +209,14 @@ Partial Module SoilSpringSetup
         End Function
 
         Public Shared Sub Calculate_WallSurcharges(ByVal j As Integer, ByRef thisStage As WallAnalysis.WallSolver,
-                                                     ByRef myStageA As StageListHelpers.StageSettings, ByVal WallNum As Integer, ByRef myThisProjectInfo As SummaryTableBuilder.DesignSection,
+                                                     ByRef myStageA As StageListHelpers.StageSettings, ByVal WallNum As Integer, ByRef designSection As SummaryTableBuilder.DesignSection,
                                             ByRef myPhases As SoilCodeDefaults.SoilCodeSet, ByRef StageNum As Integer, ByRef mystring As String, ByRef phaseNum As Integer,
                                             ByRef Smoothed_STRIP As Boolean, ByRef CiriaSP_95_1993_ApplyHorizontalSurcharges As Double,
             ByRef ApprovalMode As Boolean, ByRef myReport As FormulaFormatting.FractionBuilder, ByRef ProgressWriter As FileUtilities.LogFile)
 
             '1) initialize variables
 
-            If myThisProjectInfo.Surcharges.Count = 0 Then Exit Sub
+            If designSection.Surcharges.Count = 0 Then Exit Sub
 
             Dim m, t As Integer
 
@@ -224,31 +224,31 @@ Partial Module SoilSpringSetup
 
             Dim stageName As String = ""
 
-            For m = 0 To myThisProjectInfo.Surcharges.Count - 1
+            For m = 0 To designSection.Surcharges.Count - 1
 
                 F_Factor = 1
 
-                If myThisProjectInfo.Surcharges(m).IsOnWall = True And myThisProjectInfo.Surcharges(m).IsActive(j) AndAlso myThisProjectInfo.Surcharges(m).WallIndex = WallNum Then
+                If designSection.Surcharges(m).IsOnWall = True And designSection.Surcharges(m).IsActive(j) AndAlso designSection.Surcharges(m).WallIndex = WallNum Then
 
                     If ApprovalMode Then
                         myReport.Add_SimpleText("")
-                        myReport.Add_SimpleText("Surcharge No:" & m & " name:" & myThisProjectInfo.Surcharges(m).Name & " applied to wall:" & myThisProjectInfo.Walls(WallNum).MyWall.Name)
-                        myReport.Add_SimpleEqual("H1,A", "", Math.Round(myThisProjectInfo.Surcharges(m).GetX(0), 3), myThisProjectInfo.ProjectInfo.pan)
-                        myReport.Add_SimpleEqual("H1,A", "", Math.Round(myThisProjectInfo.Surcharges(m).GetX(1), 3), myThisProjectInfo.ProjectInfo.pan)
-                        myReport.Add_SimpleEqual("Elev1,A", "", Math.Round(myThisProjectInfo.Surcharges(m).GetZ(0, j), 3), myThisProjectInfo.ProjectInfo.pan)
-                        myReport.Add_SimpleEqual("Elev1,A", "", Math.Round(myThisProjectInfo.Surcharges(m).GetZ(1, j), 3), myThisProjectInfo.ProjectInfo.pan)
-                        myReport.Add_SimpleEqual("Qa", "", Math.Round(myThisProjectInfo.Surcharges(m).GetStageX(0, j), 3), myThisProjectInfo.ProjectInfo.c & "t/m/mw")
-                        myReport.Add_SimpleEqual("Qa", "", Math.Round(myThisProjectInfo.Surcharges(m).GetStageX(1, j), 3), myThisProjectInfo.ProjectInfo.pan & "kN/m/lm")
+                        myReport.Add_SimpleText("Surcharge No:" & m & " name:" & designSection.Surcharges(m).Name & " applied to wall:" & designSection.Walls(WallNum).MyWall.Name)
+                        myReport.Add_SimpleEqual("H1,A", "", Math.Round(designSection.Surcharges(m).GetX(0), 3), designSection.ProjectInfo.pan)
+                        myReport.Add_SimpleEqual("H1,A", "", Math.Round(designSection.Surcharges(m).GetX(1), 3), designSection.ProjectInfo.pan)
+                        myReport.Add_SimpleEqual("Elev1,A", "", Math.Round(designSection.Surcharges(m).GetZ(0, j), 3), designSection.ProjectInfo.pan)
+                        myReport.Add_SimpleEqual("Elev1,A", "", Math.Round(designSection.Surcharges(m).GetZ(1, j), 3), designSection.ProjectInfo.pan)
+                        myReport.Add_SimpleEqual("Qa", "", Math.Round(designSection.Surcharges(m).GetStageX(0, j), 3), designSection.ProjectInfo.c & "t/m/mw")
+                        myReport.Add_SimpleEqual("Qa", "", Math.Round(designSection.Surcharges(m).GetStageX(1, j), 3), designSection.ProjectInfo.pan & "kN/m/lm")
                     End If
 
                     Dim CurrentSurchargeEffects As String = ""
 
-                    F_Factor = LoadFactor_StripSurcharge(j, myThisProjectInfo.Surcharges(m), m, myThisProjectInfo, myStageA, myPhases, StageNum, CurrentSurchargeEffects, phaseNum, Smoothed_STRIP, CiriaSP_95_1993_ApplyHorizontalSurcharges, stageName, ApprovalMode, myReport)
+                    F_Factor = LoadFactor_StripSurcharge(j, designSection.Surcharges(m), m, designSection, myStageA, myPhases, StageNum, CurrentSurchargeEffects, phaseNum, Smoothed_STRIP, CiriaSP_95_1993_ApplyHorizontalSurcharges, stageName, ApprovalMode, myReport)
 
                     mystring += CurrentSurchargeEffects
 
-                    Dim I_SurchargeTop As Integer = WallDesign.Find_iAtEL(thisStage, myThisProjectInfo.Surcharges(m).GetZ(0, j))
-                    Dim I_SurchargeBottom As Integer = WallDesign.Find_iAtEL(thisStage, myThisProjectInfo.Surcharges(m).GetZ(1, j))
+                    Dim I_SurchargeTop As Integer = WallDesign.Find_iAtEL(thisStage, designSection.Surcharges(m).GetZ(0, j))
+                    Dim I_SurchargeBottom As Integer = WallDesign.Find_iAtEL(thisStage, designSection.Surcharges(m).GetZ(1, j))
 
                     If Not ProgressWriter Is Nothing Then
 
@@ -259,8 +259,8 @@ Partial Module SoilSpringSetup
 
                     If F_Factor <> 1 Then
 
-                        myReport.Add_SimpleEqual("Qa", "", Math.Round(myThisProjectInfo.Surcharges(m).GetStageX(0, j) * F_Factor, 3), myThisProjectInfo.ProjectInfo.c & "t/m/mw")
-                        myReport.Add_SimpleEqual("Qa", "", Math.Round(myThisProjectInfo.Surcharges(m).GetStageX(1, j) * F_Factor, 3), myThisProjectInfo.ProjectInfo.pan & "kN/m/lm")
+                        myReport.Add_SimpleEqual("Qa", "", Math.Round(designSection.Surcharges(m).GetStageX(0, j) * F_Factor, 3), designSection.ProjectInfo.c & "t/m/mw")
+                        myReport.Add_SimpleEqual("Qa", "", Math.Round(designSection.Surcharges(m).GetStageX(1, j) * F_Factor, 3), designSection.ProjectInfo.pan & "kN/m/lm")
 
                     End If
 
@@ -273,7 +273,7 @@ Partial Module SoilSpringSetup
                         Dim i1, i2, it As Integer
 
                         ' Determine if EL(I1)>EL(12)
-                        If myThisProjectInfo.Surcharges(m).GetZ(0, j) >= myThisProjectInfo.Surcharges(m).GetZ(1, j) Then  'EL(I1)>EL(12)
+                        If designSection.Surcharges(m).GetZ(0, j) >= designSection.Surcharges(m).GetZ(1, j) Then  'EL(I1)>EL(12)
                             i1 = 0
                             i2 = 1
                         Else
@@ -291,17 +291,17 @@ Partial Module SoilSpringSetup
                         End If
 
                         Dim Q1 As Double
-                        Q1 = (myThisProjectInfo.Surcharges(m).GetStageX(i2, j) - myThisProjectInfo.Surcharges(m).GetStageX(i1, j)) / (thisStage.RES.EL(I_SurchargeTop) - thisStage.RES.EL(I_SurchargeBottom))
+                        Q1 = (designSection.Surcharges(m).GetStageX(i2, j) - designSection.Surcharges(m).GetStageX(i1, j)) / (thisStage.RES.EL(I_SurchargeTop) - thisStage.RES.EL(I_SurchargeBottom))
 
                         If Not ProgressWriter Is Nothing Then ProgressWriter.WriteMSG(stageName & "I_SurchargeTop " & I_SurchargeTop & " I_SurchargeBottom " & I_SurchargeBottom & " Q1 " & Q1 & "")
 
                         For t = I_SurchargeTop To I_SurchargeBottom
-                            thisStage.SurchargeK(t, j) += F_Factor * (myThisProjectInfo.Surcharges(m).GetStageX(i1, j) + Q1 * (thisStage.RES.EL(I_SurchargeTop) - thisStage.RES.EL(t)))
-                            thisStage.SurchargeL(t, j) += F_Factor * (myThisProjectInfo.Surcharges(m).GetStageX(i1, j) + Q1 * (thisStage.RES.EL(I_SurchargeTop) - thisStage.RES.EL(t)))
+                            thisStage.SurchargeK(t, j) += F_Factor * (designSection.Surcharges(m).GetStageX(i1, j) + Q1 * (thisStage.RES.EL(I_SurchargeTop) - thisStage.RES.EL(t)))
+                            thisStage.SurchargeL(t, j) += F_Factor * (designSection.Surcharges(m).GetStageX(i1, j) + Q1 * (thisStage.RES.EL(I_SurchargeTop) - thisStage.RES.EL(t)))
                         Next t
 
-                        thisStage.SurchargeK(I_SurchargeTop, j) -= myThisProjectInfo.Surcharges(m).GetStageX(i1, j) * F_Factor
-                        thisStage.SurchargeL(I_SurchargeBottom, j) -= myThisProjectInfo.Surcharges(m).GetStageX(i2, j) * F_Factor
+                        thisStage.SurchargeK(I_SurchargeTop, j) -= designSection.Surcharges(m).GetStageX(i1, j) * F_Factor
+                        thisStage.SurchargeL(I_SurchargeBottom, j) -= designSection.Surcharges(m).GetStageX(i2, j) * F_Factor
 
                     End If
 
@@ -312,14 +312,14 @@ Partial Module SoilSpringSetup
         End Sub
 
         Public Shared Sub Surcharge_WallIndexes(ByRef SurchargesList As List(Of SurchargeCalculations.Surcharge),
-                                                 ByRef thisProjectInfo As SummaryTableBuilder.DesignSection, ByVal OverWriteExisting As Boolean)
+                                                 ByRef designSection As SummaryTableBuilder.DesignSection, ByVal OverWriteExisting As Boolean)
 
             If SurchargesList.Count = 0 Then Exit Sub
 
             Dim i As Integer
             Dim c As Integer
 
-            Dim NumOfWalls As Integer = thisProjectInfo.GetNumberOfWalls()
+            Dim NumOfWalls As Integer = designSection.GetNumberOfWalls()
 
             Try
                 c = SurchargesList.Count - 1
@@ -338,8 +338,8 @@ Partial Module SoilSpringSetup
 
                             SurchargesList.Item(i).ActiveIndices = New List(Of Integer)
 
-                            Dim zeroWalls As List(Of Integer) = thisProjectInfo.ListOfWallsAtX(SurchargesList.Item(i).GetX(0), 0)
-                            Dim oneWalls As List(Of Integer) = thisProjectInfo.ListOfWallsAtX(SurchargesList.Item(i).GetX(1), 0)
+                            Dim zeroWalls As List(Of Integer) = designSection.ListOfWallsAtX(SurchargesList.Item(i).GetX(0), 0)
+                            Dim oneWalls As List(Of Integer) = designSection.ListOfWallsAtX(SurchargesList.Item(i).GetX(1), 0)
 
                             Dim isSame As Boolean = True
 
@@ -359,7 +359,7 @@ Partial Module SoilSpringSetup
 
                                 SurchargesList.Item(i).ActiveIndices.AddRange(zeroWalls)
 
-                                If thisProjectInfo.GetNumberOfWalls() = 1 Then
+                                If designSection.GetNumberOfWalls() = 1 Then
                                     If SurchargesList.Item(i).ActiveIndices.Count = 2 Then
                                         SurchargesList.Item(i).WallIndex = -1
                                     Else
@@ -377,13 +377,13 @@ Partial Module SoilSpringSetup
         End Sub
 
         Public Shared Sub LineLoad_WallIndexes(ByRef LineLoadsList As List(Of LineLoads.LineLoad),
-        ByRef thisProjectInfo As SummaryTableBuilder.DesignSection, ByVal OverWriteExisting As Boolean)
+        ByRef designSection As SummaryTableBuilder.DesignSection, ByVal OverWriteExisting As Boolean)
 
             If LineLoadsList.Count = 0 Then Exit Sub
 
             Dim i As Integer
 
-            Dim NumOfWalls As Integer = thisProjectInfo.GetNumberOfWalls()
+            Dim NumOfWalls As Integer = designSection.GetNumberOfWalls()
 
             Try
                 Dim c As Integer = LineLoadsList.Count - 1
@@ -395,12 +395,12 @@ Partial Module SoilSpringSetup
                 ElseIf NumOfWalls = 1 And OverWriteExisting Then
                     For i = 0 To c
                         If LineLoadsList.Item(i).IsOnWall = False Then
-                            If LineLoadsList.Item(i).XPosition <= thisProjectInfo.Walls(0).MyWall.X Then
+                            If LineLoadsList.Item(i).XPosition <= designSection.Walls(0).MyWall.X Then
                                 LineLoadsList.Item(i).WallIndex = 0
-                            ElseIf LineLoadsList.Item(i).XPosition > thisProjectInfo.Walls(0).MyWall.X + thisProjectInfo.Walls(0).MyWall.WallWidth() And LineLoadsList.Item(i).XPosition <= thisProjectInfo.Walls(1).MyWall.X = True Then
+                            ElseIf LineLoadsList.Item(i).XPosition > designSection.Walls(0).MyWall.X + designSection.Walls(0).MyWall.WallWidth() And LineLoadsList.Item(i).XPosition <= designSection.Walls(1).MyWall.X = True Then
                                 LineLoadsList.Item(i).WallIndex = -1
-                            ElseIf LineLoadsList.Item(i).XPosition >= thisProjectInfo.Walls(1).MyWall.X + thisProjectInfo.Walls(1).MyWall.WallWidth() _
-                                And LineLoadsList.Item(i).XPosition >= thisProjectInfo.Walls(1).MyWall.X + thisProjectInfo.Walls(1).MyWall.WallWidth() = True Then
+                            ElseIf LineLoadsList.Item(i).XPosition >= designSection.Walls(1).MyWall.X + designSection.Walls(1).MyWall.WallWidth() _
+                                And LineLoadsList.Item(i).XPosition >= designSection.Walls(1).MyWall.X + designSection.Walls(1).MyWall.WallWidth() = True Then
                                 LineLoadsList.Item(i).WallIndex = 1
                             End If
                         End If
@@ -413,7 +413,7 @@ Partial Module SoilSpringSetup
         Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef Surcharge As SurchargeCalculations.Surcharge,
              ByRef thisStage As WallAnalysis.WallSolver,
              ByRef myStageA As StageListHelpers.StageSettings,
-             ByRef myThisProjectInfo As SummaryTableBuilder.DesignSection,
+             ByRef designSection As SummaryTableBuilder.DesignSection,
              ByRef myStageNum As Integer,
              ByVal q As Double,
              ByRef upperLimitOfSurcharge As Double,
@@ -426,7 +426,7 @@ Partial Module SoilSpringSetup
             ByRef stageNum As Integer, ByRef MyProjectInfo As CountryLookup.ProjectModel)
 
             If stageNum = 5 Then
-                StripSurcharge_CiriaSP95_1993_MEthod(myStageNum, thisStage, myThisProjectInfo, myStageA, Surcharge,
+                StripSurcharge_CiriaSP95_1993_MEthod(myStageNum, thisStage, designSection, myStageA, Surcharge,
                                                      DesignPhases, SoilLayers, upperLimitOfSurcharge, MyProjectInfo)
                 Exit Sub
             End If
@@ -435,7 +435,7 @@ Partial Module SoilSpringSetup
 
                 If Smoothed_STRIP Then
 
-                    StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(Surcharge, thisStage, myStageA, myThisProjectInfo, myStageNum, q, upperLimitOfSurcharge)
+                    StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(Surcharge, thisStage, myStageA, designSection, myStageNum, q, upperLimitOfSurcharge)
 
                 Else
 
@@ -444,14 +444,14 @@ Partial Module SoilSpringSetup
                         ShortTerm = True
                     End If
 
-                    StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(Surcharge, thisStage, myStageA, myThisProjectInfo, myStageNum, q, upperLimitOfSurcharge,
+                    StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(Surcharge, thisStage, myStageA, designSection, myStageNum, q, upperLimitOfSurcharge,
                                                                             ToeXA, DesignPhases, ShortTerm, MyProjectInfo)
 
                 End If
             Else
 
                 StripSurcharge_ElasticToVerticalThenKa(Surcharge, myStageNum, thisStage, myStageA, upperLimitOfSurcharge,
-                                                           myThisProjectInfo, myResults, SoilLayers, DesignPhases, MyProjectInfo)
+                                                           designSection, myResults, SoilLayers, DesignPhases, MyProjectInfo)
 
             End If
 
@@ -460,7 +460,7 @@ Partial Module SoilSpringSetup
         Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKaTwoWay(ByRef Surcharge As SurchargeCalculations.Surcharge,
                                                                              ByRef myStage As WallAnalysis.WallSolver,
          ByRef myStageA As StageListHelpers.StageSettings,
-         ByRef myThisProjectInfo As SummaryTableBuilder.DesignSection,
+         ByRef designSection As SummaryTableBuilder.DesignSection,
           ByRef myStageNum As Integer,
           ByVal q As Double,
           ByRef upperLimitOfSurcharge As Double)
@@ -480,7 +480,7 @@ Partial Module SoilSpringSetup
             L = LF_Permanent - q
             L = L * Surcharge_CoefOfdynamicIncrMaker
 
-            StripSurcharge_ApplyToVerticalStress(Surcharge, myStage, myStageA, myThisProjectInfo, myStageNum, x, x1, ElevsOnWall, Vert_S, L, upperLimitOfSurcharge)
+            StripSurcharge_ApplyToVerticalStress(Surcharge, myStage, myStageA, designSection, myStageNum, x, x1, ElevsOnWall, Vert_S, L, upperLimitOfSurcharge)
 
             GeometryHelpers.Array_Copy(ElevsOnWall, ElevsOnWall_Revised)
             GeometryHelpers.Array_Copy(Vert_S, Vert_S_Revised)
@@ -517,7 +517,7 @@ Partial Module SoilSpringSetup
         Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef Surcharge As SurchargeCalculations.Surcharge,
          ByRef thisStage As WallAnalysis.WallSolver,
          ByRef myStageA As StageListHelpers.StageSettings,
-         ByRef myThisProjectInfo As SummaryTableBuilder.DesignSection,
+         ByRef designSection As SummaryTableBuilder.DesignSection,
          ByRef myStageNum As Integer,
          ByVal q As Double,
          ByRef upperLimitOfSurcharge As Double,
@@ -543,7 +543,7 @@ Partial Module SoilSpringSetup
 
             Dim z_Benchmark As Double = thisStage.RES.x
 
-            StripSurcharge_ApplyToVerticalOneDirection(Surcharge, myStageNum, z_Benchmark, myStageA, myThisProjectInfo, x, x1, L,
+            StripSurcharge_ApplyToVerticalOneDirection(Surcharge, myStageNum, z_Benchmark, myStageA, designSection, x, x1, L,
                           thisStage.RES.EL, ElevsOnWall, Strip_S_A, Strip_S_P, Vert_S, upperLimitOfSurcharge, ToeElXA, myDesignPhases, MyProjectInfo)
 
             Dim e, j As Integer

@@ -4,7 +4,7 @@ Partial Module SoilSpringSetup
 
     Partial Public Class MseCalculator
 
-        Public Shared Sub Calculate_FootingStressesOnWall(ByRef FootingsList As List(Of FootingModule.Footing), ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, ByVal ApplyHorizontalLoads As Boolean)
+        Public Shared Sub Calculate_FootingStressesOnWall(ByRef FootingsList As List(Of FootingModule.Footing), ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, ByVal ApplyHorizontalLoads As Boolean)
 
             Dim startIndex As Integer = FootingsList.Count - 1
             If startIndex >= 0 Then
@@ -12,17 +12,17 @@ Partial Module SoilSpringSetup
 
                 If WallInfo.UseRT_Wall = False Then
                     For i = 0 To startIndex
-                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, ProjectData, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
+                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, designSection, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
                     Next
                 Else
                     For i = 0 To startIndex
-                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, ProjectData, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
+                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, designSection, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
                     Next
                 End If
             End If
         End Sub
 
-        Public Shared Sub Calculate_FootingStressesOnWallOnlyHorizontal(ByRef FootingsList As List(Of FootingModule.Footing), ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, ByVal ApplyHorizontalLoads As Boolean)
+        Public Shared Sub Calculate_FootingStressesOnWallOnlyHorizontal(ByRef FootingsList As List(Of FootingModule.Footing), ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, ByVal ApplyHorizontalLoads As Boolean)
 
             Dim startIndex As Integer = FootingsList.Count - 1
             If startIndex >= 0 Then
@@ -30,36 +30,36 @@ Partial Module SoilSpringSetup
 
                 If WallInfo.UseRT_Wall = False Then
                     For i = 0 To startIndex
-                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, ProjectData, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
+                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, designSection, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
                     Next
                 Else
                     For i = 0 To startIndex
-                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, ProjectData, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
+                        Calculate_FootingStressesOnWallBase(FootingsList(i), CIData, WallClass, PlaneIndex, designSection, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
                     Next
                 End If
             End If
         End Sub
 
-        Public Shared Sub Calculate_FootingStressesOnWallBase(ByRef Footing As FootingModule.Footing, ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef i_footing As Integer, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, ByVal ApplyHorizontalLoads As Boolean)
+        Public Shared Sub Calculate_FootingStressesOnWallBase(ByRef Footing As FootingModule.Footing, ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef i_footing As Integer, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, ByVal ApplyHorizontalLoads As Boolean)
 
             Dim maxAngle As Double = 96.0R
-            If ProjectData.ProjectInfo.UnitSystem > 1 Then
+            If designSection.ProjectInfo.UnitSystem > 1 Then
                 maxAngle = 60.0R
             End If
 
             If Footing.Piles.Count = 0 Then
-                If Footing.IsWithinZone(ProjectData.Walls(0).MyWall.X, ProjectData.Walls(0).MyWall.Y, ProjectData.AngleFromY, maxAngle, maxAngle) Then
+                If Footing.IsWithinZone(designSection.Walls(0).MyWall.X, designSection.Walls(0).MyWall.Y, designSection.AngleFromY, maxAngle, maxAngle) Then
 
                     ' if footing in zone
 
-                    Calculate_FootingStressesOnWallNoPiles(Footing, CIData, WallClass, PlaneIndex, ProjectData, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i_footing, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
+                    Calculate_FootingStressesOnWallNoPiles(Footing, CIData, WallClass, PlaneIndex, designSection, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, i_footing, WallIndex, SoilLayers, WallInfo, IsVertical, Logger, ActiveStage, ApplyHorizontalLoads)
 
                 End If
             End If
 
         End Sub
 
-        Public Shared Sub Calculate_FootingStressesOnWallNoPiles(ByRef Footing As FootingModule.Footing, ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef i_footing As Integer, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, Optional ByVal ApplyHorizontalLoads As Boolean = False)
+        Public Shared Sub Calculate_FootingStressesOnWallNoPiles(ByRef Footing As FootingModule.Footing, ByRef CIData As WallAnalysis.WallSolver, ByRef WallClass As StageListHelpers.StageSettings, ByRef PlaneIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef CodeSet As SoilCodeDefaults.SoilCodeSet, ByRef CIDataIndex As Integer, ByRef combo_Name As String, ByRef counter As Integer, ByRef k_ConcreteSpringsArePresent As Boolean, ByRef GWTElevation As Double, ByRef i_footing As Integer, ByRef WallIndex As Integer, ByRef SoilLayers As List(Of EarthPressure.SoilLayer2), ByRef WallInfo As WallAnalysis.RetainingWall, ByRef IsVertical As Boolean, ByRef Logger As FileUtilities.LogFile, ByRef ActiveStage As CountryLookup.ProjectModel, Optional ByVal ApplyHorizontalLoads As Boolean = False)
 
             Dim plindex As Integer = Min(Footing.IsActive.GetUpperBound(0), PlaneIndex)
 
@@ -69,12 +69,12 @@ Partial Module SoilSpringSetup
                 Dim CoordX As Double = Footing.CenterX
                 Dim CoordY As Double = Footing.CenterY
                 ' the following is done in order to rotate coords
-                Dim Angle As Double = GeometryHelpers.ToRadians(ProjectData.AngleFromY)
+                Dim Angle As Double = GeometryHelpers.ToRadians(designSection.AngleFromY)
 
-                GeometryHelpers.Rotate_Coordinates(CoordX, CoordY, ProjectData.Walls(0).MyWall.X, ProjectData.Walls(0).MyWall.Y, -Angle)
+                GeometryHelpers.Rotate_Coordinates(CoordX, CoordY, designSection.Walls(0).MyWall.X, designSection.Walls(0).MyWall.Y, -Angle)
 
                 If IsVertical = True Then
-                    If ProjectData.ListOfWallsAtX(CoordX, PlaneIndex).Contains(WallIndex) = False Then
+                    If designSection.ListOfWallsAtX(CoordX, PlaneIndex).Contains(WallIndex) = False Then
 
                         Logger?.WriteMSG("Footing " & Footing.Name & " at the wall plane of x = " & Math.Round(CoordX, 3) & " has same elevation with footing " & WallIndex)
                         Exit Sub
@@ -82,62 +82,62 @@ Partial Module SoilSpringSetup
                 End If
 
                 FHP = 1.35
-                FHP = FootingLoadFactors.LoadFactor_Footing(PlaneIndex, Footing, i_footing, ProjectData, WallClass, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, CoordX)
+                FHP = FootingLoadFactors.LoadFactor_Footing(PlaneIndex, Footing, i_footing, designSection, WallClass, CodeSet, CIDataIndex, combo_Name, counter, k_ConcreteSpringsArePresent, GWTElevation, CoordX)
 
                 Logger?.WriteMSG("combo_Name: " & combo_Name)
 
                 Logger?.WriteMSG("FHP: " & FHP)
 
-                Select Case ProjectData.FootingCount
+                Select Case designSection.FootingCount
                     Case 0, 8, 9, 10, 11
-                        Calculate_Footing_Sx_Wall(Footing, PlaneIndex, WallClass, CIData, False, ProjectData, FHP, WallInfo, Logger, ActiveStage)
+                        Calculate_Footing_Sx_Wall(Footing, PlaneIndex, WallClass, CIData, False, designSection, FHP, WallInfo, Logger, ActiveStage)
                     Case 1, 2, 7 ' CALCULATE SOIL REACTIONS ON WALL ON THE BASIS OF TWO WAY DISTRIBUTION
                         If Footing.TreatAsPointLoad(plindex) = True Then
-                            Calculate_Footing_Sx_Wall_TwoWayDistribution(Footing, PlaneIndex, WallClass, ProjectData, FHP, CIData, 0, WallInfo, ActiveStage)
+                            Calculate_Footing_Sx_Wall_TwoWayDistribution(Footing, PlaneIndex, WallClass, designSection, FHP, CIData, 0, WallInfo, ActiveStage)
 
                         Else
-                            Calculate_Footing_Sx_Wall_TwoWayDistributionFULLAREA(Footing, PlaneIndex, WallClass, ProjectData, FHP, CIData, False, WallInfo, ActiveStage)
+                            Calculate_Footing_Sx_Wall_TwoWayDistributionFULLAREA(Footing, PlaneIndex, WallClass, designSection, FHP, CIData, False, WallInfo, ActiveStage)
                         End If
                     Case 3 ' CALCULATE SOIL REACTIONS ON WALL ON THE BASIS OF TWO WAY DISTRIBUTION
                         If Footing.TreatAsPointLoad(plindex) = True Then
-                            Calculate_Footing_Sx_Wall_TwoWayDistribution(Footing, PlaneIndex, WallClass, ProjectData, FHP, CIData, 3, WallInfo, ActiveStage)
+                            Calculate_Footing_Sx_Wall_TwoWayDistribution(Footing, PlaneIndex, WallClass, designSection, FHP, CIData, 3, WallInfo, ActiveStage)
 
                         Else
-                            Calculate_Footing_Sx_Wall_TwoWayDistributionFULLAREA(Footing, PlaneIndex, WallClass, ProjectData, FHP, CIData, True, WallInfo, ActiveStage)
+                            Calculate_Footing_Sx_Wall_TwoWayDistributionFULLAREA(Footing, PlaneIndex, WallClass, designSection, FHP, CIData, True, WallInfo, ActiveStage)
                         End If
                     Case 4
-                        Calculate_Footing_Sx_Wall_FromSVxKa(Footing, PlaneIndex, WallClass, ProjectData, FHP, CIData, True, WallInfo, ActiveStage)
+                        Calculate_Footing_Sx_Wall_FromSVxKa(Footing, PlaneIndex, WallClass, designSection, FHP, CIData, True, WallInfo, ActiveStage)
 
                     Case 5
-                        Footing.CIRIA_METHOD(CIData, PlaneIndex, WallClass, ProjectData, WallIndex, SoilLayers, FHP, CodeSet, WallInfo, ActiveStage)
+                        Footing.CIRIA_METHOD(CIData, PlaneIndex, WallClass, designSection, WallIndex, SoilLayers, FHP, CodeSet, WallInfo, ActiveStage)
                     Case 6
                         Dim Y_Min As Double = CIData.RES.y
                         Dim Y_Max As Double = CIData.RES.y
                         Dim SupportsList As New List(Of Integer)
-                        SupportsList = ProjectData.ListOfSupportsAtWall(WallIndex, PlaneIndex, True, False)
+                        SupportsList = designSection.ListOfSupportsAtWall(WallIndex, PlaneIndex, True, False)
                         Dim MaxSpacing As Double = CIData.Spacing
 
                         If SupportsList.Count >= 0 Then
                             For jj As Integer = 0 To SupportsList.Count - 1
-                                MaxSpacing = Max(MaxSpacing, ProjectData.Supports2(SupportsList(jj)).Spacing)
+                                MaxSpacing = Max(MaxSpacing, designSection.Supports2(SupportsList(jj)).Spacing)
                             Next
                         End If
 
                         Dim LFT As New FootingModule.Footing(False)
                         Footing.Copy(LFT, True, False)
 
-                        If ProjectData.AngleFromY <> 0 Then
-                            Dim coords As DeepExLink.Vertex = LFT.GetTransformedCoordinates(CIData.RES.x, CIData.RES.y, ProjectData.AngleFromY)
+                        If designSection.AngleFromY <> 0 Then
+                            Dim coords As DeepExLink.Vertex = LFT.GetTransformedCoordinates(CIData.RES.x, CIData.RES.y, designSection.AngleFromY)
                             LFT.CenterX = coords.x
                             LFT.CenterY = coords.y
-                            LFT.THETA += -ProjectData.AngleFromY
+                            LFT.THETA += -designSection.AngleFromY
                         End If
 
                         MaxSpacing = Max(MaxSpacing, Max(Footing.BaseWidthY, Footing.BaseWidthX))
                         Y_Min += -MaxSpacing / 2
                         Y_Max += MaxSpacing / 2
 
-                        EarthPressureModule.EarthPressureCalculator.CalculateFootingLoad(LFT, PlaneIndex, counter, WallClass, CIData, ProjectData, CodeSet, CIDataIndex, k_ConcreteSpringsArePresent, GWTElevation, FHP, Y_Min, Y_Max, WallInfo, ActiveStage)
+                        EarthPressureModule.EarthPressureCalculator.CalculateFootingLoad(LFT, PlaneIndex, counter, WallClass, CIData, designSection, CodeSet, CIDataIndex, k_ConcreteSpringsArePresent, GWTElevation, FHP, Y_Min, Y_Max, WallInfo, ActiveStage)
                 End Select
 
                 ' END OF BASIC CALCULATION
@@ -147,16 +147,16 @@ Partial Module SoilSpringSetup
                     Dim theta As Double = GeometryHelpers.ToRadians(Footing.THETA)
                     Dim LocalHorUpX As Double = Footing.ShearX(plindex) * Cos(theta) + Footing.ShearY(plindex) * Sin(theta)
                     Dim LocalHorUpY As Double = Footing.ShearX(plindex) * Sin(theta) + Footing.ShearY(plindex) * Cos(theta)
-                    Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, CoordX, ProjectData, ActiveStage)
+                    Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, CoordX, designSection, ActiveStage)
 
-                    Calculate_HorPointLoad_Sx_Wall(LocalHorUpX, LocalHorUpY, Yelev, CoordX, CoordY, Footing.BaseElevation, PlaneIndex, WallClass, CIData, False, ProjectData, FHP)
+                    Calculate_HorPointLoad_Sx_Wall(LocalHorUpX, LocalHorUpY, Yelev, CoordX, CoordY, Footing.BaseElevation, PlaneIndex, WallClass, CIData, False, designSection, FHP)
                 End If
 
             End If
 
         End Sub
 
-        Public Shared Sub Calculate_Footing_Sx_Wall_TwoWayDistribution(ByRef Footing As FootingModule.Footing, ByRef PlaneIndex As Integer, ByRef WallClass As StageListHelpers.StageSettings, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByVal LHP As Double, ByRef CIData As WallAnalysis.WallSolver, ByVal SV_E_Coeff As Double, ByRef WallInfo As WallAnalysis.RetainingWall, ByRef ActiveStage As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_Footing_Sx_Wall_TwoWayDistribution(ByRef Footing As FootingModule.Footing, ByRef PlaneIndex As Integer, ByRef WallClass As StageListHelpers.StageSettings, ByRef designSection As SummaryTableBuilder.DesignSection, ByVal LHP As Double, ByRef CIData As WallAnalysis.WallSolver, ByVal SV_E_Coeff As Double, ByRef WallInfo As WallAnalysis.RetainingWall, ByRef ActiveStage As CountryLookup.ProjectModel)
 
             Dim Nodes As Integer = CIData.RES.EL.GetUpperBound(0) ' number of spring levels and stresses
             Dim SV_E_DS(Nodes) As Double
@@ -166,16 +166,16 @@ Partial Module SoilSpringSetup
                 Exit Sub
             End If
 
-            Dim PHI_STRIP As Double = 198 + ProjectData.AngleFromY
+            Dim PHI_STRIP As Double = 198 + designSection.AngleFromY
             Dim STRIP_BETA As Double = WallClass.STRIP_BETA
 
             If SV_E_Coeff <> 0 Then
-                Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, Footing.CenterX, ProjectData, ActiveStage)
+                Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, Footing.CenterX, designSection, ActiveStage)
 
                 If Footing.BaseElevation <= Yelev Then
                     Dim BoringSoilSurface As EarthPressure.SoilLayer2
 
-                    BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, Footing.CenterX, Footing.BaseElevation, ProjectData, ActiveStage.Borings(ProjectData.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, ProjectData.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
+                    BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, Footing.CenterX, Footing.BaseElevation, designSection, ActiveStage.Borings(designSection.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, designSection.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
 
                     STRIP_BETA = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
                 End If
@@ -185,9 +185,9 @@ Partial Module SoilSpringSetup
             coords.x = Footing.CenterX
             coords.y = Footing.CenterY
 
-            If ProjectData.AngleFromY <> 0 Then
+            If designSection.AngleFromY <> 0 Then
 
-                coords = Footing.GetTransformedCoordinates(CIData.RES.x, CIData.RES.y, ProjectData.AngleFromY)
+                coords = Footing.GetTransformedCoordinates(CIData.RES.x, CIData.RES.y, designSection.AngleFromY)
 
             End If
 
@@ -252,15 +252,15 @@ Partial Module SoilSpringSetup
 
         End Sub
 
-        Public Shared Sub Calculate_Footing_Sx_Wall_TwoWayDistributionFULLAREA(ByRef Footing As FootingModule.Footing, ByRef PlaneIndex As Integer, ByRef WallClass As StageListHelpers.StageSettings, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByVal LHP As Double, ByRef CIData As WallAnalysis.WallSolver, ByVal IsSolvedWithSheetPiles As Boolean, ByRef WallInfo As WallAnalysis.RetainingWall, ByRef ActiveStage As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_Footing_Sx_Wall_TwoWayDistributionFULLAREA(ByRef Footing As FootingModule.Footing, ByRef PlaneIndex As Integer, ByRef WallClass As StageListHelpers.StageSettings, ByRef designSection As SummaryTableBuilder.DesignSection, ByVal LHP As Double, ByRef CIData As WallAnalysis.WallSolver, ByVal IsSolvedWithSheetPiles As Boolean, ByRef WallInfo As WallAnalysis.RetainingWall, ByRef ActiveStage As CountryLookup.ProjectModel)
 
             Dim LFT As New FootingModule.Footing(False)
             Footing.Copy(LFT, True, False)
 
-            If ProjectData.AngleFromY <> 0 Then
+            If designSection.AngleFromY <> 0 Then
 
                 Dim coords As DeepExLink.Vertex
-                coords = LFT.GetTransformedCoordinates(WallInfo.X, WallInfo.Y, ProjectData.AngleFromY)
+                coords = LFT.GetTransformedCoordinates(WallInfo.X, WallInfo.Y, designSection.AngleFromY)
 
                 LFT.CenterX = coords.x
                 LFT.CenterY = coords.y
@@ -275,7 +275,7 @@ Partial Module SoilSpringSetup
                 Exit Sub
             End If
 
-            Dim THETA As Double = LFT.THETA - ProjectData.AngleFromY
+            Dim THETA As Double = LFT.THETA - designSection.AngleFromY
             THETA *= PI / 180.0#
 
             Dim Bx As Double = LFT.BaseWidthX * Abs(System.Math.Cos(THETA)) + LFT.BaseWidthY * Abs(System.Math.Sin(THETA))
@@ -302,12 +302,12 @@ Partial Module SoilSpringSetup
 
             Dim betaAngle As Double = WallClass.STRIP_BETA
             If IsSolvedWithSheetPiles Then
-                Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, LFT.CenterX, ProjectData, ActiveStage)
+                Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, LFT.CenterX, designSection, ActiveStage)
 
                 If LFT.BaseElevation <= Yelev Then
                     Dim BoringSoilSurface As EarthPressure.SoilLayer2
 
-                    BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, LFT.CenterX, LFT.BaseElevation, ProjectData, ActiveStage.Borings(ProjectData.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, ProjectData.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
+                    BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, LFT.CenterX, LFT.BaseElevation, designSection, ActiveStage.Borings(designSection.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, designSection.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
 
                     betaAngle = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
                 End If
@@ -361,14 +361,14 @@ Partial Module SoilSpringSetup
 
         End Sub
 
-        Public Shared Sub Calculate_Footing_Sx_Wall_FromSVxKa(ByRef Footing As FootingModule.Footing, ByRef PlaneIndex As Integer, ByRef WallClass As StageListHelpers.StageSettings, ByRef ProjectData As SummaryTableBuilder.DesignSection, ByRef LHP As Double, ByRef CIData As WallAnalysis.WallSolver, ByRef IsSolvedWithSheetPiles As Boolean, ByRef WallInfo As WallAnalysis.RetainingWall, ByRef ActiveStage As CountryLookup.ProjectModel)
+        Public Shared Sub Calculate_Footing_Sx_Wall_FromSVxKa(ByRef Footing As FootingModule.Footing, ByRef PlaneIndex As Integer, ByRef WallClass As StageListHelpers.StageSettings, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef LHP As Double, ByRef CIData As WallAnalysis.WallSolver, ByRef IsSolvedWithSheetPiles As Boolean, ByRef WallInfo As WallAnalysis.RetainingWall, ByRef ActiveStage As CountryLookup.ProjectModel)
 
             Dim LFT As New FootingModule.Footing(False)
             Footing.Copy(LFT, True, False)
-            If ProjectData.AngleFromY <> 0 Then
+            If designSection.AngleFromY <> 0 Then
 
                 Dim coords As DeepExLink.Vertex
-                coords = LFT.GetTransformedCoordinates(WallInfo.X, WallInfo.Y, ProjectData.AngleFromY)
+                coords = LFT.GetTransformedCoordinates(WallInfo.X, WallInfo.Y, designSection.AngleFromY)
 
                 LFT.CenterX = coords.x
                 LFT.CenterY = coords.y
@@ -383,7 +383,7 @@ Partial Module SoilSpringSetup
                 Exit Sub
             End If
 
-            Dim THETA As Double = LFT.THETA - ProjectData.AngleFromY
+            Dim THETA As Double = LFT.THETA - designSection.AngleFromY
             THETA *= PI / 180.0#
 
             Dim Bx As Double = LFT.BaseWidthX * Abs(System.Math.Cos(THETA)) + LFT.BaseWidthY * Abs(System.Math.Sin(THETA))
@@ -410,12 +410,12 @@ Partial Module SoilSpringSetup
 
             Dim betaAngle As Double = WallClass.STRIP_BETA
             If IsSolvedWithSheetPiles Then
-                Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, LFT.CenterX, ProjectData, ActiveStage)
+                Dim Yelev As Double = SurfaceCalculations.Y_SurfaceGeneral(PlaneIndex, LFT.CenterX, designSection, ActiveStage)
 
                 If LFT.BaseElevation <= Yelev Then
                     Dim BoringSoilSurface As EarthPressure.SoilLayer2
 
-                    BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, LFT.CenterX, LFT.BaseElevation, ProjectData, ActiveStage.Borings(ProjectData.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, ProjectData.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
+                    BoringSoilSurface = UnitConversions.SoilAt_XYZ_DS(PlaneIndex, LFT.CenterX, LFT.BaseElevation, designSection, ActiveStage.Borings(designSection.BoringIndex), ActiveStage.Sleeves, SoilCodeDefaults.Columns(0), False, designSection.UseCustomLineMode, False, False, ActiveStage.Slabs, ActiveStage, 0)
 
                     betaAngle = Max(45 - BoringSoilSurface.FrictionAngle / 2, 85)
                 End If

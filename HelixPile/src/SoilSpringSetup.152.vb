@@ -164,18 +164,18 @@ Partial Module SoilSpringSetup
             End Try
         End Sub
 
-        Public Shared Sub AmplifySupportElementResultsDueToFactors(ByRef Project As SummaryTableBuilder.DesignSection, ByVal ApplyLoadFixity As Boolean)
-            Dim SoilCode As Integer = Project.Return_CurrentUserSoilCode()
-            For Each Et In Project.Surcharges2
-                AmplifySupportElementResultsDueToFactors(Project, SoilCode, ApplyLoadFixity, Et)
+        Public Shared Sub AmplifySupportElementResultsDueToFactors(ByRef designSection As SummaryTableBuilder.DesignSection, ByVal ApplyLoadFixity As Boolean)
+            Dim SoilCode As Integer = designSection.Return_CurrentUserSoilCode()
+            For Each Et In designSection.Surcharges2
+                AmplifySupportElementResultsDueToFactors(designSection, SoilCode, ApplyLoadFixity, Et)
             Next
         End Sub
-        Public Shared Sub AmplifySupportElementResultsDueToFactors(ByRef Project As SummaryTableBuilder.DesignSection, ByRef SoilCode As Integer, ByVal ApplyLoadFixity As Boolean, ByRef Et As SupportElements.SupportElement)
-            Dim NumberOfStages = Project.GetNumberOfStages()
+        Public Shared Sub AmplifySupportElementResultsDueToFactors(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef SoilCode As Integer, ByVal ApplyLoadFixity As Boolean, ByRef Et As SupportElements.SupportElement)
+            Dim NumberOfStages = designSection.GetNumberOfStages()
             For Stage = 1 To NumberOfStages
                 If Et.IsActive(Stage) Then
                     Dim SS As New SoilCodeDefaults.SoilCodeSet
-                    Project.Return_TempUserCode(Stage, SoilCode, SS)
+                    designSection.Return_TempUserCode(Stage, SoilCode, SS)
                     Dim LoadFixity = 1.0
                     If ApplyLoadFixity Then
                         LoadFixity = SS.Cases(0).F_DriveEarth

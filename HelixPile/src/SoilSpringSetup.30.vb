@@ -1,5 +1,5 @@
 Partial Module SoilSpringSetup
-    Public Sub AASHTO_TEMP_WORKS_PRESSURES(ByRef SN As Integer, ByRef ProjectInfo As SummaryTableBuilder.DesignSection, ByRef mUnit As ProjectInfoHelper.ProjectInfo2, ByRef RES As WallAnalysis.WallSolver, ByRef wkp As StageListHelpers.StageSettings, ByRef SLR As FlowBoundaryHelpers.AnalysisOptions, ByRef SupportList As List(Of SoilReinforcement.Support), ByVal SoilProps As BoringHelpers.Boring, ByRef WALLPropsList As List(Of EarthPressure.SoilLayer2), ByRef DrivingList As SoilCodeDefaults.SoilCodeSet, ByRef ExcavationSide As Integer, ByVal UseSlopeStiffnessCriterion As Boolean, ByRef StiffnessFailure As Boolean, ByRef OBS As FormulaFormatting.FractionBuilder, ByRef Use50PerCentLimitStiffProfiles As Boolean, ByRef Seismic_Results_Kd As Double, ByRef BasalFSDesignFlag As Integer, ByRef BasalInstance As WallAnalysis.RetainingWall, ByRef WRITER As FileUtilities.LogFile, ByRef Project As CountryLookup.ProjectModel)
+    Public Sub AASHTO_TEMP_WORKS_PRESSURES(ByRef SN As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef mUnit As ProjectInfoHelper.ProjectInfo2, ByRef RES As WallAnalysis.WallSolver, ByRef wkp As StageListHelpers.StageSettings, ByRef SLR As FlowBoundaryHelpers.AnalysisOptions, ByRef SupportList As List(Of SoilReinforcement.Support), ByVal SoilProps As BoringHelpers.Boring, ByRef WALLPropsList As List(Of EarthPressure.SoilLayer2), ByRef DrivingList As SoilCodeDefaults.SoilCodeSet, ByRef ExcavationSide As Integer, ByVal UseSlopeStiffnessCriterion As Boolean, ByRef StiffnessFailure As Boolean, ByRef OBS As FormulaFormatting.FractionBuilder, ByRef Use50PerCentLimitStiffProfiles As Boolean, ByRef Seismic_Results_Kd As Double, ByRef BasalFSDesignFlag As Integer, ByRef BasalInstance As WallAnalysis.RetainingWall, ByRef WRITER As FileUtilities.LogFile, ByRef Project As CountryLookup.ProjectModel)
         Dim SB As String = ""
         Dim SB_Weps As String = ""
         Dim SB_TITLE As String
@@ -222,7 +222,7 @@ Partial Module SoilSpringSetup
 
         Try
 
-            BASAL_FS_INDEX = BasalFootingCalculator.Calculate_BasalFSIndex_Basic(SN, RES, SoilProps, wkp, wkp, SLR, mUnit, WALLPropsList, DrivingList, ProjectInfo, FREE_EARTH_SUPPORT_ELEV, StiffnessFailure, SB, SB_TITLE, True, OBS, BasalInstance, Project, ExcavationSide)
+            BASAL_FS_INDEX = BasalFootingCalculator.Calculate_BasalFSIndex_Basic(SN, RES, SoilProps, wkp, wkp, SLR, mUnit, WALLPropsList, DrivingList, designSection, FREE_EARTH_SUPPORT_ELEV, StiffnessFailure, SB, SB_TITLE, True, OBS, BasalInstance, Project, ExcavationSide)
 
             OBS.Add_SimpleEqual("", "", CStr(Math.Round(BASAL_FS_INDEX, 3)), "")
 
@@ -275,10 +275,10 @@ Partial Module SoilSpringSetup
 
         End If
 
-        MODIFY_WALLsprings_ChangeKa(ExcavationSide, RES, SN, ProjectInfo.SoilChanges, wkp, ProjectInfo.ProjectInfo.UnitSystem, WALLPropsList, ProjectInfo.ProjectInfo, True, BasalInstance, BinaryResources.GetDouble(9))
+        MODIFY_WALLsprings_ChangeKa(ExcavationSide, RES, SN, designSection.SoilChanges, wkp, designSection.ProjectInfo.UnitSystem, WALLPropsList, designSection.ProjectInfo, True, BasalInstance, BinaryResources.GetDouble(9))
 
-        wkp.EquationSettings.SetMinActivePressures(RES, SN, BASAL_COH_SOIL_LAYER, wkp, ProjectInfo, ExcavationSide, -1)
-        wkp.EquationSettings.SetSpringMinR(RES, SN, BASAL_COH_SOIL_LAYER, wkp, ProjectInfo, ExcavationSide)
+        wkp.EquationSettings.SetMinActivePressures(RES, SN, BASAL_COH_SOIL_LAYER, wkp, designSection, ExcavationSide, -1)
+        wkp.EquationSettings.SetSpringMinR(RES, SN, BASAL_COH_SOIL_LAYER, wkp, designSection, ExcavationSide)
 
         If Not wkp.s Then
 
@@ -387,7 +387,7 @@ Partial Module SoilSpringSetup
 
                     OBS.Add_SimpleEqual("", "", "" & Math.Round(PHIAm_err / BinaryResources.GetDouble(91) * EL_AT_BASAL), mUnit.Panel)
 
-                    Drive_Ka_Trap(SN, RES, BASAL_COH_SOIL_LAYER, CLAY_DEP_CALC_c, PHIAs_err * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43), PHIAm_err * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43), wkp.UseWallFRA, wkp, SoilProps, WALLPropsList, DrivingList, UseSlopeStiffnessCriterion, SB_Weps, SB_TITLE, OBS, ProjectInfo, ExcavationSide, BasalInstance, True, Project.Sleeves)
+                    Drive_Ka_Trap(SN, RES, BASAL_COH_SOIL_LAYER, CLAY_DEP_CALC_c, PHIAs_err * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43), PHIAm_err * BinaryResources.GetDouble(11) / BinaryResources.GetDouble(43), wkp.UseWallFRA, wkp, SoilProps, WALLPropsList, DrivingList, UseSlopeStiffnessCriterion, SB_Weps, SB_TITLE, OBS, designSection, ExcavationSide, BasalInstance, True, Project.Sleeves)
 
                     mCLAY_FACTOR = wkp.mClay
 

@@ -12,7 +12,7 @@ Partial Module SoilSpringSetup
                                            ByRef ActiveIndexes As FlowBoundaryHelpers.FlowSettings,
                                            ByRef SoilProperties As List(Of EarthPressure.SoilLayer2),
                                            ByRef CorrelationSet As SoilCodeDefaults.SoilCodeSet,
-                                           ByRef Project As SummaryTableBuilder.DesignSection,
+                                           ByRef designSection As SummaryTableBuilder.DesignSection,
                                            ByRef ComputeSuAtRankine As Boolean,
                                            ByRef StageIndex As Integer,
                                            ByRef ExcavationSide As WallAnalysis.RetainingWall,
@@ -28,14 +28,14 @@ Partial Module SoilSpringSetup
         ' One pass per stage. An empty ActiveBorings list leaves every loop below unrun.
         Dim max_i As Integer = ActiveBorings.Count - 1
 
-        Dim Bo As Double = 1 / Project.ProjectInfo.UnitsScale
-        Dim n As Double = Project.ProjectInfo.UnitsCoeff ^ BinaryResources.GetDouble(11)
+        Dim Bo As Double = 1 / designSection.ProjectInfo.UnitsScale
+        Dim n As Double = designSection.ProjectInfo.UnitsCoeff ^ BinaryResources.GetDouble(11)
 
-        Dim LeftSurfLine As SurfaceLineModule.SurfaceLine = Project.SurfaceLines(0)
+        Dim LeftSurfLine As SurfaceLineModule.SurfaceLine = designSection.SurfaceLines(0)
 
         Call LeftSurfLine.GenerateEquivalentBoringAtX(0,
                                           SupportSystem.RES.x,
-                                          Project,
+                                          designSection,
                                           InterpolatedLeftSoilCondition,
                                           SoilProperties,
                                           UserDefinedSoilProperties)
@@ -46,19 +46,19 @@ Partial Module SoilSpringSetup
             ' layering rather than from the previous stage's zone-adjusted copy.
             Call InterpolatedLeftSoilCondition.CopyTo(InterpolatedBoring, False, False)
 
-            Call SoilModel.SoilZone.AdjustBoringForZones(InterpolatedBoring, wall_i, ExcavationSide.X, SoilProperties, Project.SoilZones)
-            Call SetLeftSideSprings(InterpolatedBoring, wall_i, SupportSystem, SoilProperties, ActiveBorings, CorrelationSet, Project, StructuralSoilGroup, UserDefinedSoilProperties.SuProfiles)
+            Call SoilModel.SoilZone.AdjustBoringForZones(InterpolatedBoring, wall_i, ExcavationSide.X, SoilProperties, designSection.SoilZones)
+            Call SetLeftSideSprings(InterpolatedBoring, wall_i, SupportSystem, SoilProperties, ActiveBorings, CorrelationSet, designSection, StructuralSoilGroup, UserDefinedSoilProperties.SuProfiles)
 
         Next
 
-        Dim RightSurfLine As SurfaceLineModule.SurfaceLine = Project.SurfaceLines(0)
+        Dim RightSurfLine As SurfaceLineModule.SurfaceLine = designSection.SurfaceLines(0)
 
         ' This overwrites InterpolatedLeftSoilCondition, so it must stay after the left-side loop
         ' has finished using it. The right side is sampled at the first point of stage 0's right
         ' surface.
         Call RightSurfLine.GenerateEquivalentBoringAtX(0,
                                           ActiveBorings(0).RightSurface(0).X,
-                                          Project,
+                                          designSection,
                                           InterpolatedLeftSoilCondition,
                                           SoilProperties,
                                           UserDefinedSoilProperties)
@@ -69,8 +69,8 @@ Partial Module SoilSpringSetup
             ' Reset as on the left, so zone adjustments for one stage do not carry into the next.
             Call InterpolatedLeftSoilCondition.CopyTo(InterpolatedBoring, False, False)
 
-            Call SoilModel.SoilZone.AdjustBoringForZones(InterpolatedBoring, wall_i, ActiveBorings(0).RightSurface(0).X, SoilProperties, Project.SoilZones)
-            Call SetRightSideSprings(InterpolatedBoring, wall_i, SupportSystem, SoilProperties, ActiveBorings, CorrelationSet, Project, StructuralSoilGroup, UserDefinedSoilProperties.SuProfiles)
+            Call SoilModel.SoilZone.AdjustBoringForZones(InterpolatedBoring, wall_i, ActiveBorings(0).RightSurface(0).X, SoilProperties, designSection.SoilZones)
+            Call SetRightSideSprings(InterpolatedBoring, wall_i, SupportSystem, SoilProperties, ActiveBorings, CorrelationSet, designSection, StructuralSoilGroup, UserDefinedSoilProperties.SuProfiles)
 
 
         Next
@@ -163,14 +163,14 @@ Partial Module SoilSpringSetup
             ' this stage. That includes an empty but non-Nothing Anchors list.
             Try
 
-                If Not Project.Anchors Is Nothing Then
+                If Not designSection.Anchors Is Nothing Then
 
-                    Call Project.Anchors(0).DeactivateWallSpringsAboveCurrentWallTop(wall_i,
+                    Call designSection.Anchors(0).DeactivateWallSpringsAboveCurrentWallTop(wall_i,
                                                                                    SupportSystem,
-                                                                              Project.Anchors,
+                                                                              designSection.Anchors,
                                                                               StageIndex,
                                                                               ExcavationSide,
-                                                                              Project.Walls(StageIndex))
+                                                                              designSection.Walls(StageIndex))
 
 
                 End If
@@ -194,7 +194,7 @@ Partial Module SoilSpringSetup
                                   ByRef SoilProperties As List(Of EarthPressure.SoilLayer2),
                                   ByRef ActiveBorings As List(Of StageListHelpers.StageSettings),
                                   ByRef CorrelationSet As SoilCodeDefaults.SoilCodeSet,
-                                  ByRef Project As SummaryTableBuilder.DesignSection,
+                                  ByRef designSection As SummaryTableBuilder.DesignSection,
                                   ByRef StructuralSoilGroup As List(Of EarthPressure.SoilLayer2),
                                   ByRef SuProfiles As List(Of ProfileStore.Profile))
 
@@ -219,11 +219,11 @@ Partial Module SoilSpringSetup
 
         ' Dividing by Bo multiplies by UnitsScale. For example, UnitsScale 2 gives Bo 0.5, and a
         ' cohesion of 10 becomes 20.
-        Bo = 1 / Project.ProjectInfo.UnitsScale
-        n2 = Project.ProjectInfo.UnitsCoeff ^ BinaryResources.GetDouble(11)
+        Bo = 1 / designSection.ProjectInfo.UnitsScale
+        n2 = designSection.ProjectInfo.UnitsCoeff ^ BinaryResources.GetDouble(11)
 
         ' The Su profile adjustment only runs when the project has at least one Su profile tag.
-        If Project.SuProfileTags.Count > 0 Then
+        If designSection.SuProfileTags.Count > 0 Then
             c1 = True
         End If
 
@@ -344,7 +344,7 @@ Partial Module SoilSpringSetup
                     If c1 Then
                         ' Runs after the base values are written so the Su profile result takes
                         ' their place. It must stay below them.
-                        If ComputeSuAtRankine Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
+                        If ComputeSuAtRankine Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, designSection, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
                     End If
 
                     SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
@@ -480,7 +480,7 @@ Partial Module SoilSpringSetup
 
                 If c1 Then
                     ' Applied after B's base values so the Su profile result takes their place.
-                    If ComputeSuAtRankine_B Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsB(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
+                    If ComputeSuAtRankine_B Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsB(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, designSection, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
                 End If
             Next
 
@@ -585,7 +585,7 @@ Partial Module SoilSpringSetup
 
                 If c1 Then
                     ' Applied after A's base values so the Su profile result takes their place.
-                    If ComputeSuAtRankine_A Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
+                    If ComputeSuAtRankine_A Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, designSection, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
                 End If
             Next
         End If

@@ -13,7 +13,7 @@ Partial Friend Module SoilSpringSetup
                                                                ByVal bWater As Boolean, ByRef WP() As Double, ByRef NumWaterPoints As Integer,
                                                                ByRef nuN As List(Of EarthPressure.SoilLayer2),
                                                                ByRef Pwp As SoilCodeDefaults.SoilCodeSet,
-                                                               ByRef pProject As SummaryTableBuilder.DesignSection, ByRef GammaWater_Loc As Boolean,
+                                                               ByRef designSection As SummaryTableBuilder.DesignSection, ByRef GammaWater_Loc As Boolean,
                                                                ByRef ConstantBool_UsePwithPercent As Boolean,
                                                                ByRef retWall As WallAnalysis.RetainingWall, ByRef LoadList As CountryLookup.ProjectModel)
 
@@ -89,7 +89,7 @@ Partial Friend Module SoilSpringSetup
 
                 ' The smaller of the two spring angles at the node is passed as phi, so at a layer
                 ' boundary the wedge search uses the weaker soil.
-                Pt_arr(ElPtr) = Calculate_RpassAtElevationNewton(iSubSoil, cProf, Options, TopOfSlope, UT_ElAtTopSlope, i, wLeft, wRight, conds, nuN, Pwp, pProject, ConstantBool_UsePwithPercent, Math.Min(cProf.ActiveSpringsA(ElPtr).e(iSubSoil), cProf.ActiveSpringsB(ElPtr).e(iSubSoil)), rq, PassPT(ElPtr), retWall, LoadList)
+                Pt_arr(ElPtr) = Calculate_RpassAtElevationNewton(iSubSoil, cProf, Options, TopOfSlope, UT_ElAtTopSlope, i, wLeft, wRight, conds, nuN, Pwp, designSection, ConstantBool_UsePwithPercent, Math.Min(cProf.ActiveSpringsA(ElPtr).e(iSubSoil), cProf.ActiveSpringsB(ElPtr).e(iSubSoil)), rq, PassPT(ElPtr), retWall, LoadList)
 
                 El_arr(ElPtr) = PassPT(ElPtr).X
 
@@ -105,7 +105,7 @@ Partial Friend Module SoilSpringSetup
                     TopOfSlope.Y += BinaryResources.GetDouble(455)
                 End If
 
-                Pt_arr(ElPtr) = Calculate_RpassAtElevationNewton(iSubSoil, cProf, Options, TopOfSlope, UT_ElAtTopSlope, i, wLeft, wRight, conds, nuN, Pwp, pProject, ConstantBool_UsePwithPercent, Math.Min(cProf.PassiveSpringsA(ElPtr).e(iSubSoil), cProf.PassiveSpringsB(ElPtr).e(iSubSoil)), rq, PassPT(ElPtr), retWall, LoadList)
+                Pt_arr(ElPtr) = Calculate_RpassAtElevationNewton(iSubSoil, cProf, Options, TopOfSlope, UT_ElAtTopSlope, i, wLeft, wRight, conds, nuN, Pwp, designSection, ConstantBool_UsePwithPercent, Math.Min(cProf.PassiveSpringsA(ElPtr).e(iSubSoil), cProf.PassiveSpringsB(ElPtr).e(iSubSoil)), rq, PassPT(ElPtr), retWall, LoadList)
 
                 El_arr(ElPtr) = PassPT(ElPtr).X
 
@@ -141,7 +141,7 @@ Partial Friend Module SoilSpringSetup
             ' The level-ground part is computed only when the active wall top lies below the
             ' surface point at the wall. Otherwise Rpassive_level_ground keeps its default.
             If wLeft.WallTopActive < topofthewall Then
-                Rpassive_level_ground = PassiveP_LevelGround(iSubSoil, wLeft.LeftSurface(wLeft.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, topofthewall, wLeft.WallTopActive, BinaryResources.GetDouble(1), pProject, RpassAtGroundSurf, RpassAtZero, retWall, el_last, conds, nuN, Pwp, ConstantBool_UsePwithPercent, wLeft, LoadList)
+                Rpassive_level_ground = PassiveP_LevelGround(iSubSoil, wLeft.LeftSurface(wLeft.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, topofthewall, wLeft.WallTopActive, BinaryResources.GetDouble(1), designSection, RpassAtGroundSurf, RpassAtZero, retWall, el_last, conds, nuN, Pwp, ConstantBool_UsePwithPercent, wLeft, LoadList)
             End If
 
             ' A flat two-point surface at the wall-top elevation replaces the real left surface.
@@ -160,7 +160,7 @@ Partial Friend Module SoilSpringSetup
                     ' out again for the B spring. The pressure just above and just below a node
                     ' can then differ at a layer boundary.
                     ASL(ElPtr) = (BinaryResources.GetDouble(9) + Math.Sin(cProf.ActiveSpringsA(ElPtr).e(iSubSoil))) / (BinaryResources.GetDouble(9) - Math.Sin(cProf.ActiveSpringsA(ElPtr).e(iSubSoil)))
-                    Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, cProf.RES.x, cProf.RES.EL(ElPtr), el_first, cProf.WaterPressureO(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, pProject, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
+                    Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, cProf.RES.x, cProf.RES.EL(ElPtr), el_first, cProf.WaterPressureO(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, designSection, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
                     QpA(ElPtr) = Rp * ASL(ElPtr) + BinaryResources.GetDouble(11) * cProf.ActiveSpringsA(ElPtr).c(iSubSoil) * Math.Sqrt(ASL(ElPtr))
 
                     LeftKp_Coeff(ElPtr) = (BinaryResources.GetDouble(9) + Math.Sin(cProf.ActiveSpringsB(ElPtr).e(iSubSoil))) / (BinaryResources.GetDouble(9) - Math.Sin(cProf.ActiveSpringsB(ElPtr).e(iSubSoil)))
@@ -186,7 +186,7 @@ Partial Friend Module SoilSpringSetup
 
                         ASL(ElPtr) = ReturnKP_LevelGround(cProf.ActiveSpringsA(ElPtr).e(iSubSoil), retWall, wLeft, RpassAtGroundSurf, RpassAtZero)
 
-                        Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, cProf.RES.x, cProf.RES.EL(ElPtr), el_first, cProf.WaterPressureO(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, pProject, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
+                        Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, cProf.RES.x, cProf.RES.EL(ElPtr), el_first, cProf.WaterPressureO(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, designSection, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
 
                         LeftKp(ElPtr) = Rp * ASL(ElPtr) + BinaryResources.GetDouble(11) * cProf.ActiveSpringsA(ElPtr).c(iSubSoil) * Math.Sqrt(ASL(ElPtr))
 
@@ -227,7 +227,7 @@ Partial Friend Module SoilSpringSetup
             Next
 
             If wLeft.WallTopActive < wLeft.RightSurface(BinaryResources.GetInt(1)).Y Then
-                RpassiveAtSlope = PassiveP_LevelGround(iSubSoil, wLeft.RightSurface(BinaryResources.GetInt(1)).X, wLeft.RightSurface(BinaryResources.GetInt(1)).Y, wLeft.WallTopActive, BinaryResources.GetDouble(1), pProject, RpassAtGroundSurf, RpassAtZero, retWall, el_last, conds, nuN, Pwp, ConstantBool_UsePwithPercent, wLeft, LoadList)
+                RpassiveAtSlope = PassiveP_LevelGround(iSubSoil, wLeft.RightSurface(BinaryResources.GetInt(1)).X, wLeft.RightSurface(BinaryResources.GetInt(1)).Y, wLeft.WallTopActive, BinaryResources.GetDouble(1), designSection, RpassAtGroundSurf, RpassAtZero, retWall, el_last, conds, nuN, Pwp, ConstantBool_UsePwithPercent, wLeft, LoadList)
             End If
 
             wAnalysisOverride.RightSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
@@ -243,7 +243,7 @@ Partial Friend Module SoilSpringSetup
                 If cProf.RES.EL(ElPtr) <= topofthewall Then
 
                     ASL(ElPtr) = (BinaryResources.GetDouble(9) + Math.Sin(cProf.PassiveSpringsA(ElPtr).e(iSubSoil))) / (BinaryResources.GetDouble(9) - Math.Sin(cProf.PassiveSpringsA(ElPtr).e(iSubSoil)))
-                    Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, X_Pos, cProf.RES.EL(ElPtr), el_last, cProf.WaterPressureP(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, pProject, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
+                    Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, X_Pos, cProf.RES.EL(ElPtr), el_last, cProf.WaterPressureP(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, designSection, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
                     QpA(ElPtr) = Rp * ASL(ElPtr) + BinaryResources.GetDouble(11) * cProf.PassiveSpringsA(ElPtr).c(iSubSoil) * Math.Sqrt(ASL(ElPtr))
 
                     LeftKp_Coeff(ElPtr) = (BinaryResources.GetDouble(9) + Math.Sin(cProf.PassiveSpringsB(ElPtr).e(iSubSoil))) / (BinaryResources.GetDouble(9) - Math.Sin(cProf.PassiveSpringsB(ElPtr).e(iSubSoil)))
@@ -267,7 +267,7 @@ Partial Friend Module SoilSpringSetup
 
                         ASL(ElPtr) = ReturnKP_LevelGround(cProf.PassiveSpringsA(ElPtr).e(iSubSoil), retWall, wLeft, RpassAtGroundSurf, RpassAtZero)
 
-                        Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, X_Pos, cProf.RES.EL(ElPtr), el_last, cProf.WaterPressureP(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, pProject, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
+                        Rp = SurfaceCalculations.SVE(LoadList.Slabs, iSubSoil, X_Pos, cProf.RES.EL(ElPtr), el_last, cProf.WaterPressureP(ElPtr, iSubSoil), wAnalysisOverride, conds, retWall, CBool(BinaryResources.GetInt(0)), NumWaterPoints, nuN, designSection, CBool(BinaryResources.GetInt(0)), ConstantBool_UsePwithPercent, Pwp, CBool(BinaryResources.GetInt(0)), LoadList)
 
                         LeftKp(ElPtr) = Rp * ASL(ElPtr) + BinaryResources.GetDouble(11) * cProf.PassiveSpringsA(ElPtr).c(iSubSoil) * Math.Sqrt(ASL(ElPtr))
 
@@ -349,7 +349,7 @@ Partial Friend Module SoilSpringSetup
                                                      ByRef TopOfSlope As NodeTools.Node, ByRef UT_ElAtTopSlope As Double, ByRef i As Integer,
                                                      ByRef wAnalysisOverride As StageListHelpers.StageSettings, ByRef wRight As StageListHelpers.StageSettings,
                                                      ByRef conds As BoringHelpers.Boring, ByRef nuN As List(Of EarthPressure.SoilLayer2),
-                                                     ByRef Pwp As SoilCodeDefaults.SoilCodeSet, ByRef pProject As SummaryTableBuilder.DesignSection,
+                                                     ByRef Pwp As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection,
                                                      ByRef ConstantBool_UsePwithPercent As Boolean, ByRef phi As Double, ByRef Tolerance As Double,
                                                      ByRef result As GraphDrawing2.DataPoint,
                                                      ByRef retWall As WallAnalysis.RetainingWall, ByRef LoadList As CountryLookup.ProjectModel) As Object
@@ -427,7 +427,7 @@ Partial Friend Module SoilSpringSetup
 
                 SlopeDx = RT_PassPT_Dx(UT_ElAtTopSlope, TopOfSlope, MinimaStage(j), SF_To_RM)
 
-                RpMid = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, MinimaStage(j), wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, pProject, ConstantBool_UsePwithPercent, retWall, LoadList)
+                RpMid = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, MinimaStage(j), wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, designSection, ConstantBool_UsePwithPercent, retWall, LoadList)
 
                 ' A candidate counts only if Rx_Pass_PT reports iterations. Failed candidates get
                 ' a marker value so RpFinallist stays index-aligned with MinimaStage.
@@ -547,7 +547,7 @@ Partial Friend Module SoilSpringSetup
 
         SlopeDx = RT_PassPT_Dx(UT_ElAtTopSlope, TopOfSlope, MidPoint, SF_To_RM)
 
-        RpMid = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, MidPoint, wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, pProject, ConstantBool_UsePwithPercent, retWall, LoadList)
+        RpMid = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, MidPoint, wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, designSection, ConstantBool_UsePwithPercent, retWall, LoadList)
 
         Do
 
@@ -558,11 +558,11 @@ Partial Friend Module SoilSpringSetup
             ' no worse, so RpMid never rises.
             QuarterLow = SplitSurfacePointMiddle(LowerCombination, MidPoint)
             SlopeDx = RT_PassPT_Dx(UT_ElAtTopSlope, TopOfSlope, QuarterLow, SF_To_RM)
-            RpLow = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, QuarterLow, wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, pProject, ConstantBool_UsePwithPercent, retWall, LoadList)
+            RpLow = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, QuarterLow, wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, designSection, ConstantBool_UsePwithPercent, retWall, LoadList)
 
             QuarterHigh = SplitSurfacePointMiddle(HighCombination, MidPoint)
             SlopeDx = RT_PassPT_Dx(UT_ElAtTopSlope, TopOfSlope, QuarterHigh, SF_To_RM)
-            RpHigh = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, QuarterHigh, wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, pProject, ConstantBool_UsePwithPercent, retWall, LoadList)
+            RpHigh = Rx_Pass_PT(iSoil, cProf, Options, i, TopOfSlope.Y, TopOfSlope.X, QuarterHigh, wAnalysisOverride, wRight, conds, BinaryResources.GetDouble(8), SlopeDx, BinaryResources.GetDouble(8), NumIterations, nuN, Pwp, designSection, ConstantBool_UsePwithPercent, retWall, LoadList)
 
             If RpLow < RpHigh Then
 

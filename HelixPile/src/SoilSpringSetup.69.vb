@@ -413,7 +413,7 @@ Partial Module SoilSpringSetup
     End Sub
 
     Public Sub Calculate_RsupportEnvelopes(ByRef Members As List(Of SoilReinforcement.Support),
-                                               ByRef ProjectInfo As SummaryTableBuilder.DesignSection,
+                                               ByRef designSection As SummaryTableBuilder.DesignSection,
                                                ByRef LogFile As FileUtilities.LogFile)
 
         Dim i_count As Integer
@@ -429,7 +429,7 @@ Partial Module SoilSpringSetup
             'Reaction max min
             Dim UpperList As Integer = Members(1).IsActive.GetUpperBound(1)
 
-            If ProjectInfo.UseFE() Then
+            If designSection.UseFE() Then
 
                 For i_count = 1 To Members.Count - 1
                     If (Members(i_count).Type = SectionType.Angel) Or (Members(i_count).Type = SectionType.Tieback) Or (Members(i_count).Type = SectionType.Unloading) Then
@@ -451,7 +451,7 @@ Partial Module SoilSpringSetup
                 Next
             End If
 
-            If ProjectInfo.UseConventional Then
+            If designSection.UseConventional Then
 
                 For i_count = 1 To Members.Count - 1
                     If (Members(i_count).Type = SectionType.Angel) Or (Members(i_count).Type = SectionType.Tieback) Or (Members(i_count).Type = SectionType.Unloading) Then
@@ -486,11 +486,11 @@ Partial Module SoilSpringSetup
                         Members(i_count).Rmax = Math.Max(Members(i_count).Rmax, Members(i_count).AxialForces(i_stepR))
                         Members(i_count).Rmin = Math.Min(Members(i_count).Rmin, Members(i_count).AxialForces(i_stepR))
 
-                        If ProjectInfo.UseFE() Then
+                        If designSection.UseFE() Then
                             Members(i_count).Rmax = Math.Max(Members(i_count).Rmax, Members(i_count).ReturnFmax(i_stepR, True))
                             Members(i_count).Rmin = Math.Min(Members(i_count).Rmin, Members(i_count).ReturnFmin(i_stepR))
                         End If
-                        If ProjectInfo.UseConventional Then
+                        If designSection.UseConventional Then
                             If (Members(i_count).Type = SectionType.Angel) Or (Members(i_count).Type = SectionType.Tieback) Or (Members(i_count).Type = SectionType.Unloading) Then
                                 If Not Members(i_count).ChildSupports Is Nothing Then
                                     Try
@@ -538,14 +538,14 @@ Partial Module SoilSpringSetup
                     End If
                 Next
 
-                ProjectInfo.MaxDemand = Math.Max(ProjectInfo.MaxDemand, Members(i_count).StressCheckMax)
+                designSection.MaxDemand = Math.Max(designSection.MaxDemand, Members(i_count).StressCheckMax)
 
                 If Not LogFile Is Nothing Then
                     LogFile.WriteMSG(": Supports Forces Envelope Calculated")
                 End If
 
                 If Not LogFile Is Nothing Then
-                    LogFile.WriteMSG(": Max stress ratio recorded = " & ProjectInfo.MaxDemand)
+                    LogFile.WriteMSG(": Max stress ratio recorded = " & designSection.MaxDemand)
                 End If
 
 

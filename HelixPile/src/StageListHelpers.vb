@@ -1027,7 +1027,7 @@ Module StageListHelpers
         Public SpanSettings As Double
         Public Cu As Double
 
-        Sub SetDefaultStageMethods(ByRef project As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, Optional ByVal wallIndex As Integer = 0)
+        Sub SetDefaultStageMethods(ByRef designSection As SummaryTableBuilder.DesignSection, ByRef stageIndex As Integer, Optional ByVal wallIndex As Integer = 0)
 
             MultCode.Clear()
             MultCode.Add(New SoilCodeEntry)
@@ -1043,11 +1043,11 @@ Module StageListHelpers
             Drive_Ka_Htri = BinaryResources.GetDouble(288)
             UseSurchargeLimit = True
             Dim ConversionRAT As Double
-            If project.ProjectInfo.UnitSystem = 1 Then
+            If designSection.ProjectInfo.UnitSystem = 1 Then
                 Drive_TwoStep_RM1 = BinaryResources.GetDouble(498)
                 Drive_TwoStep_RM2 = BinaryResources.GetDouble(499)
             Else
-                ConversionRAT = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(project.ProjectInfo.UnitSystem - 1).SectionModulus
+                ConversionRAT = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(designSection.ProjectInfo.UnitSystem - 1).SectionModulus
                 Drive_TwoStep_RM1 = System.Math.Round(BinaryResources.GetDouble(500) * ConversionRAT, 2)
                 Drive_TwoStep_RM2 = System.Math.Round(BinaryResources.GetDouble(501) * ConversionRAT, 2)
             End If
@@ -1060,17 +1060,17 @@ Module StageListHelpers
             WedgeSettings.MaxValue = BinaryResources.GetDouble(96)
 
             PressureRecord.Resize(1)
-            PressureRecord.SetPoint(0, project.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
-            PressureRecord.SetPoint(1, project.Walls(wallIndex).MyWall.Top - project.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
+            PressureRecord.SetPoint(0, designSection.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
+            PressureRecord.SetPoint(1, designSection.Walls(wallIndex).MyWall.Top - designSection.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
             UpperPressure.Resize(1)
-            UpperPressure.SetPoint(0, project.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
-            UpperPressure.SetPoint(1, project.Walls(wallIndex).MyWall.Top - project.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
+            UpperPressure.SetPoint(0, designSection.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
+            UpperPressure.SetPoint(1, designSection.Walls(wallIndex).MyWall.Top - designSection.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
             UPRESSL.Resize(1)
-            UPRESSL.SetPoint(0, project.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
-            UPRESSL.SetPoint(1, project.Walls(wallIndex).MyWall.Top - project.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
+            UPRESSL.SetPoint(0, designSection.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
+            UPRESSL.SetPoint(1, designSection.Walls(wallIndex).MyWall.Top - designSection.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
             LowerPressure.Resize(1)
-            LowerPressure.SetPoint(0, project.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
-            LowerPressure.SetPoint(1, project.Walls(wallIndex).MyWall.Top - project.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
+            LowerPressure.SetPoint(0, designSection.Walls(wallIndex).MyWall.Top, BinaryResources.GetDouble(8))
+            LowerPressure.SetPoint(1, designSection.Walls(wallIndex).MyWall.Top - designSection.Walls(wallIndex).MyWall.L, BinaryResources.GetDouble(8))
 
             AtRestMethod = 1
             Resist_Ko_M = BinaryResources.GetDouble(83)
@@ -1078,7 +1078,7 @@ Module StageListHelpers
             PassiveMethod = 1
             PassiveMultiply = False
             PassiveSearchStep = BinaryResources.GetDouble(17)
-            If project.ProjectInfo.UnitSystem = 1 Then
+            If designSection.ProjectInfo.UnitSystem = 1 Then
                 PassiveSearchStep = BinaryResources.GetDouble(11)
             End If
 
@@ -1202,19 +1202,19 @@ Module StageListHelpers
             EQ_UseCustomTrapezoid = False
             EQ_TrapTopPercent = BinaryResources.GetDouble(504)
             'GEODM
-            FactorSettingsLeft = New WallAnalysis2.AnalysisSettings(project.ProjectInfo, False)
-            FactorSettingsRight = New WallAnalysis2.AnalysisSettings(project.ProjectInfo, True)
+            FactorSettingsLeft = New WallAnalysis2.AnalysisSettings(designSection.ProjectInfo, False)
+            FactorSettingsRight = New WallAnalysis2.AnalysisSettings(designSection.ProjectInfo, True)
 
             'Soil Drive
             FactorSet = New ArchingCalculator.ArchingSettings()
 
             'XLoad
-            ShearSettings = New SheetPileDesign.CorrosionParameters(project.ProjectInfo.UnitSystem)
+            ShearSettings = New SheetPileDesign.CorrosionParameters(designSection.ProjectInfo.UnitSystem)
 
             StageFlag = False
             MainFactor = BinaryResources.GetDouble(9)
             'Piles
-            SupportSettings.SetDefault(project.ProjectInfo.UnitSystem)
+            SupportSettings.SetDefault(designSection.ProjectInfo.UnitSystem)
 
             CalculationFlag = False
             ShearCheckValue = BinaryResources.GetDouble(15)
@@ -1772,9 +1772,9 @@ Module StageListHelpers
         End Sub
 #End Region
 
-        Function SoilCodesUseRisk(ByRef project As SummaryTableBuilder.DesignSection) As Boolean
+        Function SoilCodesUseRisk(ByRef designSection As SummaryTableBuilder.DesignSection) As Boolean
             If Me.UseMultipleCodes Then
-                Dim ksSoilList As Integer = project.Return_CurrentUserSoilCode()
+                Dim ksSoilList As Integer = designSection.Return_CurrentUserSoilCode()
                 If SoilCodeDefaults.ColumnList(ksSoilList).Cases(0).RiskBasedMethodForPileCapacity > 0 Then Return True
             Else
                 If Me.SoilCode_Use Then
@@ -1783,11 +1783,11 @@ Module StageListHelpers
             End If
             Return False
         End Function
-        Function SoilCodesReturnRiskMethod(ByRef project As SummaryTableBuilder.DesignSection) As Integer
+        Function SoilCodesReturnRiskMethod(ByRef designSection As SummaryTableBuilder.DesignSection) As Integer
             SoilCodesReturnRiskMethod = 0
 
             If Me.UseMultipleCodes Then
-                Dim ksSoilList As Integer = project.Return_CurrentUserSoilCode()
+                Dim ksSoilList As Integer = designSection.Return_CurrentUserSoilCode()
                 Return SoilCodeDefaults.ColumnList(ksSoilList).Cases(0).RiskBasedMethodForPileCapacity
             ElseIf Me.SoilCode_Use Then
                 Return SoilCodeDefaults.Columns(SoilCode_Index).Cases(SoilCode_Case).RiskBasedMethodForPileCapacity

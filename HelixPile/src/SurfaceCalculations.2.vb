@@ -3,8 +3,8 @@ Partial Module SurfaceCalculations
     ' ── Y_Surface ─────────────
     '
     ' PROFILE ONLY
-    Public Function Y_Surface(ByRef it As Integer, ByRef x1 As Double, ByRef theProject As SummaryTableBuilder.DesignSection, ByRef ElementsX As CountryLookup.ProjectModel) As Double
-        Return Y_SurfaceGeneral(it, x1, theProject, ElementsX)
+    Public Function Y_Surface(ByRef it As Integer, ByRef x1 As Double, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ElementsX As CountryLookup.ProjectModel) As Double
+        Return Y_SurfaceGeneral(it, x1, designSection, ElementsX)
     End Function
 
     ' No RT_wall
@@ -451,37 +451,37 @@ Partial Module SurfaceCalculations
 
     End Function
 
-    Public Function Y_SurfaceGeneral(ByRef it As Integer, ByRef x As Double, ByRef theProject As SummaryTableBuilder.DesignSection) As Double
-        Return Y_SurfaceGeneral(it, x, theProject, CountryLookup.Project3D)
+    Public Function Y_SurfaceGeneral(ByRef it As Integer, ByRef x As Double, ByRef designSection As SummaryTableBuilder.DesignSection) As Double
+        Return Y_SurfaceGeneral(it, x, designSection, CountryLookup.Project3D)
     End Function
 
-    Public Function Y_SurfaceGeneral(ByRef it As Integer, ByRef x As Double, ByRef theProject As SummaryTableBuilder.DesignSection, ByRef ElementsX As CountryLookup.ProjectModel) As Double
+    Public Function Y_SurfaceGeneral(ByRef it As Integer, ByRef x As Double, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ElementsX As CountryLookup.ProjectModel) As Double
         ' Uses the first wall whose right limit at stage it is at or beyond x, and the last wall
         ' past every limit. The loop reads Walls(0) to Walls(nWalls). With no walls, wall 0 is
         ' used.
-        Dim nWalls As Integer = theProject.GetNumberOfWalls()
+        Dim nWalls As Integer = designSection.GetNumberOfWalls()
         Dim iw As Integer
         If nWalls > 0 Then
             For i = 0 To nWalls
-                If x <= theProject.Walls(i).Stages(it).GetRightXLimit() Then
+                If x <= designSection.Walls(i).Stages(it).GetRightXLimit() Then
                     iw = i
                     Exit For
                 End If
             Next
-            If x > theProject.Walls(nWalls).Stages(it).GetRightXLimit() Then iw = nWalls
+            If x > designSection.Walls(nWalls).Stages(it).GetRightXLimit() Then iw = nWalls
         End If
 
         ' A wall with UseRT_Wall takes the overload that includes its section data nvl.
-        If Not theProject.Walls(iw).MyWall.UseRT_Wall Then
-            Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, ElementsX, False)
+        If Not designSection.Walls(iw).MyWall.UseRT_Wall Then
+            Return Y_Surface(it, x, designSection.Walls(iw).Stages(it), designSection.Walls(iw).MyWall, ElementsX, False)
         Else
-            Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, theProject.Walls(iw).TieRods, ElementsX)
+            Return Y_Surface(it, x, designSection.Walls(iw).Stages(it), designSection.Walls(iw).MyWall, designSection.Walls(iw).TieRods, ElementsX)
         End If
     End Function
 
-    Public Function Y_Surface(ByRef it As Integer, ByRef x As Double, ByRef theProject As SummaryTableBuilder.DesignSection) As Double
+    Public Function Y_Surface(ByRef it As Integer, ByRef x As Double, ByRef designSection As SummaryTableBuilder.DesignSection) As Double
         ' Uses the settings of stage it and the left surface only.
-        Return Y_SurfaceNoWalls(it, x, theProject.Stages(it))
+        Return Y_SurfaceNoWalls(it, x, designSection.Stages(it))
     End Function
 
     '

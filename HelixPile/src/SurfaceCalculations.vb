@@ -114,17 +114,17 @@ Partial Module SurfaceCalculations
     ' Profile-only
     Public Function SVE(it As Integer, x1 As Double, x2 As Double, x As Double, y As Double,
                         ByRef MyWall As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, bIsFreeOfWalls As Boolean, bCase1 As Integer,
-                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef bReturnHydrostatic As Boolean, ByRef bDoNotUseLastAvailableSoil As Boolean,
                         ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef bReturnSurcharge As Boolean) As Double
         If bDoNotUseLastAvailableSoil Then
             Dim Temp As New BoringHelpers.Boring(False, False)
-            theProject.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, theProject, Temp, MyProfiles, CountryLookup.Project3D)
+            designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, designSection, Temp, MyProfiles, CountryLookup.Project3D)
             ' Arguments bind by position: x1 becomes the horizontal position x of SVE_BASE, x2 its
             ' point elevation y, x its split level x2, and y the value du subtracted at the end.
-            Return SVE_BASE(it, x1, x2, x, y, MyWall, Temp, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic)
+            Return SVE_BASE(it, x1, x2, x, y, MyWall, Temp, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic)
         Else
-            Return SVE_BASE(it, x1, x2, x, y, MyWall, MyBoring, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic)
+            Return SVE_BASE(it, x1, x2, x, y, MyWall, MyBoring, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic)
         End If
 
 
@@ -132,17 +132,17 @@ Partial Module SurfaceCalculations
 
     Public Function SVE(it As Integer, x1 As Double, x2 As Double, x As Double, y As Double,
                         ByRef MyWall As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, bIsFreeOfWalls As Boolean, bCase1 As Integer,
-                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef bDoNotUseLastAvailableSoil As Boolean, ByRef elx As SoilCodeDefaults.SoilCodeSet,
                         ByRef bReturnHydrostatic As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
 
         ' The trailing False means surcharges are never added by this overload.
         If bDoNotUseLastAvailableSoil Then
             Dim Temp As New BoringHelpers.Boring(False, False)
-            theProject.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, theProject, Temp, MyProfiles, ElementsX)
-            Return SVE_BASE(it, x1, x2, x, y, MyWall, Temp, bIsFreeOfWalls, bCase1, MyProfiles, theProject, False)
+            designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, designSection, Temp, MyProfiles, ElementsX)
+            Return SVE_BASE(it, x1, x2, x, y, MyWall, Temp, bIsFreeOfWalls, bCase1, MyProfiles, designSection, False)
         Else
-            Return SVE_BASE(it, x1, x2, x, y, MyWall, MyBoring, bIsFreeOfWalls, bCase1, MyProfiles, theProject, False)
+            Return SVE_BASE(it, x1, x2, x, y, MyWall, MyBoring, bIsFreeOfWalls, bCase1, MyProfiles, designSection, False)
         End If
 
 
@@ -151,23 +151,23 @@ Partial Module SurfaceCalculations
     'PROFILE ONLY
     Public Function SVE(it As Integer, x1 As Double, x2 As Double, x As Double, y As Double,
                         ByRef MyBoring As BoringHelpers.Boring, bIsFreeOfWalls As Boolean, bCase1 As Integer,
-                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef bReturnHydrostatic As Boolean, ByRef bDoNotUseLastAvailableSoil As Boolean, ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef bReturnSurcharge As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
 
 
         If bDoNotUseLastAvailableSoil Then
             Dim Temp As New BoringHelpers.Boring(False, False)
-            theProject.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, theProject, Temp, MyProfiles, ElementsX)
+            designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, designSection, Temp, MyProfiles, ElementsX)
             ' The stage settings of stage it are used, and any exception from the calculation
             ' gives 0.
             Try
-                Return SVE_BASE(it, x1, x2, x, y, theProject.Stages(it), Temp, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic)
+                Return SVE_BASE(it, x1, x2, x, y, designSection.Stages(it), Temp, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic)
             Catch ex As Exception
                 Return 0
             End Try
         Else
             Try
-                Return SVE_BASE(it, x1, x2, x, y, theProject.Stages(it), MyBoring, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic)
+                Return SVE_BASE(it, x1, x2, x, y, designSection.Stages(it), MyBoring, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic)
             Catch ex As Exception
                 Return 0
             End Try
@@ -181,7 +181,7 @@ Partial Module SurfaceCalculations
 
     Public Function SVE_BASE(ByVal it As Integer, ByVal x As Double, ByVal y As Double, ByVal x2 As Double, ByVal du As Double,
                               ByRef MyWall As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, bReturnHydrostatic As Boolean, bCase1 As Integer,
-                              ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                              ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                               ByRef bReturnSurcharge As Boolean) As Double
 
 
@@ -198,7 +198,7 @@ Partial Module SurfaceCalculations
         Dim mD0z As Double
 
         Gamav_Ds = 10.0#
-        Gamav_Ds = theProject.ProjectInfo.Gap
+        Gamav_Ds = designSection.ProjectInfo.Gap
 
         Nlayers = MyBoring.Nlayers 'ablayers
 
@@ -308,13 +308,13 @@ Partial Module SurfaceCalculations
         ' Water standing above the ground adds its pressure, but only for points at or below the
         ' surface.
         If bReturnHydrostatic AndAlso x2 > mD0z And y <= mD0z Then
-            l += (x2 - mD0z) * theProject.Water().Height * Gamav_Ds
+            l += (x2 - mD0z) * designSection.Water().Height * Gamav_Ds
         End If
 
 
         ' The surcharge is added after the Gap scaling, so it is not multiplied by Gap.
-        If bReturnSurcharge AndAlso theProject.Surcharges IsNot Nothing Then
-            IQ1 = SoilSpringSetup.QfieldSuchargesAtX(it, x, theProject.Surcharges)
+        If bReturnSurcharge AndAlso designSection.Surcharges IsNot Nothing Then
+            IQ1 = SoilSpringSetup.QfieldSuchargesAtX(it, x, designSection.Surcharges)
             l += IQ1
         End If
 
@@ -437,7 +437,7 @@ Partial Module SurfaceCalculations
     '----------------------------------------------------------------------
     Public Function SVE(ByRef Nd As SectionModule.ConcreteSection(), it As Integer, ByVal x1 As Double, x2 As Double, ByVal x0 As Double, y As Double,
                         ByRef MyBoring As BoringHelpers.Boring, bIsFreeOfWalls As Boolean, bCase1 As Integer,
-                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef bReturnHydrostatic As Boolean, ByRef bDoNotUseLastAvailableSoil As Boolean,
                         ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef bReturnSurcharge As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
 
@@ -449,26 +449,26 @@ Partial Module SurfaceCalculations
         'Find if there is a wall at x1
         Dim iw As New List(Of Integer)
 
-        iw = theProject.ListOfWallsAtX(x1, it)
+        iw = designSection.ListOfWallsAtX(x1, it)
         If iw.Count > 0 Then ist = iw(0)
 
         If bDoNotUseLastAvailableSoil Then
             Dim Temp As New BoringHelpers.Boring(False, False)
-            theProject.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, theProject, Temp, MyProfiles, ElementsX)
+            designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, designSection, Temp, MyProfiles, ElementsX)
             ' Zone changes are applied to Temp, not to MyBoring.
-            SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, theProject.SoilZones)
+            SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, designSection.SoilZones)
 
             Try
                 ' For an RT wall whose stage flag fa is set, passing nvl in the flag position
                 ' selects the SVE_BASE overload that adds the wall-section term. The other cases
                 ' use the overload that can add surcharges.
-                If theProject.Walls(ist).MyWall.UseRT_Wall = False Then
-                    SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                If designSection.Walls(ist).MyWall.UseRT_Wall = False Then
+                    SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), Temp, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
                 Else
-                    If theProject.Walls(ist).Stages(it).fa Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).TieRods, ElementsX)
+                    If designSection.Walls(ist).Stages(it).fa Then
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), Temp, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, designSection.Walls(ist).TieRods, ElementsX)
                     Else 'must go to the end to find out where S(it).fa becomes false
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), Temp, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
                     End If
                 End If
             Catch ex As Exception
@@ -479,15 +479,15 @@ Partial Module SurfaceCalculations
 
             ' Without soil zones the boring is used as given. With zones, Temp is filled from
             ' MyBoring and adjusted, so zone changes are not made on MyBoring.
-            If theProject.SoilZones.Count = 0 Then
+            If designSection.SoilZones.Count = 0 Then
                 Try
-                    If theProject.Walls(ist).MyWall.UseRT_Wall = False Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                    If designSection.Walls(ist).MyWall.UseRT_Wall = False Then
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), MyBoring, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
                     Else
-                        If theProject.Walls(ist).Stages(it).fa Then
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).TieRods, ElementsX)
+                        If designSection.Walls(ist).Stages(it).fa Then
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), MyBoring, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, designSection.Walls(ist).TieRods, ElementsX)
                         Else 'must go to the end to find out where S(it).fa becomes false
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), MyBoring, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
                         End If
 
 
@@ -499,17 +499,17 @@ Partial Module SurfaceCalculations
             Else
                 Dim Temp As New BoringHelpers.Boring(False, False)
                 MyBoring.CopyTo(Temp, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, theProject.SoilZones)
+                SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, designSection.SoilZones)
 
                 Try
-                    If theProject.Walls(ist).MyWall.UseRT_Wall = False Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                    If designSection.Walls(ist).MyWall.UseRT_Wall = False Then
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), Temp, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
 
                     Else
-                        If theProject.Walls(ist).Stages(it).fa Then
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).TieRods, ElementsX)
+                        If designSection.Walls(ist).Stages(it).fa Then
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), Temp, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, designSection.Walls(ist).TieRods, ElementsX)
                         Else 'must go to the end to find out where S(it).fa becomes false
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, designSection.Walls(ist).Stages(it), Temp, designSection.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
                         End If
 
                     End If
@@ -525,7 +525,7 @@ Partial Module SurfaceCalculations
     End Function
     Public Function SVE_BASE(ByVal it As Integer, ByVal x As Double, ByVal y As Double, ByVal x2 As Double, ByVal du As Double,
                              ByRef MyWall As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, ByRef MywAL As WallAnalysis.RetainingWall, bReturnHydrostatic As Boolean, bCase1 As Integer,
-                             ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection, ByRef bReturnSurcharge As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
+                             ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef bReturnSurcharge As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
 
 
         ' The same layered sum as the first SVE_BASE, but the surface comes from Y_SurfaceGeneral,
@@ -539,11 +539,11 @@ Partial Module SurfaceCalculations
         Dim mD0z As Double
 
         Gamav_Ds = 10.0#
-        Gamav_Ds = theProject.ProjectInfo.Gap
+        Gamav_Ds = designSection.ProjectInfo.Gap
 
         Nlayers = MyBoring.Nlayers 'ablayers
 
-        mD0z = Y_SurfaceGeneral(it, x, theProject, ElementsX)
+        mD0z = Y_SurfaceGeneral(it, x, designSection, ElementsX)
         Dim IQ1 As Double
         If y >= mD0z Then
 
@@ -552,7 +552,7 @@ Partial Module SurfaceCalculations
             ' For a point at or above the surface, this negative term cancels the one added after
             ' the layered sum, leaving no water load.
             If bReturnHydrostatic AndAlso x2 > mD0z Then
-                l = -(x2 - mD0z) * theProject.Walls(0).GroundWater.Height * Gamav_Ds
+                l = -(x2 - mD0z) * designSection.Walls(0).GroundWater.Height * Gamav_Ds
             End If
 
         ElseIf Nlayers = 1 Then
@@ -630,11 +630,11 @@ Partial Module SurfaceCalculations
         End If
 
         If bReturnHydrostatic AndAlso x2 > mD0z Then
-            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.Height * Gamav_Ds
+            l += (x2 - mD0z) * designSection.Walls(0).GroundWater.Height * Gamav_Ds
         End If
 
-        If bReturnSurcharge AndAlso theProject.Surcharges.Count <> 0 Then
-            IQ1 = SoilSpringSetup.QfieldSuchargesAtX(it, x, theProject.Surcharges)
+        If bReturnSurcharge AndAlso designSection.Surcharges.Count <> 0 Then
+            IQ1 = SoilSpringSetup.QfieldSuchargesAtX(it, x, designSection.Surcharges)
             l += IQ1
         End If
 
@@ -645,7 +645,7 @@ Partial Module SurfaceCalculations
     '--------------------------------------------------------------------------------------------
     Public Function SVE(ByRef Nd As SectionModule.ConcreteSection(), it As Integer, ByVal x1 As Double, x2 As Double, ByVal x0 As Double, y As Double,
                         ByRef MywAL As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, ByRef MyWall As WallAnalysis.RetainingWall, bIsFreeOfWalls As Boolean, bCase1 As Integer,
-                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef ds As WallStressCalculator.WallData, ByRef bDoNotUseLastAvailableSoil As Boolean,
                         ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef bReturnSurcharge As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
 
@@ -654,24 +654,24 @@ Partial Module SurfaceCalculations
         ' the wall-section effect from ds.
         If bDoNotUseLastAvailableSoil Then
             Dim Temp As New BoringHelpers.Boring(False, False)
-            theProject.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, theProject, Temp, MyProfiles, ElementsX)
-            SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, theProject.SoilZones)
-            SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, ds, ElementsX)
+            designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, designSection, Temp, MyProfiles, ElementsX)
+            SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, designSection.SoilZones)
+            SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, ds, ElementsX)
         Else
-            If theProject.SoilZones.Count = 0 Then
-                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, MyBoring, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, ds, ElementsX)
+            If designSection.SoilZones.Count = 0 Then
+                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, MyBoring, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, ds, ElementsX)
             Else
                 Dim Temp As New BoringHelpers.Boring(False, False)
                 MyBoring.CopyTo(Temp, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, theProject.SoilZones)
-                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, ds, ElementsX)
+                SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, designSection.SoilZones)
+                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, ds, ElementsX)
             End If
         End If
         Return SVE1
     End Function
     Public Function SVE_BASE(ByVal it As Integer, ByVal x As Double, ByVal y As Double, ByVal x2 As Double, ByVal du As Double,
                              ByRef MyWall As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, ByRef MywAL As WallAnalysis.RetainingWall, bReturnHydrostatic As Boolean, bCase1 As Integer,
-                             ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection, ByRef ds As WallStressCalculator.WallData, ByRef ElementsX As CountryLookup.ProjectModel) As Double
+                             ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef ds As WallStressCalculator.WallData, ByRef ElementsX As CountryLookup.ProjectModel) As Double
         ' The surface comes from Y_Surface with wall data ds, which includes the wall and its
         ' superstructure. The layered sum matches the other SVE_BASE overloads.
         Dim i As Integer, l As Double
@@ -683,7 +683,7 @@ Partial Module SurfaceCalculations
         Dim mD0z As Double
 
         Gamav_Ds = 10.0#
-        Gamav_Ds = theProject.ProjectInfo.Gap
+        Gamav_Ds = designSection.ProjectInfo.Gap
 
         Nlayers = MyBoring.Nlayers 'ablayers
 
@@ -767,7 +767,7 @@ Partial Module SurfaceCalculations
         End If
 
         If bReturnHydrostatic AndAlso x2 > mD0z Then
-            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.Height * Gamav_Ds
+            l += (x2 - mD0z) * designSection.Walls(0).GroundWater.Height * Gamav_Ds
         End If
 
         'Add the RT_Wall Effect
@@ -784,7 +784,7 @@ Partial Module SurfaceCalculations
             ' The concrete weight is read from the global project model, not from ElementsX.
             old_SVE = WallStressCalculator.RT_Wall_SectionW_NET(ds, CountryLookup.Project3D.Concrete(ds.ConcMatIndex).g, x, True,
                                         it, y, x2, 0.0#, MyWall, MyBoring, MywAL,
-                                        True, bCase1, MyProfiles, theProject, ElementsX)
+                                        True, bCase1, MyProfiles, designSection, ElementsX)
             l += old_SVE
         End If
 
@@ -796,24 +796,24 @@ Partial Module SurfaceCalculations
     '--------------------------------------------------------------------------------------------
     Public Function SVE(ByRef Nd As SectionModule.ConcreteSection(), it As Integer, ByVal x1 As Double, x2 As Double, ByVal x0 As Double, y As Double,
                         ByRef MywAL As StageListHelpers.StageSettings, ByRef MyBoring As BoringHelpers.Boring, ByRef MyWall As WallAnalysis.RetainingWall, bIsFreeOfWalls As Boolean, bCase1 As Integer,
-                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection,
+                        ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection,
                         ByRef bReturnHydrostatic As Boolean, ByRef bDoNotUseLastAvailableSoil As Boolean,
                         ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef bReturnSurcharge As Boolean, ByRef ElementsX As CountryLookup.ProjectModel) As Double
 
         Dim SVE1 As Double, yWD As Double
         If bDoNotUseLastAvailableSoil Then
             Dim Temp As New BoringHelpers.Boring(False, False)
-            theProject.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, theProject, Temp, MyProfiles, ElementsX)
-            SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, theProject.SoilZones)
-            SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+            designSection.SurfaceLines(0).GenerateEquivalentBoringAtX(it, x1, designSection, Temp, MyProfiles, ElementsX)
+            SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, designSection.SoilZones)
+            SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
         Else
-            If theProject.SoilZones.Count = 0 Then
-                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, MyBoring, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+            If designSection.SoilZones.Count = 0 Then
+                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, MyBoring, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
             Else
                 Dim Temp As New BoringHelpers.Boring(False, False)
                 MyBoring.CopyTo(Temp, False, False)
-                SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, theProject.SoilZones)
-                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                SoilModel.SoilZone.AdjustBoringForZones(Temp, it, x1, MyProfiles, designSection.SoilZones)
+                SVE1 = SVE_BASE(it, x1, x2, x0, y, MywAL, Temp, MyWall, bIsFreeOfWalls, bCase1, MyProfiles, designSection, bReturnHydrostatic, ElementsX)
             End If
         End If
 
@@ -824,7 +824,7 @@ Partial Module SurfaceCalculations
     End Function
     ' Vertical stress from the pore pressure at the point
     '------------------------------------------------------------------------------------------------------------
-    Public Function SVE_QUICK(ByVal it As Integer, ByVal x1 As Double, ByVal x2 As Double, ByRef MyBoring As BoringHelpers.Boring, ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef theProject As SummaryTableBuilder.DesignSection, ByRef bReturnHydrostatic As Boolean, ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef ElementsX As CountryLookup.ProjectModel) As Double
+    Public Function SVE_QUICK(ByVal it As Integer, ByVal x1 As Double, ByVal x2 As Double, ByRef MyBoring As BoringHelpers.Boring, ByRef MyProfiles As List(Of EarthPressure.SoilLayer2), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef bReturnHydrostatic As Boolean, ByRef elx As SoilCodeDefaults.SoilCodeSet, ByRef ElementsX As CountryLookup.ProjectModel) As Double
         Dim Interpoldist As Double
         Dim iStage As Integer = -1
         'Calculates SVE having as input the pore pressure, rather than the soil properties on the boring
@@ -833,12 +833,12 @@ Partial Module SurfaceCalculations
 
 
         ' Pore pressure at the point and the water elevation for stage it.
-        Interpoldist = FlowBoundaryHelpers.Water_UatXYZ(it, theProject, x1, x2, theProject.MyWall(0).Y, theProject.ProjectInfo)
-        uk = FlowBoundaryHelpers.Water_EL(it, x1, theProject, iStage, theProject.Walls(0).Stages(it))
+        Interpoldist = FlowBoundaryHelpers.Water_UatXYZ(it, designSection, x1, x2, designSection.MyWall(0).Y, designSection.ProjectInfo)
+        uk = FlowBoundaryHelpers.Water_EL(it, x1, designSection, iStage, designSection.Walls(0).Stages(it))
         ' uk fills the dry/total split level and Interpoldist the value subtracted, so the result
         ' is the layered stress minus the pore pressure. The call resolves to the overload that
         ' looks up the wall at x1.
-        Return SVE(ElementsX.Slabs, it, x1, x2, uk, Interpoldist, MyBoring, True, theProject.ProjectInfo.UnitSystem, MyProfiles, theProject, bReturnHydrostatic, theProject.UseCustomLineMode, elx, True, ElementsX)
+        Return SVE(ElementsX.Slabs, it, x1, x2, uk, Interpoldist, MyBoring, True, designSection.ProjectInfo.UnitSystem, MyProfiles, designSection, bReturnHydrostatic, designSection.UseCustomLineMode, elx, True, ElementsX)
 
     End Function
     Public Function AverageSurfaceAngle_X1X2(ByRef it As Integer, ByRef x1 As Double, ByRef x2 As Double, ByRef MyWall As StageListHelpers.StageSettings, ByRef MywAL As WallAnalysis.RetainingWall, ByRef ielements As CountryLookup.ProjectModel, ByVal DD As Double) As Object

@@ -187,7 +187,7 @@ Partial Friend Module SurfaceLineModule
                                          ByRef scLOC As GraphDrawing2.GraphSettings,
                                          ByRef gXc As Integer,
                                          ByRef gYc As Integer,
-                                         ByRef MyProject As SummaryTableBuilder.DesignSection,
+                                         ByRef designSection As SummaryTableBuilder.DesignSection,
                                          ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                          ByRef VerifyOCR As Boolean,
                                          ByRef OCR_AlphaValue As Integer)
@@ -195,7 +195,7 @@ Partial Friend Module SurfaceLineModule
             Dim X2BP() As Double
             Dim Y2BP() As Double
             Dim myBrush As New System.Drawing.SolidBrush(Drawing.Color.Orange)
-            Dim BottomEL As Double = MyProject.ProjectInfo.Bottom
+            Dim BottomEL As Double = designSection.ProjectInfo.Bottom
             Dim i As Integer
             Dim IndexStratig As Integer
 
@@ -204,16 +204,16 @@ Partial Friend Module SurfaceLineModule
             Dim YCUT() As Double
             Dim xBP() As Double = Nothing
 
-            SetGroundSurfaceArray(SP, MyProject, XCUT, YCUT)
+            SetGroundSurfaceArray(SP, designSection, XCUT, YCUT)
 
             Dim sgb As Integer
-            sgb = MyProject.SurfaceLines.Count - 1
+            sgb = designSection.SurfaceLines.Count - 1
             If sgb = 0 Then
                 'raro
                 GeneratePolygonAndBottomEL(XCUT, YCUT, X2BP, Y2BP, BottomEL)
                 ' ReturnMyIndex reads only its argument, so calling it on SurfaceLines(0) works
                 ' for every line.
-                IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(0), SP)
+                IndexStratig = designSection.SurfaceLines(0).ReturnMyIndex(designSection.SurfaceLines(0), SP)
                 myBrush.Color = MySoils(IndexStratig).Color
                 If VerifyOCR Then
                     ' Only the alpha changes. Color.FromArgb throws if OCR_AlphaValue is outside 0
@@ -228,8 +228,8 @@ Partial Friend Module SurfaceLineModule
             'INITIAL LINE
 
 
-            GeneratePolygonSurfaceAndBotSurfaceLine(XCUT, YCUT, MyProject.SurfaceLines(1), X2BP, Y2BP, xBP)    'myFIRST:INCIAL SUPERFICIE DE FONDO
-            IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(0), SP)
+            GeneratePolygonSurfaceAndBotSurfaceLine(XCUT, YCUT, designSection.SurfaceLines(1), X2BP, Y2BP, xBP)    'myFIRST:INCIAL SUPERFICIE DE FONDO
+            IndexStratig = designSection.SurfaceLines(0).ReturnMyIndex(designSection.SurfaceLines(0), SP)
             myBrush.Color = MySoils(IndexStratig).Color
             If VerifyOCR Then
                 myBrush.Color = Drawing.Color.FromArgb(OCR_AlphaValue, myBrush.Color.R, myBrush.Color.G, myBrush.Color.B)
@@ -242,8 +242,8 @@ Partial Friend Module SurfaceLineModule
                 ' skipped when there are only two lines.
                 For i = 1 To sgb - 1
 
-                    GenerateRegionPolygon(MyProject.SurfaceLines(i), MyProject.SurfaceLines(i + 1), XCUT, YCUT, X2BP, Y2BP, xBP)
-                    IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
+                    GenerateRegionPolygon(designSection.SurfaceLines(i), designSection.SurfaceLines(i + 1), XCUT, YCUT, X2BP, Y2BP, xBP)
+                    IndexStratig = designSection.SurfaceLines(0).ReturnMyIndex(designSection.SurfaceLines(i), SP)
                     myBrush.Color = MySoils(IndexStratig).Color
 
                     If VerifyOCR Then
@@ -254,8 +254,8 @@ Partial Friend Module SurfaceLineModule
                 Next i
             End If
             'Y LAST REGION AND GROUND SURFACE
-            GenerateRegionPolygonOneLineWithEL(MyProject.SurfaceLines(sgb), BottomEL, XCUT, YCUT, X2BP, Y2BP, xBP)
-            IndexStratig = MyProject.SurfaceLines(0).ReturnMyIndex(MyProject.SurfaceLines(sgb), SP)
+            GenerateRegionPolygonOneLineWithEL(designSection.SurfaceLines(sgb), BottomEL, XCUT, YCUT, X2BP, Y2BP, xBP)
+            IndexStratig = designSection.SurfaceLines(0).ReturnMyIndex(designSection.SurfaceLines(sgb), SP)
             myBrush.Color = MySoils(IndexStratig).Color
             If VerifyOCR Then
                 myBrush.Color = Drawing.Color.FromArgb(OCR_AlphaValue, myBrush.Color.R, myBrush.Color.G, myBrush.Color.B)
@@ -305,14 +305,14 @@ Partial Friend Module SurfaceLineModule
         ''' False.
         ''' </summary>
         Public Function SetGroundSurfaceArray(ByRef SP As Integer,
-                                              ByRef MyProject As SummaryTableBuilder.DesignSection,
+                                              ByRef designSection As SummaryTableBuilder.DesignSection,
                                               ByRef XCUT() As Double,
                                               ByRef YCUT() As Double,
                                               Optional ByRef HubExtraPoints As Boolean = Nothing)
             Dim k As Integer
             Dim SG As Integer
             Dim Adder As Integer
-            With MyProject
+            With designSection
                 SG = .Stages(SP).LeftSurface.GetUpperBound(0)
                 ' With HubExtraPoints, the line is extended flat by 5% of the project width on
                 ' each side. For example, Left = 0 and Right = 100 add points at X = -5 and X =
@@ -350,7 +350,7 @@ Partial Friend Module SurfaceLineModule
         ''' order, so the outline keeps its traversal order.
         ''' </summary>
         Public Function SetGroundSurfaceArrayBottomWallPoints(ByRef SP As Integer,
-                                              ByRef MyProject As SummaryTableBuilder.DesignSection,
+                                              ByRef designSection As SummaryTableBuilder.DesignSection,
                                               ByRef XCUT() As Double,
                                               ByRef YCUT() As Double,
                                               Optional ByRef HubExtraPoints As Boolean = Nothing)
@@ -360,7 +360,7 @@ Partial Friend Module SurfaceLineModule
             Dim AdderRight As Integer
             Dim AdderBotW As Integer
             Dim AdderBotR As Integer
-            With MyProject
+            With designSection
                 SG = .Walls(0).Stages(SP).LeftSurface.GetUpperBound(0)
                 AdderRight = .Walls(0).Stages(SP).RightSurface.GetUpperBound(0)
                 If HubExtraPoints Then
@@ -481,7 +481,7 @@ Partial Friend Module SurfaceLineModule
         ''' </summary>
         Public Sub GenerateEquivalentBoringAtX(ByRef SP As Integer,
                                                ByRef ChX As Double,
-                                               ByRef MyProject As SummaryTableBuilder.DesignSection,
+                                               ByRef designSection As SummaryTableBuilder.DesignSection,
                                                ByRef MySPTBoring As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef CrossLine As CountryLookup.ProjectModel)
@@ -495,7 +495,7 @@ Partial Friend Module SurfaceLineModule
             Dim j As Integer
             Dim aa As Integer
             Dim sgb As Integer
-            sgb = MyProject.SurfaceLines.Count - 1
+            sgb = designSection.SurfaceLines.Count - 1
             Dim ELm(0) As Double
             Dim PositionInLayer(0) As Integer
             ' CrossingElevations receives the elevations where each line crosses ChX.
@@ -503,16 +503,16 @@ Partial Friend Module SurfaceLineModule
             Dim OCRm(0) As Double
             i = 0
 
-            ELm(0) = MyProject.SurfaceLines(i).Y_Surface(ChX)
-            PositionInLayer(0) = MyProject.SurfaceLines(i).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
+            ELm(0) = designSection.SurfaceLines(i).Y_Surface(ChX)
+            PositionInLayer(0) = designSection.SurfaceLines(i).ReturnMyIndex(designSection.SurfaceLines(i), SP)
             ' Only this first OCR is clamped to at least 1. OCR values from later lines are passed
             ' on as stored.
-            OCRm(0) = System.Math.Max(MyProject.SurfaceLines(i).OCR, 1)
+            OCRm(0) = System.Math.Max(designSection.SurfaceLines(i).OCR, 1)
             For i = 0 To sgb
 
-                If Y_Line(MyProject.SurfaceLines(i), ChX, CrossingElevations) Then
-                    j = MyProject.SurfaceLines(i).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
-                    InsertMultizone(ELm, PositionInLayer, CrossingElevations, j, OCRm, MyProject.SurfaceLines(i).OCR)
+                If Y_Line(designSection.SurfaceLines(i), ChX, CrossingElevations) Then
+                    j = designSection.SurfaceLines(i).ReturnMyIndex(designSection.SurfaceLines(i), SP)
+                    InsertMultizone(ELm, PositionInLayer, CrossingElevations, j, OCRm, designSection.SurfaceLines(i).OCR)
                 End If
             Next i
 
@@ -520,7 +520,7 @@ Partial Friend Module SurfaceLineModule
             MySPTBoring.Layers.Clear()
             MySPTBoring.Layers.Add(New BoringHelpers.SoilLayer)
             Dim y As Double
-            y = SurfaceCalculations.Y_SurfaceGeneral(SP, ChX, MyProject)
+            y = SurfaceCalculations.Y_SurfaceGeneral(SP, ChX, designSection)
             ELm(0) = Math.Max(ELm(0), y)
 
             For i = 1 To sgb + 1
@@ -542,7 +542,7 @@ Partial Friend Module SurfaceLineModule
         ''' </summary>
         Public Sub GenerateEquivalentBoringAtX_SpecificEL(ByRef SP As Integer,
                                                ByRef ChX As Double,
-                                               ByRef MyProject As SummaryTableBuilder.DesignSection,
+                                               ByRef designSection As SummaryTableBuilder.DesignSection,
                                                ByRef MySPTBoring As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef Y_Surface As Double)
@@ -554,21 +554,21 @@ Partial Friend Module SurfaceLineModule
             Dim j As Integer
             Dim aa As Integer
             Dim sgb As Integer
-            sgb = MyProject.SurfaceLines.Count - 1
+            sgb = designSection.SurfaceLines.Count - 1
             Dim ELm(0) As Double
             Dim PositionInLayer(0) As Integer
             Dim CrossingElevations() As Double
             Dim OCRm(0) As Double
             i = 0
 
-            ELm(0) = MyProject.SurfaceLines(i).Y_Surface(ChX)
-            PositionInLayer(0) = MyProject.SurfaceLines(i).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
-            OCRm(0) = System.Math.Max(MyProject.SurfaceLines(i).OCR, 1)
+            ELm(0) = designSection.SurfaceLines(i).Y_Surface(ChX)
+            PositionInLayer(0) = designSection.SurfaceLines(i).ReturnMyIndex(designSection.SurfaceLines(i), SP)
+            OCRm(0) = System.Math.Max(designSection.SurfaceLines(i).OCR, 1)
             For i = 0 To sgb
 
-                If Y_Line(MyProject.SurfaceLines(i), ChX, CrossingElevations) Then
-                    j = MyProject.SurfaceLines(i).ReturnMyIndex(MyProject.SurfaceLines(i), SP)
-                    InsertMultizone(ELm, PositionInLayer, CrossingElevations, j, OCRm, MyProject.SurfaceLines(i).OCR)
+                If Y_Line(designSection.SurfaceLines(i), ChX, CrossingElevations) Then
+                    j = designSection.SurfaceLines(i).ReturnMyIndex(designSection.SurfaceLines(i), SP)
+                    InsertMultizone(ELm, PositionInLayer, CrossingElevations, j, OCRm, designSection.SurfaceLines(i).OCR)
                 End If
             Next i
 
@@ -596,24 +596,24 @@ Partial Friend Module SurfaceLineModule
         ''' </summary>
         Public Sub GenerateEquivalentBoringLayerLineIndexesAtX(ByRef SP As Integer,
                                                ByRef ChX As Double,
-                                               ByRef MyProject As SummaryTableBuilder.DesignSection,
+                                               ByRef designSection As SummaryTableBuilder.DesignSection,
                                                ByRef MySoils As List(Of EarthPressure.SoilLayer2),
                                                ByRef LineIndexes() As Integer)
             Dim i As Integer
             Dim PositionInLayer As Integer
 
             Dim sgb As Integer
-            sgb = MyProject.SurfaceLines.Count - 1
+            sgb = designSection.SurfaceLines.Count - 1
             Dim QueSurface() As Double
             ReDim QueSurface(0)
             ReDim LineIndexes(0)
             Dim QueLayer() As Double
             Dim QueOCR(0) As Double
             i = 0
-            QueSurface(0) = MyProject.SurfaceLines(i).Y_Surface(ChX)
+            QueSurface(0) = designSection.SurfaceLines(i).Y_Surface(ChX)
             LineIndexes(0) = 0
             For i = 0 To sgb
-                If Y_Line(MyProject.SurfaceLines(i), ChX, QueLayer) Then
+                If Y_Line(designSection.SurfaceLines(i), ChX, QueLayer) Then
                     PositionInLayer = i
                     ' The OCR of 1 goes into QueOCR, which is discarded along with the elevations.
                     InsertMultizone(QueSurface, LineIndexes, QueLayer, PositionInLayer, QueOCR, 1)

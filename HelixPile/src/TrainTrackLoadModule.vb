@@ -7,7 +7,7 @@ Module TrainTrackLoadModule
                                              ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                              ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                              ByVal int_WallIndex As Integer, _
-                                             ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                             ByRef designSection As SummaryTableBuilder.DesignSection, _
                                              ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                              ByRef bbb_Int_ActiveSide As Integer, _
                                              ByRef bbb_str_CalculationDetails As String, _
@@ -29,7 +29,7 @@ Module TrainTrackLoadModule
 
 
                 CalculateTrainTrackLoad(aaa_List_TrainTracks(i), int_ColumnIndex, bbb_ProjectStage, _
-                                                 bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                                 bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                                  bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                                  bbb_List_TrackPts, bbb_dbl_LoadFactor, bbb_Bool_InvertLatPres, _
                                                  bbb_ArchTrain_Inputs, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -45,7 +45,7 @@ Module TrainTrackLoadModule
                                             ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                             ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                             ByVal int_WallIndex As Integer, _
-                                            ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                            ByRef designSection As SummaryTableBuilder.DesignSection, _
                                             ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                             ByRef bbb_Int_ActiveSide As Integer, _
                                             ByRef bbb_str_CalculationDetails As String, _
@@ -74,7 +74,7 @@ Module TrainTrackLoadModule
             For Each aaa_Train As RailwayModel.TrainTracks In aaa_TrainTrack.Trains
                 Dim List_dblTrackPos As List(Of Double) = aaa_Train.GetListOfTrackPositions(aaa_TrainTrack.CenterX)
                 For Each dbl_TrackPos As Double In List_dblTrackPos
-                    If aaa_Project.ListOfWallsAtX(dbl_TrackPos, 0).Contains(int_WallIndex) Then
+                    If designSection.ListOfWallsAtX(dbl_TrackPos, 0).Contains(int_WallIndex) Then
                         bln_WallFound = True
                         Exit For
                     End If
@@ -96,10 +96,10 @@ Module TrainTrackLoadModule
                     Case 3 'AREMA
                         dbl_LoadFactor = BinaryResources.GetDouble(11) * aaa_TrainTrack.LoadFactorArema
                     Case Else
-                        int_SC_TrainTrackStages = aaa_Project.FootingCount
+                        int_SC_TrainTrackStages = designSection.FootingCount
                 End Select
                 CalculateTrainTrackStageLoads(aaa_TrainTrack, int_ColumnIndex, bbb_ProjectStage, _
-                                                 bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                                 bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                                  bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                                  bbb_List_TrackPts, bbb_dbl_LoadFactor, False, bbb_Bool_InvertLatPres, _
                                                  bbb_ArchTrain_Inputs, int_SC_TrainTrackStages, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -111,7 +111,7 @@ Module TrainTrackLoadModule
             If aaa_TrainTrack.HasEmbankment = False Then Exit Sub
 
 
-            If aaa_Project.ListOfWallsAtX(aaa_TrainTrack.CenterX, 0).Contains(int_WallIndex) = False Then Exit Sub
+            If designSection.ListOfWallsAtX(aaa_TrainTrack.CenterX, 0).Contains(int_WallIndex) = False Then Exit Sub
 
             'Adjust Load Factors based on simulated Emb type:
             dbl_LoadFactor = BinaryResources.GetDouble(9)
@@ -125,11 +125,11 @@ Module TrainTrackLoadModule
                     int_SC_TrainEmbStages = 3
                 Case 2
                 Case Else
-                    int_SC_TrainEmbStages = aaa_Project.FootingCount
+                    int_SC_TrainEmbStages = designSection.FootingCount
             End Select
 
             CalculateTrainEmbankmentLoad(aaa_TrainTrack, int_ColumnIndex, bbb_ProjectStage, _
-                                         bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                         bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                          bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                          bbb_List_TrackPts, bbb_dbl_LoadFactor, bln_ApplyLoad, bbb_Bool_InvertLatPres, _
                                          bbb_ArchTrain_Inputs, int_SC_TrainEmbStages, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -142,7 +142,7 @@ Module TrainTrackLoadModule
                                               ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                               ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                               ByVal int_WallIndex As Integer, _
-                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                               ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                               ByRef bbb_Int_ActiveSide As Integer, _
                                               ByRef bbb_str_CalculationDetails As String, _
@@ -172,14 +172,14 @@ Module TrainTrackLoadModule
             Dim dbl_Z1 As Double
             Dim dbl_Z2 As Double
 
-            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
             For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
-                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                 Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
                 Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
@@ -201,7 +201,7 @@ Module TrainTrackLoadModule
                 Line.ActiveIndices = New List(Of Integer)
                 Line.ActiveIndices.Add(int_WallIndex)
 
-                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
             Next
 
@@ -211,7 +211,7 @@ Module TrainTrackLoadModule
                                              ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                              ByRef bbbb_Waterlevel As StageListHelpers.StageSettings, _
                                              ByVal int_WallIndex As Integer, _
-                                             ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                             ByRef designSection As SummaryTableBuilder.DesignSection, _
                                              ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                              ByRef bbb_Int_ActiveSide As Integer, _
                                              ByRef bbb_str_CalculationDetails As String, _
@@ -268,7 +268,7 @@ Module TrainTrackLoadModule
 
                     For j As Integer = 0 To List_dblTrackPos.Count - 1
 
-                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                         List_Y.Add(Y)
                         List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
 
@@ -291,8 +291,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     tmp_Line.CutOffAboveElevation = True
 
@@ -304,7 +304,7 @@ Module TrainTrackLoadModule
                 ' Add surface group segments
                 Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, designSection, tmp_Msurface, tmp_Esurface, True)
                 Dim tmp_IpSurface As GraphDrawing2.DataPoint
                 Dim iCorner As Integer, iIntersect As Integer
                 Dim tmp_LoadPoint As GraphDrawing2.DataPoint
@@ -313,7 +313,7 @@ Module TrainTrackLoadModule
 
                     Dim tmp_Line As New LineLoads.LineLoad
 
-                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, designSection.GetNumberOfStages())
 
                     tmp_Line.XPosition = List_X(i)
                     tmp_Line.ZPositions(int_ColumnIndex) = List_Y(i)
@@ -323,8 +323,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     ' Find point where line intersects with ground surface
                     Dim bln_willIntersect As Boolean = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(List_X(i), List_Y(i), BinaryResources.GetDouble(9), tmp_LoadPoint.X, tmp_LoadPoint.Y, tmp_Msurface, tmp_Esurface, True, iCorner, iIntersect)
@@ -352,7 +352,7 @@ Module TrainTrackLoadModule
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 1
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = tmp_LoadPoint.X
                     Line.X2 = tmp_IpSurface.X
@@ -366,7 +366,7 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                 Next
             End If
@@ -376,27 +376,27 @@ Module TrainTrackLoadModule
 
         Public Shared Sub CalculateTrainTrackLoadFEM(ByRef list_FEM As List(Of Object), _
                                                      ByRef aaa_TrainTrack As RailwayModel.TrackConfiguration, _
-                                                     ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                                     ByRef designSection As SummaryTableBuilder.DesignSection, _
                                                      ByRef bbb_ProjectModel As CountryLookup.ProjectModel, _
                                                      ByRef aaa_List_SoilCodeSets As List(Of SoilCodeDefaults.SoilCodeSet))
 
 
-            Call CalculateTrainTrackStageLoadsFEM(list_FEM, aaa_TrainTrack, aaa_Project, BinaryResources.GetDouble(9), bbb_ProjectModel, aaa_List_SoilCodeSets)
+            Call CalculateTrainTrackStageLoadsFEM(list_FEM, aaa_TrainTrack, designSection, BinaryResources.GetDouble(9), bbb_ProjectModel, aaa_List_SoilCodeSets)
 
-            Call CalculateTrainEmbankmentLoadFEM(list_FEM, aaa_TrainTrack, aaa_Project, BinaryResources.GetDouble(9))
+            Call CalculateTrainEmbankmentLoadFEM(list_FEM, aaa_TrainTrack, designSection, BinaryResources.GetDouble(9))
 
 
         End Sub
         Public Shared Sub CalculateTrainEmbankmentLoadFEM(ByRef list_FEM As List(Of Object), _
                                                             ByRef aaa_TrainTrack As RailwayModel.TrackConfiguration, _
-                                                            ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                                            ByRef designSection As SummaryTableBuilder.DesignSection, _
                                                             ByRef bbb_dbl_LoadFactor As Double)
 
 
             If aaa_TrainTrack.HasEmbankment = False Then Exit Sub
             If aaa_TrainTrack.EmbankmentProfiles Is Nothing Then Exit Sub
 
-            For j As Integer = 0 To aaa_Project.GetNumberOfStages()
+            For j As Integer = 0 To designSection.GetNumberOfStages()
                 If aaa_TrainTrack.IsActive(j) = False Then Continue For
 
                 'This calculates a stripload surcharge reaching down to the nsx profile defined by the sloping side of the embankment
@@ -408,7 +408,7 @@ Module TrainTrackLoadModule
                 Dim dbl_Z2 As Double
 
 
-                Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+                Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
                 For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(j).Points.Count - 2
 
@@ -416,8 +416,8 @@ Module TrainTrackLoadModule
                     Line.Type = 0
                     Line.IsSurface = False
 
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
-                    For k As Integer = 0 To aaa_Project.GetNumberOfStages()
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
+                    For k As Integer = 0 To designSection.GetNumberOfStages()
                         If k <> j Then
                             Line.SetActive(k, False)
                         Else
@@ -428,7 +428,7 @@ Module TrainTrackLoadModule
                     Line.Type = 0
                     Line.IsSurface = True
 
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = aaa_TrainTrack.EmbankmentProfiles(j).Points(i).X
                     Line.X2 = aaa_TrainTrack.EmbankmentProfiles(j).Points(i + 1).X
@@ -449,7 +449,7 @@ Module TrainTrackLoadModule
 
                     Line.ActiveIndices = New List(Of Integer)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                     list_FEM.Add(New LoadSegmentBuilder(Line))
 
@@ -460,7 +460,7 @@ Module TrainTrackLoadModule
 
         Public Shared Sub CalculateTrainTrackStageLoadsFEM(ByVal list_FEM As List(Of Object), _
                                                               ByRef aaa_TrainTrack As RailwayModel.TrackConfiguration, _
-                                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                                               ByRef bbb_dbl_LoadFactor As Double, _
                                                               ByRef bbb_ProjectModel As CountryLookup.ProjectModel, _
                                                               ByRef aaa_List_SoilCodeSets As List(Of SoilCodeDefaults.SoilCodeSet))
@@ -471,8 +471,8 @@ Module TrainTrackLoadModule
                 LineLoad(2 * i) = New LineLoads.LineLoad
                 LineLoad(2 * i + 1) = New LineLoads.LineLoad
 
-                Call SummaryTableBuilder.RedimLineLoad(LineLoad(2 * i), aaa_Project.GetNumberOfStages())
-                Call SummaryTableBuilder.RedimLineLoad(LineLoad(2 * i + 1), aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.RedimLineLoad(LineLoad(2 * i), designSection.GetNumberOfStages())
+                Call SummaryTableBuilder.RedimLineLoad(LineLoad(2 * i + 1), designSection.GetNumberOfStages())
             Next
 
             Dim bln_ApplyAtEmbankmentBottom As Boolean
@@ -482,16 +482,16 @@ Module TrainTrackLoadModule
                 SurfaceStrip(2 * i).IsSurface = True
                 SurfaceStrip(2 * i).IsOnWall = False
 
-                Call SummaryTableBuilder.Redim_SurchargeNstages(SurfaceStrip(2 * i), aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(SurfaceStrip(2 * i), designSection.GetNumberOfStages())
 
                 SurfaceStrip(2 * i + 1) = New SurchargeCalculations.Surcharge
                 SurfaceStrip(2 * i + 1).Type = 1
                 SurfaceStrip(2 * i + 1).IsSurface = True
                 SurfaceStrip(2 * i + 1).IsOnWall = False
-                Call SummaryTableBuilder.Redim_SurchargeNstages(SurfaceStrip(2 * i + 1), aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(SurfaceStrip(2 * i + 1), designSection.GetNumberOfStages())
             Next
 
-            For j As Integer = 0 To aaa_Project.GetNumberOfStages()
+            For j As Integer = 0 To designSection.GetNumberOfStages()
                 Dim List_Y As New List(Of Double)
                 Dim List_X As New List(Of Double)
                 Dim List_LongitudeStation As New List(Of Double)
@@ -523,7 +523,7 @@ Module TrainTrackLoadModule
 
                             List_X.AddRange(List_dblTrackPos)
                             For k As Integer = 0 To List_dblTrackPos.Count - 1
-                                Y = SurfaceCalculations.Y_SurfaceGeneral(j, List_dblTrackPos(k), aaa_Project, bbb_ProjectModel)
+                                Y = SurfaceCalculations.Y_SurfaceGeneral(j, List_dblTrackPos(k), designSection, bbb_ProjectModel)
                                 List_Y.Add(Y)
                                 List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
                             Next
@@ -537,7 +537,7 @@ Module TrainTrackLoadModule
 
                         List_X.AddRange(List_dblTrackPos)
                         For k As Integer = 0 To List_dblTrackPos.Count - 1
-                            Y = SurfaceCalculations.Y_SurfaceGeneral(j, List_dblTrackPos(k), aaa_Project, bbb_ProjectModel)
+                            Y = SurfaceCalculations.Y_SurfaceGeneral(j, List_dblTrackPos(k), designSection, bbb_ProjectModel)
                             List_Y.Add(Y)
                             List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
                         Next
@@ -550,14 +550,14 @@ Module TrainTrackLoadModule
                         LineLoad(i).ZPositions(j) = List_Y(i)
                         LineLoad(i).IsSurface = True
                         LineLoad(i).PzLoads(j) = List_LongitudeStation(i) * bbb_dbl_LoadFactor
-                        LineLoad(i).name = "Load " & i + 1 & " = " & Math.Round(LineLoad(i).PzLoads(j), aaa_Project.ProjectInfo.DecimalPlaces)
-                        LineLoad(i).name = LineLoad(i).name & aaa_Project.ProjectInfo.ForceUnit
+                        LineLoad(i).name = "Load " & i + 1 & " = " & Math.Round(LineLoad(i).PzLoads(j), designSection.ProjectInfo.DecimalPlaces)
+                        LineLoad(i).name = LineLoad(i).name & designSection.ProjectInfo.ForceUnit
                     Next
                 Else
                     ' Add surface group segments
                     Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-                    Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(j, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+                    Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(j, designSection, tmp_Msurface, tmp_Esurface, True)
 
                     Dim tmp_IpSurface As GraphDrawing2.DataPoint
                     Dim iCorner As Integer, iIntersect As Integer
@@ -596,7 +596,7 @@ Module TrainTrackLoadModule
                         SurfaceStrip(i).Stages(j).qZ1 = dbl_Q1
                         SurfaceStrip(i).Stages(j).qZ2 = dbl_Q2
 
-                        Call SummaryTableBuilder.AdjustSurfaceSurcharge(SurfaceStrip(i), aaa_Project)
+                        Call SummaryTableBuilder.AdjustSurfaceSurcharge(SurfaceStrip(i), designSection)
 
                     Next
 
@@ -643,7 +643,7 @@ Module TrainTrackLoadModule
                                              ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                              ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                              ByVal int_WallIndex As Integer, _
-                                             ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                             ByRef designSection As SummaryTableBuilder.DesignSection, _
                                              ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                              ByRef bbb_Int_ActiveSide As Integer, _
                                              ByRef bbb_str_CalculationDetails As String, _
@@ -672,7 +672,7 @@ Module TrainTrackLoadModule
             For i As Integer = 0 To aaa_List_TrainTracks.Count - 1
 
                 dbl_sum += CalculateTrainTrackLoadAtPoint(aaa_List_TrainTracks(i), int_ColumnIndex, bbb_ProjectStage, _
-                                                 bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                                 bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                                  bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                                  bbb_List_TrackPts, bbb_dbl_LoadFactor, bbb_Bool_InvertLatPres, _
                                                  bbb_ArchTrain_Inputs, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -690,7 +690,7 @@ Module TrainTrackLoadModule
                                             ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                             ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                             ByVal int_WallIndex As Integer, _
-                                            ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                            ByRef designSection As SummaryTableBuilder.DesignSection, _
                                             ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                             ByRef bbb_Int_ActiveSide As Integer, _
                                             ByRef bbb_str_CalculationDetails As String, _
@@ -719,7 +719,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.IsActive(int_Min) = False Then Return BinaryResources.GetDouble(8)
 
-            If aaa_Project.ListOfWallsAtX(aaa_TrainTrack.CenterX, 0).Contains(int_WallIndex) = False Then Return BinaryResources.GetDouble(8)
+            If designSection.ListOfWallsAtX(aaa_TrainTrack.CenterX, 0).Contains(int_WallIndex) = False Then Return BinaryResources.GetDouble(8)
 
             'Adjust Load Factors based on simulated track type and arema flag:
             Dim dbl_LoadFactor As Double
@@ -735,11 +735,11 @@ Module TrainTrackLoadModule
                 Case 3 'AREMA
                     dbl_LoadFactor = BinaryResources.GetDouble(11) * aaa_TrainTrack.LoadFactorArema
                 Case Else
-                    int_SC_Stages = aaa_Project.FootingCount
+                    int_SC_Stages = designSection.FootingCount
             End Select
             Dim dbl_Return As Double
             dbl_Return = CalculateTrainTrackStageLoadsAtPoint(aaa_TrainTrack, int_ColumnIndex, bbb_ProjectStage, _
-                                             bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                             bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                              bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                              bbb_List_TrackPts, bbb_dbl_LoadFactor, False, bbb_Bool_InvertLatPres, _
                                              bbb_ArchTrain_Inputs, int_SC_Stages, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -758,11 +758,11 @@ Module TrainTrackLoadModule
                     int_SC_Stages = 3
                 Case 2
                 Case Else
-                    int_SC_Stages = aaa_Project.FootingCount
+                    int_SC_Stages = designSection.FootingCount
             End Select
 
             Dim dbl_OtherLoads As Double = CalculateTrainEmbankmentLoadAtPoint(aaa_TrainTrack, int_ColumnIndex, bbb_ProjectStage, _
-                                         bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                         bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                          bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                          bbb_List_TrackPts, bbb_dbl_LoadFactor, bln_ApplyLoad, bbb_Bool_InvertLatPres, _
                                          bbb_ArchTrain_Inputs, int_SC_Stages, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -778,7 +778,7 @@ Module TrainTrackLoadModule
                                              ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                              ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                              ByVal int_WallIndex As Integer, _
-                                             ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                             ByRef designSection As SummaryTableBuilder.DesignSection, _
                                              ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                              ByRef bbb_Int_ActiveSide As Integer, _
                                              ByRef bbb_str_CalculationDetails As String, _
@@ -834,7 +834,7 @@ Module TrainTrackLoadModule
 
                     For j As Integer = 0 To List_dblTrackPos.Count - 1
 
-                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                         List_Y.Add(Y)
                         List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
 
@@ -862,15 +862,15 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     tmp_Line.CutOffAboveElevation = True
 
                     List_Lines.Add(tmp_Line)
                 Next
                 dbl_out = SoilSpringSetup.MseCalculator.Calculate_SH_LineLoads_AtPoint(int_ColumnIndex, List_Lines, dbl_PointX, dbl_PointY, _
-                                                dbl_PointZ, dbl_PointDepth, bbbb_WaterLevel, bbb_ProjectStage, aaa_Project, _
+                                                dbl_PointZ, dbl_PointDepth, bbbb_WaterLevel, bbb_ProjectStage, designSection, _
                                                 int_PointIndex, bbb_GeneralSettings.Cases(0), dbl_LoadFactor, bbb_ProjectModel)
 
             Else
@@ -879,7 +879,7 @@ Module TrainTrackLoadModule
                 ' Add surface group segments
                 Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, designSection, tmp_Msurface, tmp_Esurface, True)
                 Dim tmp_IpSurface As GraphDrawing2.DataPoint
                 Dim iCorner As Integer, iIntersect As Integer
                 Dim tmp_LoadPoint As GraphDrawing2.DataPoint
@@ -889,7 +889,7 @@ Module TrainTrackLoadModule
 
                     Dim tmp_Line As New LineLoads.LineLoad
 
-                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, designSection.GetNumberOfStages())
 
                     tmp_Line.XPosition = List_X(i)
                     tmp_Line.ZPositions(int_ColumnIndex) = List_Y(i)
@@ -899,8 +899,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     ' Find point where line intersects with ground surface
                     Dim bln_willIntersect As Boolean = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(List_X(i), List_Y(i), BinaryResources.GetDouble(9), tmp_LoadPoint.X, tmp_LoadPoint.Y, tmp_Msurface, tmp_Esurface, True, iCorner, iIntersect)
@@ -927,7 +927,7 @@ Module TrainTrackLoadModule
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 1
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = tmp_LoadPoint.X
                     Line.X2 = tmp_IpSurface.X
@@ -941,14 +941,14 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                     tmp_List_LineLoadOnFill.Add(Line)
 
                 Next
 
                 dbl_out += SoilSpringSetup.MseCalculator.Calculate_SH_StripLoads_AtPoint(int_ColumnIndex, tmp_List_LineLoadOnFill, dbl_PointX, dbl_PointY, dbl_PointZ, _
-                                   dbl_PointDepth, bbbb_WaterLevel, bbb_ProjectStage, aaa_Project, bbb_bln_ApplyLoad, bbb_GeneralSettings.Cases(0), bbb_ProjectModel, 0)
+                                   dbl_PointDepth, bbbb_WaterLevel, bbb_ProjectStage, designSection, bbb_bln_ApplyLoad, bbb_GeneralSettings.Cases(0), bbb_ProjectModel, 0)
             End If
             Return dbl_out
         End Function
@@ -959,7 +959,7 @@ Module TrainTrackLoadModule
                                               ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                               ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                               ByVal int_WallIndex As Integer, _
-                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                               ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                               ByRef bbb_Int_ActiveSide As Integer, _
                                               ByRef bbb_str_CalculationDetails As String, _
@@ -995,7 +995,7 @@ Module TrainTrackLoadModule
             Dim dbl_Z1 As Double
             Dim dbl_Z2 As Double
 
-            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
@@ -1004,7 +1004,7 @@ Module TrainTrackLoadModule
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
-                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                 Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
                 Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
@@ -1026,7 +1026,7 @@ Module TrainTrackLoadModule
                 Line.ActiveIndices = New List(Of Integer)
                 Line.ActiveIndices.Add(int_WallIndex)
 
-                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
                 ' double surcharge routine because embankment loads are not contained within track loads
 
                 List_Lines.Add(Line)
@@ -1034,7 +1034,7 @@ Module TrainTrackLoadModule
             Next
 
             Return SoilSpringSetup.MseCalculator.Calculate_SH_StripLoads_AtPoint(int_ColumnIndex, List_Lines, dbl_PointX, dbl_PointY, dbl_PointZ, dbl_PointDepth, _
-                                                                   bbbb_WaterLevel, bbb_ProjectStage, aaa_Project, bbb_bln_ApplyLoad, bbb_GeneralSettings.Cases(0), bbb_ProjectModel, 0)
+                                                                   bbbb_WaterLevel, bbb_ProjectStage, designSection, bbb_bln_ApplyLoad, bbb_GeneralSettings.Cases(0), bbb_ProjectModel, 0)
 
 
 
@@ -1046,7 +1046,7 @@ Module TrainTrackLoadModule
                                               ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                               ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                               ByVal int_WallIndex As Integer, _
-                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                               ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                               ByRef bbb_Int_ActiveSide As Integer, _
                                               ByRef bbb_int_Count As Integer, _
@@ -1074,7 +1074,7 @@ Module TrainTrackLoadModule
             Dim dbl_Z1 As Double
             Dim dbl_Z2 As Double
 
-            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
@@ -1083,7 +1083,7 @@ Module TrainTrackLoadModule
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
-                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                 Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
                 Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
@@ -1105,7 +1105,7 @@ Module TrainTrackLoadModule
                 Line.ActiveIndices = New List(Of Integer)
                 Line.ActiveIndices.Add(int_WallIndex)
 
-                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
                 ' double surcharge routine because embankment loads are not contained within track loads
 
                 List_Lines.Add(Line)
@@ -1113,7 +1113,7 @@ Module TrainTrackLoadModule
             Next
 
             ' determine Kh and move lateral pressures and surcharges to reinforcements
-            Call WallStressCalculator.RT_Line_PlaceQy_Surcharges(aaa_Reinf, List_Lines, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, aaa_Project, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
+            Call WallStressCalculator.RT_Line_PlaceQy_Surcharges(aaa_Reinf, List_Lines, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, designSection, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
 
         End Sub
 
@@ -1123,7 +1123,7 @@ Module TrainTrackLoadModule
                                               ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                               ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                               ByVal int_WallIndex As Integer, _
-                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                               ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                               ByRef bbb_Int_ActiveSide As Integer, _
                                               ByRef bbb_int_Count As Integer, _
@@ -1172,7 +1172,7 @@ Module TrainTrackLoadModule
 
                     For j As Integer = 0 To List_dblTrackPos.Count - 1
 
-                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                         List_Y.Add(Y)
                         List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
 
@@ -1200,8 +1200,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * bbb_dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     tmp_Line.CutOffAboveElevation = True
 
@@ -1218,7 +1218,7 @@ Module TrainTrackLoadModule
                 ' Add surface group segments
                 Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, designSection, tmp_Msurface, tmp_Esurface, True)
                 Dim tmp_IpSurface As GraphDrawing2.DataPoint
                 Dim iCorner As Integer, iIntersect As Integer
                 Dim tmp_LoadPoint As GraphDrawing2.DataPoint
@@ -1228,7 +1228,7 @@ Module TrainTrackLoadModule
 
                     Dim tmp_Line As New LineLoads.LineLoad
 
-                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, designSection.GetNumberOfStages())
 
                     tmp_Line.XPosition = List_X(i)
                     tmp_Line.ZPositions(int_ColumnIndex) = List_Y(i)
@@ -1238,8 +1238,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * bbb_dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     ' Find point where line intersects with ground surface
                     Dim bln_willIntersect As Boolean = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(List_X(i), List_Y(i), BinaryResources.GetDouble(9), tmp_LoadPoint.X, tmp_LoadPoint.Y, tmp_Msurface, tmp_Esurface, True, iCorner, iIntersect)
@@ -1266,7 +1266,7 @@ Module TrainTrackLoadModule
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 1
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = tmp_LoadPoint.X
                     Line.X2 = tmp_IpSurface.X
@@ -1280,12 +1280,12 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                     tmp_List_LineLoadOnFill.Add(Line)
 
                 Next
-                Call WallStressCalculator.RT_Line_PlaceQy_Surcharges(aaa_Reinf, tmp_List_LineLoadOnFill, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, aaa_Project, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
+                Call WallStressCalculator.RT_Line_PlaceQy_Surcharges(aaa_Reinf, tmp_List_LineLoadOnFill, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, designSection, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
 
             End If
 
@@ -1297,7 +1297,7 @@ Module TrainTrackLoadModule
                                       ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                       ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                       ByVal int_WallIndex As Integer, _
-                                      ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                      ByRef designSection As SummaryTableBuilder.DesignSection, _
                                       ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                       ByRef bbb_Int_ActiveSide As Integer, _
                                       ByRef bbb_int_Count As Integer, _
@@ -1325,7 +1325,7 @@ Module TrainTrackLoadModule
             Dim dbl_Z1 As Double
             Dim dbl_Z2 As Double
 
-            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
@@ -1334,7 +1334,7 @@ Module TrainTrackLoadModule
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
-                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                 Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
                 Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
@@ -1356,7 +1356,7 @@ Module TrainTrackLoadModule
                 Line.ActiveIndices = New List(Of Integer)
                 Line.ActiveIndices.Add(int_WallIndex)
 
-                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
                 ' double surcharge routine because embankment loads are not contained within track loads
 
                 List_Lines.Add(Line)
@@ -1364,7 +1364,7 @@ Module TrainTrackLoadModule
             Next
 
             ' determine Kh and move lateral pressures and surcharges to reinforcements
-            Call SoilReinforcement.Support.SoilReinf_PlaceQy_Surcharges(aaa_Reinf, List_Lines, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, aaa_Project, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
+            Call SoilReinforcement.Support.SoilReinf_PlaceQy_Surcharges(aaa_Reinf, List_Lines, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, designSection, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
 
         End Sub
 
@@ -1374,7 +1374,7 @@ Module TrainTrackLoadModule
                                               ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                               ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                               ByVal int_WallIndex As Integer, _
-                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                               ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                               ByRef bbb_Int_ActiveSide As Integer, _
                                               ByRef bbb_int_Count As Integer, _
@@ -1424,7 +1424,7 @@ Module TrainTrackLoadModule
 
                     For j As Integer = 0 To List_dblTrackPos.Count - 1
 
-                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                         List_Y.Add(Y)
                         List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
 
@@ -1452,8 +1452,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * bbb_dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     tmp_Line.CutOffAboveElevation = True
 
@@ -1470,7 +1470,7 @@ Module TrainTrackLoadModule
                 ' Add surface group segments
                 Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, designSection, tmp_Msurface, tmp_Esurface, True)
                 Dim tmp_IpSurface As GraphDrawing2.DataPoint
                 Dim iCorner As Integer, iIntersect As Integer
                 Dim tmp_LoadPoint As GraphDrawing2.DataPoint
@@ -1480,7 +1480,7 @@ Module TrainTrackLoadModule
 
                     Dim tmp_Line As New LineLoads.LineLoad
 
-                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, designSection.GetNumberOfStages())
 
                     tmp_Line.XPosition = List_X(i)
                     tmp_Line.ZPositions(int_ColumnIndex) = List_Y(i)
@@ -1490,8 +1490,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * bbb_dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     ' Find point where line intersects with ground surface
                     Dim bln_willIntersect As Boolean = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(List_X(i), List_Y(i), BinaryResources.GetDouble(9), tmp_LoadPoint.X, tmp_LoadPoint.Y, tmp_Msurface, tmp_Esurface, True, iCorner, iIntersect)
@@ -1519,7 +1519,7 @@ Module TrainTrackLoadModule
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 1
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = tmp_LoadPoint.X
                     Line.X2 = tmp_IpSurface.X
@@ -1533,13 +1533,13 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                     tmp_List_LineLoadOnFill.Add(Line)
 
                 Next
 
-                Call SoilReinforcement.Support.SoilReinf_PlaceQy_Surcharges(aaa_Reinf, tmp_List_LineLoadOnFill, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, aaa_Project, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
+                Call SoilReinforcement.Support.SoilReinf_PlaceQy_Surcharges(aaa_Reinf, tmp_List_LineLoadOnFill, int_ColumnIndex, bbbb_WaterLevel, bbb_InteractingWall, bbb_ProjectModel, bbb_GeneralSettings, bbb_Int_ActiveSide, designSection, bln_PlaceOnSoil, bbb_List_TrackPts, bbb_ExtraHorizontalLoadAtSurface, True)
 
             End If
 
@@ -1547,7 +1547,7 @@ Module TrainTrackLoadModule
 
         Public Shared Function ReturnSurchargeLoadsEmbankments(ByRef aaa_List_TrainTracks As List(Of RailwayModel.TrackConfiguration), _
                                              ByRef int_ColumnIndex As Integer, _
-                                             ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                             ByRef designSection As SummaryTableBuilder.DesignSection, _
                                              ByRef int_WallIndex As Integer, _
                                              ByRef dbl_LoadFactor As Double) As List(Of SurchargeCalculations.Surcharge)
 
@@ -1566,14 +1566,14 @@ Module TrainTrackLoadModule
                 Dim dbl_Z1 As Double
                 Dim dbl_Z2 As Double
 
-                Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+                Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
                 For i As Integer = 0 To aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points.Count - 2
 
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 0
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
                     Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
@@ -1595,7 +1595,7 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
                     ' double surcharge routine because embankment loads are not contained within track loads
                     out.Add(Line)
 
@@ -1607,7 +1607,7 @@ Module TrainTrackLoadModule
 
         Public Shared Function ReturnLineLoadsForTracks(ByRef aaa_List_TrainTracks As List(Of RailwayModel.TrackConfiguration), _
                                       ByRef int_ColumnIndex As Integer, _
-                                      ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                      ByRef designSection As SummaryTableBuilder.DesignSection, _
                                       ByRef int_WallIndex As Integer, _
                                       ByRef dbl_LoadFactor As Double, ByRef bbb_ProjectModel As CountryLookup.ProjectModel) As List(Of LineLoads.LineLoad)
 
@@ -1646,7 +1646,7 @@ Module TrainTrackLoadModule
 
                         List_X.AddRange(List_dblTrackPos)
                         For j As Integer = 0 To List_dblTrackPos.Count - 1
-                            Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                            Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                             List_Y.Add(Y)
                             List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
                         Next
@@ -1668,8 +1668,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     tmp_Line.CutOffAboveElevation = True
 
@@ -1685,7 +1685,7 @@ Module TrainTrackLoadModule
 
         Public Shared Function returnSurchargeLoadsForTrainsOnly(ByRef aaa_List_TrainTracks As List(Of RailwayModel.TrackConfiguration), _
                                       ByRef int_ColumnIndex As Integer, _
-                                      ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                      ByRef designSection As SummaryTableBuilder.DesignSection, _
                                       ByRef int_WallIndex As Integer, _
                                       ByRef dbl_LoadFactor As Double, ByRef bbb_ProjectModel As CountryLookup.ProjectModel) As List(Of SurchargeCalculations.Surcharge)
 
@@ -1695,13 +1695,13 @@ Module TrainTrackLoadModule
             ' Add surface group segments
             Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-            Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+            Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, designSection, tmp_Msurface, tmp_Esurface, True)
 
             Dim out As New List(Of SurchargeCalculations.Surcharge)
 
             Dim Factor As Double = BinaryResources.GetDouble(9)
 
-            If aaa_Project.ProjectInfo.UnitSystem > 1 Then Factor = BinaryResources.GetDouble(17)
+            If designSection.ProjectInfo.UnitSystem > 1 Then Factor = BinaryResources.GetDouble(17)
 
             Dim tmp_LoadPoint As GraphDrawing2.DataPoint
             Dim tmp_IpSurface As GraphDrawing2.DataPoint
@@ -1739,7 +1739,7 @@ Module TrainTrackLoadModule
 
                         List_X.AddRange(List_dblTrackPos)
                         For j As Integer = 0 To List_dblTrackPos.Count - 1
-                            Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                            Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                             List_Y.Add(Y)
                             List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
                         Next
@@ -1751,7 +1751,7 @@ Module TrainTrackLoadModule
 
                     Dim tmp_Line As New LineLoads.LineLoad
 
-                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, designSection.GetNumberOfStages())
 
                     tmp_Line.XPosition = List_X(i)
                     tmp_Line.ZPositions(int_ColumnIndex) = List_Y(i)
@@ -1761,8 +1761,8 @@ Module TrainTrackLoadModule
                     tmp_Line.WallIndex = int_WallIndex
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     ' Find point where line intersects with ground surface
                     Dim bln_willIntersect As Boolean = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(List_X(i), List_Y(i), BinaryResources.GetDouble(9), tmp_LoadPoint.X, tmp_LoadPoint.Y, tmp_Msurface, tmp_Esurface, True, iCorner, iIntersect)
@@ -1793,7 +1793,7 @@ Module TrainTrackLoadModule
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 1
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = tmp_LoadPoint.X
                     Line.X2 = tmp_IpSurface.X
@@ -1807,7 +1807,7 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
                     out.Add(Line)
                 Next
 
@@ -1821,7 +1821,7 @@ Module TrainTrackLoadModule
                                                                   ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                                                   ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                                                   ByVal int_WallIndex As Integer, _
-                                                                  ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                                                  ByRef designSection As SummaryTableBuilder.DesignSection, _
                                                                   ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                                                   ByRef bbb_Int_ActiveSide As Integer, _
                                                                   ByRef bbb_str_CalculationDetails As String, _
@@ -1848,7 +1848,7 @@ Module TrainTrackLoadModule
             For i As Integer = 0 To aaa_List_TrainTracks.Count - 1
 
                 dbl_sum += CalculateTrainTrackLoadAtPoint_Qz(aaa_List_TrainTracks(i), int_ColumnIndex, bbb_ProjectStage, _
-                                                 bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                                 bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                                  bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                                  bbb_List_TrackPts, bbb_dbl_LoadFactor, bbb_Bool_InvertLatPres, _
                                                  bbb_ArchTrain_Inputs, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -1866,7 +1866,7 @@ Module TrainTrackLoadModule
                                             ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                             ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                             ByVal int_WallIndex As Integer, _
-                                            ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                            ByRef designSection As SummaryTableBuilder.DesignSection, _
                                             ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                             ByRef bbb_Int_ActiveSide As Integer, _
                                             ByRef bbb_str_CalculationDetails As String, _
@@ -1894,7 +1894,7 @@ Module TrainTrackLoadModule
 
             If aaa_TrainTrack.IsActive(int_Min) = False Then Return BinaryResources.GetDouble(8)
 
-            If aaa_Project.ListOfWallsAtX(aaa_TrainTrack.CenterX, 0).Contains(int_WallIndex) = False Then Return BinaryResources.GetDouble(8)
+            If designSection.ListOfWallsAtX(aaa_TrainTrack.CenterX, 0).Contains(int_WallIndex) = False Then Return BinaryResources.GetDouble(8)
 
             'Adjust Load Factors based on simulated track type and arema flag:
             Dim dbl_LoadFactor As Double
@@ -1910,11 +1910,11 @@ Module TrainTrackLoadModule
                 Case 3 'AREMA
                     dbl_LoadFactor = BinaryResources.GetDouble(9)
                 Case Else
-                    int_SC_Stages = aaa_Project.FootingCount
+                    int_SC_Stages = designSection.FootingCount
             End Select
             Dim dbl_Return As Double
             dbl_Return = CalculateTrainTrackStageLoadsAtPoint_Qz(aaa_TrainTrack, int_ColumnIndex, bbb_ProjectStage, _
-                                             bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                             bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                              bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                              bbb_List_TrackPts, bbb_dbl_LoadFactor, False, bbb_Bool_InvertLatPres, _
                                              bbb_ArchTrain_Inputs, int_SC_Stages, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -1933,11 +1933,11 @@ Module TrainTrackLoadModule
                     int_SC_Stages = 3
                 Case 2
                 Case Else
-                    int_SC_Stages = aaa_Project.FootingCount
+                    int_SC_Stages = designSection.FootingCount
             End Select
 
             Dim dbl_OtherLoads As Double = CalculateTrainEmbankmentLoadAtPoint_Qz(aaa_TrainTrack, int_ColumnIndex, bbb_ProjectStage, _
-                                         bbbb_WaterLevel, int_WallIndex, aaa_Project, bbb_GeneralSettings, _
+                                         bbbb_WaterLevel, int_WallIndex, designSection, bbb_GeneralSettings, _
                                          bbb_Int_ActiveSide, bbb_str_CalculationDetails, bbb_int_Count, _
                                          bbb_List_TrackPts, bbb_dbl_LoadFactor, bln_ApplyLoad, bbb_Bool_InvertLatPres, _
                                          bbb_ArchTrain_Inputs, int_SC_Stages, bbb_B3iN_LoadOnWallDirection, aaa_List_IncludeBaseStrength, _
@@ -1953,7 +1953,7 @@ Module TrainTrackLoadModule
                                              ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                              ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                              ByVal int_WallIndex As Integer, _
-                                             ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                             ByRef designSection As SummaryTableBuilder.DesignSection, _
                                              ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                              ByRef bbb_Int_ActiveSide As Integer, _
                                              ByRef bbb_str_CalculationDetails As String, _
@@ -2008,7 +2008,7 @@ Module TrainTrackLoadModule
 
                     For j As Integer = 0 To List_dblTrackPos.Count - 1
 
-                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), aaa_Project, bbb_ProjectModel)
+                        Y = SurfaceCalculations.Y_SurfaceGeneral(int_ColumnIndex, List_dblTrackPos(j), designSection, bbb_ProjectModel)
                         List_Y.Add(Y)
                         List_LongitudeStation.Add(aaa_TrainTrack.Trains(i).LoadValue)
 
@@ -2039,15 +2039,15 @@ Module TrainTrackLoadModule
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
                     tmp_Line.Type = 1
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     tmp_Line.CutOffAboveElevation = True
 
                     List_Lines.Add(tmp_Line)
                 Next
                 Return SoilSpringSetup.MseCalculator.Calculate_SZ_LineLoads_AtPoint(int_ColumnIndex, List_Lines, dbl_PointX, dbl_PointY, _
-                                                dbl_PointZ, dbl_PointDepth, bbbb_WaterLevel, aaa_Project, _
+                                                dbl_PointZ, dbl_PointDepth, bbbb_WaterLevel, designSection, _
                                                 dbl_ExtraLineLoad, bbb_GeneralSettings.Cases(0))
 
             Else
@@ -2056,7 +2056,7 @@ Module TrainTrackLoadModule
                 ' Add surface group segments
                 Dim tmp_Msurface() As Double, tmp_Esurface() As Double
 
-                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, aaa_Project, tmp_Msurface, tmp_Esurface, True)
+                Call SlopeStability2.SlopeAnalysis.SetGroundSurfaceArray(int_ColumnIndex, designSection, tmp_Msurface, tmp_Esurface, True)
                 Dim tmp_IpSurface As GraphDrawing2.DataPoint
                 Dim iCorner As Integer, iIntersect As Integer
                 Dim tmp_LoadPoint As GraphDrawing2.DataPoint
@@ -2066,7 +2066,7 @@ Module TrainTrackLoadModule
 
                     Dim tmp_Line As New LineLoads.LineLoad
 
-                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.RedimLineLoad(tmp_Line, designSection.GetNumberOfStages())
 
                     tmp_Line.XPosition = List_X(i)
                     tmp_Line.ZPositions(int_ColumnIndex) = List_Y(i)
@@ -2077,8 +2077,8 @@ Module TrainTrackLoadModule
                     tmp_Line.PzLoads(int_ColumnIndex) = List_LongitudeStation(i) * dbl_LoadFactor
                     tmp_Line.Type = 1
 
-                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), aaa_Project.ProjectInfo.DecimalPlaces)
-                    tmp_Line.name = tmp_Line.name & aaa_Project.ProjectInfo.ForceUnit
+                    tmp_Line.name = "Load " & i + 1 & " = " & Math.Round(tmp_Line.PzLoads(int_ColumnIndex), designSection.ProjectInfo.DecimalPlaces)
+                    tmp_Line.name = tmp_Line.name & designSection.ProjectInfo.ForceUnit
 
                     ' Find point where line intersects with ground surface
                     Dim bln_willIntersect As Boolean = StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(List_X(i), List_Y(i), BinaryResources.GetDouble(9), tmp_LoadPoint.X, tmp_LoadPoint.Y, tmp_Msurface, tmp_Esurface, True, iCorner, iIntersect)
@@ -2105,7 +2105,7 @@ Module TrainTrackLoadModule
                     Dim Line As New SurchargeCalculations.Surcharge
                     Line.Type = 1
                     Line.IsSurface = True
-                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                    Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                     Line.X1 = tmp_LoadPoint.X
                     Line.X2 = tmp_IpSurface.X
@@ -2119,14 +2119,14 @@ Module TrainTrackLoadModule
                     Line.ActiveIndices = New List(Of Integer)
                     Line.ActiveIndices.Add(int_WallIndex)
 
-                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                    Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                     tmp_List_LineLoadOnFill.Add(Line)
 
                 Next
 
                 Return SoilSpringSetup.MseCalculator.Calculate_SZ_StripLoads_AtPoint(int_ColumnIndex, tmp_List_LineLoadOnFill, dbl_PointX, dbl_PointY, dbl_PointZ, _
-                                   dbl_PointDepth, bbbb_WaterLevel, bbb_ProjectStage, aaa_Project, dbl_ExtraStripLoad, False, bbb_GeneralSettings.Cases(0), bbb_ProjectModel)
+                                   dbl_PointDepth, bbbb_WaterLevel, bbb_ProjectStage, designSection, dbl_ExtraStripLoad, False, bbb_GeneralSettings.Cases(0), bbb_ProjectModel)
 
             End If
         End Function
@@ -2136,7 +2136,7 @@ Module TrainTrackLoadModule
                                               ByRef bbb_ProjectStage As WallAnalysis.WallSolver, _
                                               ByRef bbbb_WaterLevel As StageListHelpers.StageSettings, _
                                               ByVal int_WallIndex As Integer, _
-                                              ByRef aaa_Project As SummaryTableBuilder.DesignSection, _
+                                              ByRef designSection As SummaryTableBuilder.DesignSection, _
                                               ByRef bbb_GeneralSettings As SoilCodeDefaults.SoilCodeSet, _
                                               ByRef bbb_Int_ActiveSide As Integer, _
                                               ByRef bbb_str_CalculationDetails As String, _
@@ -2173,7 +2173,7 @@ Module TrainTrackLoadModule
             Dim dbl_Z1 As Double
             Dim dbl_Z2 As Double
 
-            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * aaa_Project.ProjectInfo.UnitWeightFactor
+            Dim dbl_gammabal As Double = aaa_TrainTrack.gammaBallast * designSection.ProjectInfo.UnitWeightFactor
 
             Dim List_Lines As New List(Of SurchargeCalculations.Surcharge)
 
@@ -2182,7 +2182,7 @@ Module TrainTrackLoadModule
                 Dim Line As New SurchargeCalculations.Surcharge
                 Line.Type = 0
                 Line.IsSurface = True
-                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, aaa_Project.GetNumberOfStages())
+                Call SummaryTableBuilder.Redim_SurchargeNstages(Line, designSection.GetNumberOfStages())
 
                 Line.X1 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i).X
                 Line.X2 = aaa_TrainTrack.EmbankmentProfiles(int_ColumnIndex).Points(i + 1).X
@@ -2202,13 +2202,13 @@ Module TrainTrackLoadModule
                 Line.WallIndex = int_WallIndex
                 Line.ActiveIndices = New List(Of Integer)
                 Line.ActiveIndices.Add(int_WallIndex)
-                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, aaa_Project)
+                Call SummaryTableBuilder.AdjustSurfaceSurcharge(Line, designSection)
 
                 List_Lines.Add(Line)
             Next
 
             Return SoilSpringSetup.MseCalculator.Calculate_SZ_StripLoads_AtPoint(int_ColumnIndex, List_Lines, dbl_PointX, dbl_PointY, dbl_PointZ, dbl_PointDepth, _
-                                                                   bbbb_WaterLevel, bbb_ProjectStage, aaa_Project, dbl_ExtraStripLoad, False, bbb_GeneralSettings.Cases(0), bbb_ProjectModel)
+                                                                   bbbb_WaterLevel, bbb_ProjectStage, designSection, dbl_ExtraStripLoad, False, bbb_GeneralSettings.Cases(0), bbb_ProjectModel)
 
         End Function
 

@@ -255,14 +255,14 @@ Partial Module WallAnalysis2
 			MyBase.New()
 			_random = New Random
 		End Sub
-		Public Sub AnalyzeActiveSurfaceAutoIteration(ByRef stageIndex As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef currentBoring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef SOE As SlopeStability2.SlopeAnalysis, ByRef PP As TextBox, ByRef mainform As HelixPile.FormMainNew, ByRef isBusy As Boolean, ByRef autoMode As Boolean, ByRef TooFewSearchLines As Boolean, ByVal DoInitialSearch As Boolean, ByRef log As FileUtilities.LogFile, ByRef refineSearch As Boolean, ByRef BoringData As CountryLookup.ProjectModel, ByRef iterationCounter As Integer)
+		Public Sub AnalyzeActiveSurfaceAutoIteration(ByRef stageIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef currentBoring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef SOE As SlopeStability2.SlopeAnalysis, ByRef PP As TextBox, ByRef mainform As HelixPile.FormMainNew, ByRef isBusy As Boolean, ByRef autoMode As Boolean, ByRef TooFewSearchLines As Boolean, ByVal DoInitialSearch As Boolean, ByRef log As FileUtilities.LogFile, ByRef refineSearch As Boolean, ByRef BoringData As CountryLookup.ProjectModel, ByRef iterationCounter As Integer)
 			IsComplete = False
 			BestForce = BinaryResources.GetDouble(8)
 			Dim code As New SoilCodeDefaults.SoilCodeSet
 			SoilCodeDefaults.Reset_SoilCode(code)
-			Dim codeIndex As Integer = project.Return_CurrentUserSoilCode()
-			project.Return_TempUserCode(stageIndex, codeIndex, code)
-			SearchLimits = project.Supports(0)
+			Dim codeIndex As Integer = designSection.Return_CurrentUserSoilCode()
+			designSection.Return_TempUserCode(stageIndex, codeIndex, code)
+			SearchLimits = designSection.Supports(0)
 			SearchLimits.AUTO_DXi = Me.AutoIncrement
 			SearchLimits.AUTO_DYi = Me.AutoIncrement
 			SearchLimits.AUTO_nP = Me.IterationCount
@@ -270,16 +270,16 @@ Partial Module WallAnalysis2
 				SearchLimits.DeltaX = Math.Min(SearchLimits.DeltaX, Me.CognitiveWeight)
 			End If
 			SearchLimits.AUTO_MaxIter = BinaryResources.GetInt(1381)
-			SetOutOfPlane3Dlimits(stageIndex, project.Walls(0).MyWall, project, SearchLimits, BoringData)
+			SetOutOfPlane3Dlimits(stageIndex, designSection.Walls(0).MyWall, designSection, SearchLimits, BoringData)
 
 			Dim groundBottom As Double = Me.BottomElevation
 			Dim centerHeight As Double = Me.CenterY
 			Dim groundX() As Double = Nothing
 			Dim groundY() As Double = Nothing
-			SetGroundSurfaceArray(stageIndex, project, groundX, groundY, False)
-			AnalyzeActiveSurfaceAutoIteration(stageIndex, project, code, currentBoring, soilLayers, SOE, PP, codeIndex, groundX, groundY, True, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, log, refineSearch, BoringData, iterationCounter)
+			SetGroundSurfaceArray(stageIndex, designSection, groundX, groundY, False)
+			AnalyzeActiveSurfaceAutoIteration(stageIndex, designSection, code, currentBoring, soilLayers, SOE, PP, codeIndex, groundX, groundY, True, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, log, refineSearch, BoringData, iterationCounter)
 		End Sub
-		Public Sub AnalyzeActiveSurfaceAutoIteration(ByRef stageIndex As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef code As SoilCodeDefaults.SoilCodeSet, ByRef currentBoring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef SOE As SlopeStability2.SlopeAnalysis, ByRef PP As TextBox,
+		Public Sub AnalyzeActiveSurfaceAutoIteration(ByRef stageIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef code As SoilCodeDefaults.SoilCodeSet, ByRef currentBoring As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef SOE As SlopeStability2.SlopeAnalysis, ByRef PP As TextBox,
 											  ByRef codeIndex As Integer,
 											  ByRef groundX() As Double, ByRef groundY() As Double,
 											  ByRef useGroundArray As Boolean, ByRef groundBottom As Double,
@@ -301,9 +301,9 @@ Partial Module WallAnalysis2
 			SearchLimits.Type = 1
 			Dim AUTOIterJob As New SurfaceLineModule.SurfaceLine
 			If DoInitialSearch Then
-				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, project.Walls(0).Stages(stageIndex).SurfaceLines(0), log, refineSearch, BoringData, True, True)
+				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, designSection, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, designSection.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, designSection.Walls(0).Stages(stageIndex).SurfaceLines(0), log, refineSearch, BoringData, True, True)
 			Else
-				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, project, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, project.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, AUTOIterJob, log, refineSearch, BoringData, True, True)
+				AnalyzeActiveSurfaceAutoIterationFull(stageIndex, designSection, code, DR_Side, currentBoring, soilLayers, iterationCounter, SOE, PP, codeIndex, designSection.UseCustomLineMode, groundX, groundY, useGroundArray, groundBottom, centerHeight, mainform, isBusy, autoMode, TooFewSearchLines, DoInitialSearch, AUTOIterJob, log, refineSearch, BoringData, True, True)
 			End If
 			Copy(Me, SOE)
 		End Sub

@@ -1,19 +1,19 @@
 Partial Module WallDesign
 
-    Public Sub Calc_DeadWeightWallToAxial(ByRef j As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Walls() As WallDesign.Wall, ByRef TotalWalls As Integer, ByRef Pa() As Double, ByRef WallAxialLoads() As MaterialRoutines.Material, ByRef WallShearLoads() As MaterialRoutines.Material, ByRef WallMomentLoads() As MaterialRoutines.Material, ByRef SectionCenter As CountryLookup.ProjectModel)
+    Public Sub Calc_DeadWeightWallToAxial(ByRef j As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Walls() As WallDesign.Wall, ByRef TotalWalls As Integer, ByRef Pa() As Double, ByRef WallAxialLoads() As MaterialRoutines.Material, ByRef WallShearLoads() As MaterialRoutines.Material, ByRef WallMomentLoads() As MaterialRoutines.Material, ByRef SectionCenter As CountryLookup.ProjectModel)
         Dim iTop, iBottom As Integer
-        If MyProject.BaseWallIsActive(TotalWalls, j) Then
-            iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top)
-            iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top - MyProject.Walls(TotalWalls).MyWall.L)
-            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.WallSpacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
+        If designSection.BaseWallIsActive(TotalWalls, j) Then
+            iTop = Find_iAtEL(designSection.Walls(TotalWalls).Settings.RES.EL, designSection.Walls(TotalWalls).MyWall.Top)
+            iBottom = Find_iAtEL(designSection.Walls(TotalWalls).Settings.RES.EL, designSection.Walls(TotalWalls).MyWall.Top - designSection.Walls(TotalWalls).MyWall.L)
+            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, designSection.GetWallSection(TotalWalls, SectionCenter), Pa, designSection.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, designSection.Walls(TotalWalls).MyWall.WallSpacing, designSection.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
         End If
-        If MyProject.Anchors.Count Then
-            For i = BinaryResources.GetInt(1) To MyProject.Anchors.Count - BinaryResources.GetInt(0)
-                If MyProject.Anchors(i).IsActive(j) Then
-                    If MyProject.Anchors(i).WallIndex = TotalWalls Then
-                        iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Top)
-                        iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Bottom)
-                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.WallSpacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
+        If designSection.Anchors.Count Then
+            For i = BinaryResources.GetInt(1) To designSection.Anchors.Count - BinaryResources.GetInt(0)
+                If designSection.Anchors(i).IsActive(j) Then
+                    If designSection.Anchors(i).WallIndex = TotalWalls Then
+                        iTop = Find_iAtEL(designSection.Walls(TotalWalls).Settings.RES.EL, designSection.Anchors(i).Top)
+                        iBottom = Find_iAtEL(designSection.Walls(TotalWalls).Settings.RES.EL, designSection.Anchors(i).Bottom)
+                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(designSection.Anchors(i).WallProperty(j)), Pa, designSection.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, designSection.Walls(TotalWalls).MyWall.WallSpacing, designSection.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
                     End If
                 End If
             Next i

@@ -73,7 +73,7 @@ Module WallGeometry
         End Sub
         Public Function ToString(ByRef S As String, ByRef value As Double) As String
         End Function
-        Public Sub GenerateBlockWallFromUserPoints(ByRef X() As Double, ByRef Y() As Double, ByRef project As SummaryTableBuilder.DesignSection, ByRef StageID As Integer)
+        Public Sub GenerateBlockWallFromUserPoints(ByRef X() As Double, ByRef Y() As Double, ByRef section As SummaryTableBuilder.DesignSection, ByRef StageID As Integer)
             Dim upper As Integer
             Dim stageCount As Integer
             Dim p1 As GraphDrawing2.DataPoint
@@ -119,10 +119,10 @@ Module WallGeometry
                     p7.Y = Y(1)
                     p8.Y = Y(2)
                     p9.Y = Y(3)
-                    Me.GenerateBlockWallFromFourPoints(p6, p7, p8, p9, project.ProjectInfo)
+                    Me.GenerateBlockWallFromFourPoints(p6, p7, p8, p9, section.ProjectInfo)
             End Select
 
-            stageCount = project.GetNumberOfStages()
+            stageCount = section.GetNumberOfStages()
 
             Me.RedimInputParameters(stageCount)
             Me.SetActiveFrom(StageID, stageCount, True, False)

@@ -3,7 +3,7 @@ Partial Friend Module WallStressCalculator
     Private Const vbTopBlockWall As Integer = 25
     Private Const d0 As Double = 0.0 ' zero (the double-precision 0.0d0 the wedge routines compare and clamp with)
 
-    Public Function GenerateEquivalentKa_wedge(ByRef islice As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef XYC As Double, ByRef Ka() As Double, ByRef wedgeArea() As Double, ByRef ypos() As Double, ByRef YYC As Double, ByRef Ydatum As Double, ByRef selectedslice As Integer, ByVal LEM As BoringHelpers.Boring, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef allXYC As SoilCodeDefaults.SoilCodeSet, ByVal NoOfVertLines As Integer, ByRef dxok As Double, ByRef NoOfSearches As Integer, ByRef showsearchcircles As Boolean, ByRef areaCriteria As Double, ByRef Hsl As Boolean, ByRef Xleftlim As Double, ByRef Xrightlim As Double, ByRef showFailSurfacesOnBase As Boolean, ByRef searchmsg As String, ByRef toptext As String, ByRef Fcr As CountryLookup.ProjectModel) As Double
+    Public Function GenerateEquivalentKa_wedge(ByRef islice As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef XYC As Double, ByRef Ka() As Double, ByRef wedgeArea() As Double, ByRef ypos() As Double, ByRef YYC As Double, ByRef Ydatum As Double, ByRef selectedslice As Integer, ByVal LEM As BoringHelpers.Boring, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef allXYC As SoilCodeDefaults.SoilCodeSet, ByVal NoOfVertLines As Integer, ByRef dxok As Double, ByRef NoOfSearches As Integer, ByRef showsearchcircles As Boolean, ByRef areaCriteria As Double, ByRef Hsl As Boolean, ByRef Xleftlim As Double, ByRef Xrightlim As Double, ByRef showFailSurfacesOnBase As Boolean, ByRef searchmsg As String, ByRef toptext As String, ByRef Fcr As CountryLookup.ProjectModel) As Double
         Dim activeLayer As Double
         Dim n As Integer
         Dim nlayers As Integer = LEM.Nlayers()
@@ -15,8 +15,8 @@ Partial Friend Module WallStressCalculator
         For islayer = 1 To nlayers
             EL_junction(islayer) = LEM.Layers(islayer).EL
         Next
-        Dim backFillHeight As Double = SurfaceCalculations.Y_SurfaceGeneral(islice, YYC, project, Fcr)
-        Dim PHEL_water As Double = FlowBoundaryHelpers.Water_EL(islice, YYC, project, iwater, project.Walls(0).Stages(islice))
+        Dim backFillHeight As Double = SurfaceCalculations.Y_SurfaceGeneral(islice, YYC, section, Fcr)
+        Dim PHEL_water As Double = FlowBoundaryHelpers.Water_EL(islice, YYC, section, iwater, section.Walls(0).Stages(islice))
 
         If nlayers = 1 Then
             If PHEL_water < EL_junction(1) Then
@@ -61,14 +61,14 @@ Partial Friend Module WallStressCalculator
         ReDim Ka(0 To nlayers)
         Dim Ytoplimit As Double = backFillHeight
         Dim Ybottomlimit As Double = Ydatum
-        project.GetNumberOfStages()
+        section.GetNumberOfStages()
         EL_junction(1) = Math.Max(EL_junction(1), backFillHeight)
         If nlayers > 1 Then
             For n = 1 To nlayers - 1
                 Dim Ybottom As Double = Math.Max(Ybottomlimit, EL_junction(n + 1))
                 If EL_junction(n) > Ybottomlimit And Ybottom < Ytoplimit Then
                     searchmsg = searchmsg & toptext & toptext & "-----" & strSoilLayer & n & ": " & strTopLevel & EL_junction(n) & strDmblTab & strDmblTab & strBottomLevel & Ybottom & vbCrLf
-                    activeLayer = Fhorizontal_VsliceSoilWedgeAnalysis(0, XYC, islice, YYC, Ybottom, 42, LEM, allnv, allXYC, project, NoOfVertLines, dxok, NoOfSearches, showsearchcircles, areaCriteria, Hsl, Xleftlim, Xrightlim, showFailSurfacesOnBase, Fcr)
+                    activeLayer = Fhorizontal_VsliceSoilWedgeAnalysis(0, XYC, islice, YYC, Ybottom, 42, LEM, allnv, allXYC, section, NoOfVertLines, dxok, NoOfSearches, showsearchcircles, areaCriteria, Hsl, Xleftlim, Xrightlim, showFailSurfacesOnBase, Fcr)
                     Ka(n) = activeLayer
                     searchmsg = searchmsg & toptext & toptext & "-----" & strSoilLayer & n & ": " & strTopLevel & " = " & Math.Round(Ka(n), 2) & vbCrLf
                 End If
@@ -78,7 +78,7 @@ Partial Friend Module WallStressCalculator
         Dim Ybottom1 As Double = Ybottomlimit
         If EL_junction(n) > Ybottomlimit And Ybottom1 < Ytoplimit Then
             searchmsg = searchmsg & toptext & toptext & "-----" & strSoilLayer & n & ": " & strMXbbmblParen & Ytoplimit & ": " & strTopLevel & EL_junction(n) & strDmblTab & strDmblTab & strBottomLevel & Ybottomlimit & vbCrLf
-            activeLayer = Fhorizontal_VsliceSoilWedgeAnalysis(0, XYC, islice, YYC, Ydatum, 42, LEM, allnv, allXYC, project, NoOfVertLines, dxok, NoOfSearches, showsearchcircles, areaCriteria, Hsl, Xleftlim, Xrightlim, showFailSurfacesOnBase, Fcr)
+            activeLayer = Fhorizontal_VsliceSoilWedgeAnalysis(0, XYC, islice, YYC, Ydatum, 42, LEM, allnv, allXYC, section, NoOfVertLines, dxok, NoOfSearches, showsearchcircles, areaCriteria, Hsl, Xleftlim, Xrightlim, showFailSurfacesOnBase, Fcr)
             Ka(n) = activeLayer
             searchmsg = searchmsg & toptext & toptext & "-----" & strSoilLayer & n & ": " & strTopLevel & " = " & Math.Round(Ka(n), 2) & vbCrLf
         End If
@@ -116,13 +116,13 @@ Partial Friend Module WallStressCalculator
 
             If wedgeArea(n) > d0 AndAlso EL_junction(n) > Ybottomlimit And EL_junction(n + 1) <= Ytoplimit Then
                 midY = 0.5 * (EL_junction(n) + EL_junction(n + 1))
-                ulc = UnitConversions.SoilAt_XYZ_BASE(islice, YYC, midY, project, LEM, allnv, allXYC, True, False, False, Fcr, d0)
+                ulc = UnitConversions.SoilAt_XYZ_BASE(islice, YYC, midY, section, LEM, allnv, allXYC, True, False, False, Fcr, d0)
                 Ytop = Math.Min(EL_junction(n), Ytoplimit)
                 Ybot = Math.Max(EL_junction(n + 1), Ybottomlimit)
-                uls = FlowBoundaryHelpers.Water_UatXYZ(islice, project, YYC, Ytop, d0, project.ProjectInfo)
-                uls1 = FlowBoundaryHelpers.Water_UatXYZ(islice, project, YYC, Ybot, d0, project.ProjectInfo)
-                PDf1 = SurfaceCalculations.SVE(Fcr.Slabs, islice, YYC, Ytop, FSm1, uls, LEM, False, project.ProjectInfo.UnitSystem, allnv, project, False, Hsl, allXYC, False, Fcr)
-                PDf2 = SurfaceCalculations.SVE(Fcr.Slabs, islice, YYC, Ybot, FSm1, uls1, LEM, False, project.ProjectInfo.UnitSystem, allnv, project, False, Hsl, allXYC, False, Fcr)
+                uls = FlowBoundaryHelpers.Water_UatXYZ(islice, section, YYC, Ytop, d0, section.ProjectInfo)
+                uls1 = FlowBoundaryHelpers.Water_UatXYZ(islice, section, YYC, Ybot, d0, section.ProjectInfo)
+                PDf1 = SurfaceCalculations.SVE(Fcr.Slabs, islice, YYC, Ytop, FSm1, uls, LEM, False, section.ProjectInfo.UnitSystem, allnv, section, False, Hsl, allXYC, False, Fcr)
+                PDf2 = SurfaceCalculations.SVE(Fcr.Slabs, islice, YYC, Ybot, FSm1, uls1, LEM, False, section.ProjectInfo.UnitSystem, allnv, section, False, Hsl, allXYC, False, Fcr)
                 pdf_total = PDf1 + PDf2
                 quadB = u1 * ulc.Cohesion
                 denom = u2 * wedgeArea(n) / Math.Abs(Ytop - Ybot)
@@ -231,7 +231,7 @@ Partial Friend Module WallStressCalculator
         Return dummy_value * Wall_Width
     End Function
 
-    Public Function RT_Wall_SectionW_NET(ByRef aSP As WallData, ByRef Wall_Width As Double, ByRef XYBottom As Double, ByVal TopAboveWater As Boolean, ByVal usegd As Integer, ByVal xs_gwlevel As Double, ByVal gsat As Double, ByVal gd As Double, ByRef stage As StageListHelpers.StageSettings, ByRef boring As BoringHelpers.Boring, ByRef wall As WallAnalysis.RetainingWall, ByVal uselocalK As Boolean, ByVal Kiuse As Integer, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef project As SummaryTableBuilder.DesignSection, ByRef allRTLines As CountryLookup.ProjectModel) As Double
+    Public Function RT_Wall_SectionW_NET(ByRef aSP As WallData, ByRef Wall_Width As Double, ByRef XYBottom As Double, ByVal TopAboveWater As Boolean, ByVal usegd As Integer, ByVal xs_gwlevel As Double, ByVal gsat As Double, ByVal gd As Double, ByRef stage As StageListHelpers.StageSettings, ByRef boring As BoringHelpers.Boring, ByRef wall As WallAnalysis.RetainingWall, ByVal uselocalK As Boolean, ByVal Kiuse As Integer, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef section As SummaryTableBuilder.DesignSection, ByRef allRTLines As CountryLookup.ProjectModel) As Double
         Dim Yint_arr() As Double
         Dim dummy_value As Double
         Dim InterFound As Boolean
@@ -267,8 +267,8 @@ Partial Friend Module WallStressCalculator
             If Yint_arr.GetUpperBound(0) > 0 Then
                 For n = 0 To Yint_arr.GetUpperBound(0) Step 2
                     dummy_value_N += Math.Abs(Yint_arr(n + 1) - Yint_arr(n)) * Wall_Width
-                    RT_yN = SVE_RTneutral(usegd, XYBottom, Yint_arr(n), gsat, d0, stage, boring, wall, True, Kiuse, allnv, project, aSP, allRTLines)
-                    RT_yNp1 = SVE_RTneutral(usegd, XYBottom, Yint_arr(n + 1), gsat, d0, stage, boring, wall, True, Kiuse, allnv, project, aSP, allRTLines)
+                    RT_yN = SVE_RTneutral(usegd, XYBottom, Yint_arr(n), gsat, d0, stage, boring, wall, True, Kiuse, allnv, section, aSP, allRTLines)
+                    RT_yNp1 = SVE_RTneutral(usegd, XYBottom, Yint_arr(n + 1), gsat, d0, stage, boring, wall, True, Kiuse, allnv, section, aSP, allRTLines)
                     dummy_value_N -= (Math.Abs(RT_yNp1 - RT_yN)) 'uplift water pressure along rt line is not positive into the soil mass
                 Next
             End If
@@ -277,7 +277,7 @@ Partial Friend Module WallStressCalculator
         Return dummy_value
     End Function
 
-    Public Function SVE_RTneutral(ByVal usegd As Integer, ByVal XYC As Double, ByVal XYBottom As Double, ByVal DENSITYTOP As Double, ByVal pore_water_force As Double, ByRef stage As StageListHelpers.StageSettings, ByRef boring As BoringHelpers.Boring, ByRef wall As WallAnalysis.RetainingWall, ByVal iswaterdefined As Boolean, ByVal Kiuse As Integer, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef project As SummaryTableBuilder.DesignSection, ByRef slice As WallData, ByRef allRTLines As CountryLookup.ProjectModel) As Double
+    Public Function SVE_RTneutral(ByVal usegd As Integer, ByVal XYC As Double, ByVal XYBottom As Double, ByVal DENSITYTOP As Double, ByVal pore_water_force As Double, ByRef stage As StageListHelpers.StageSettings, ByRef boring As BoringHelpers.Boring, ByRef wall As WallAnalysis.RetainingWall, ByVal iswaterdefined As Boolean, ByVal Kiuse As Integer, ByRef allnv As List(Of EarthPressure.SoilLayer2), ByRef section As SummaryTableBuilder.DesignSection, ByRef slice As WallData, ByRef allRTLines As CountryLookup.ProjectModel) As Double
         Dim N_w As Integer
         Dim denom As Double, nPorewater_EL As Double
         Dim dummy_value As Double
@@ -287,7 +287,7 @@ Partial Friend Module WallStressCalculator
         denom = 86
         Select Case Kiuse
             Case 1 : denom = 86
-            Case Is >= 2 : denom = WorkHandler.g / project.ProjectInfo.v
+            Case Is >= 2 : denom = WorkHandler.g / section.ProjectInfo.v
         End Select
 
         nlayers0Pw = boring.Nlayers()
@@ -357,7 +357,7 @@ Partial Friend Module WallStressCalculator
             End If
         End If
         If iswaterdefined Then
-            If DENSITYTOP > nPorewater_EL Then dummy_value = dummy_value + (DENSITYTOP - nPorewater_EL) * project.Walls(0).Anchorage.g / denom
+            If DENSITYTOP > nPorewater_EL Then dummy_value = dummy_value + (DENSITYTOP - nPorewater_EL) * section.Walls(0).Anchorage.g / denom
         End If
         Return dummy_value
     End Function

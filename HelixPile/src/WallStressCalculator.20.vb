@@ -3,7 +3,7 @@ Partial Module WallStressCalculator
     Public Function RT_Wall_BearingCapacity_qU(ByVal WallIndex As Integer, ByRef x As Double, ByRef B As Double, ByRef y As Double,
                                              ByVal Side As Double, ByRef Wall As WallAnalysis.RetainingWall, ByRef XSec As WallData, ByVal R As Double, ByVal EQ_GroundWater As Boolean, ByVal EQ_Surcharge As Boolean,
                                              ByRef Stage As StageListHelpers.StageSettings, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Borings As List(Of EarthPressure.SoilLayer2),
-                                             ByRef BaseBoring As BoringHelpers.Boring, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef Project As SummaryTableBuilder.DesignSection,
+                                             ByRef BaseBoring As BoringHelpers.Boring, ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef designSection As SummaryTableBuilder.DesignSection,
                                              ByRef Units As Integer, ByRef Repeat As Boolean, ByRef Balanced As Boolean,
                                              ByRef Qn As Double, ByRef KM As Double, ByRef Solver As WallAnalysis.WallSolver, ByRef OutreachEarthq As Double, ByRef IR As Double,
                                              ByRef Log As FileUtilities.LogFile, ByRef Model As CountryLookup.ProjectModel, ByRef Report As FormulaFormatting.FractionBuilder) As Object
@@ -49,12 +49,12 @@ Partial Module WallStressCalculator
         End If
         WL = FlowBoundaryHelpers.Y_water(WallIndex, Stage.WaterData, L, Wall.X)
 
-        U = FlowBoundaryHelpers.Water_UatXYZ(WallIndex, Options, Wall, Stage, Stage, L, y, BinaryResources.GetDouble(8), Units, Project.ProjectInfo, Project, Solver, Model)
+        U = FlowBoundaryHelpers.Water_UatXYZ(WallIndex, Options, Wall, Stage, Stage, L, y, BinaryResources.GetDouble(8), Units, designSection.ProjectInfo, designSection, Solver, Model)
 
         If Balanced = True Then
-            Project.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(WallIndex, L, Project, TempBoring, Borings, Model)
+            designSection.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(WallIndex, L, designSection, TempBoring, Borings, Model)
         End If
-        T = SurfaceCalculations.SVE(Model.Slabs, WallIndex, L, y, WL, U, Stage, TempBoring, Wall, BinaryResources.GetInt(1) <> 0, Units, Borings, Project, XSec, BinaryResources.GetInt(1) <> 0, Codes, BinaryResources.GetInt(1) <> 0, Model)
+        T = SurfaceCalculations.SVE(Model.Slabs, WallIndex, L, y, WL, U, Stage, TempBoring, Wall, BinaryResources.GetInt(1) <> 0, Units, Borings, designSection, XSec, BinaryResources.GetInt(1) <> 0, Codes, BinaryResources.GetInt(1) <> 0, Model)
         WLAtEnd = SurfaceCalculations.Y_Surface(WallIndex, L, Stage, Wall, XSec, Model) - y
         WLAtEnd = Math.Round(WLAtEnd, BinaryResources.GetInt(21))
         If WLAtEnd < BinaryResources.GetDouble(8) Then
@@ -63,16 +63,16 @@ Partial Module WallStressCalculator
             If T < BinaryResources.GetDouble(8) And U > BinaryResources.GetDouble(8) Then
                 T = U + T
             End If
-            U = FlowBoundaryHelpers.Water_UatXYZ(WallIndex, Options, Wall, Stage, Stage, L, y - B, BinaryResources.GetDouble(8), Units, Project.ProjectInfo, Project, Solver, Model)
+            U = FlowBoundaryHelpers.Water_UatXYZ(WallIndex, Options, Wall, Stage, Stage, L, y - B, BinaryResources.GetDouble(8), Units, designSection.ProjectInfo, designSection, Solver, Model)
 
-            TAtEnd = (SurfaceCalculations.SVE(Model.Slabs, WallIndex, L, y - B, WL, U, Stage, TempBoring, Wall, BinaryResources.GetInt(0) <> 0, Units, Borings, Project, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, Codes, BinaryResources.GetInt(1) <> 0, Model) - T) / B
+            TAtEnd = (SurfaceCalculations.SVE(Model.Slabs, WallIndex, L, y - B, WL, U, Stage, TempBoring, Wall, BinaryResources.GetInt(0) <> 0, Units, Borings, designSection, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, Codes, BinaryResources.GetInt(1) <> 0, Model) - T) / B
             Maxqi = BinaryResources.GetDouble(97)
 
             If Balanced = True Then
-                Project.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(WallIndex, x, Project, TempBoring, Borings, Model)
+                designSection.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(WallIndex, x, designSection, TempBoring, Borings, Model)
             End If
             BelowGradeEarthq = y - BinaryResources.GetDouble(240)
-            SoilEarthq = UnitConversions.SoilAt_XYZ(WallIndex, x, BelowGradeEarthq, Stage, TempBoring, Wall, Borings, Codes, BinaryResources.GetInt(1) <> 0, Project, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Model.Slabs, Model, BinaryResources.GetDouble(8))
+            SoilEarthq = UnitConversions.SoilAt_XYZ(WallIndex, x, BelowGradeEarthq, Stage, TempBoring, Wall, Borings, Codes, BinaryResources.GetInt(1) <> 0, designSection, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Model.Slabs, Model, BinaryResources.GetDouble(8))
 
             VerticalEffectiveStress += GeometryHelpers.ToRadians(SoilEarthq.FrictionAngle)
             cSlope += SoilEarthq.Cohesion
@@ -81,7 +81,7 @@ Partial Module WallStressCalculator
 
                 BelowGradeEarthq = y - B * C2 / Maxqi
 
-                SoilEarthq = UnitConversions.SoilAt_XYZ(WallIndex, x, BelowGradeEarthq, Stage, TempBoring, Wall, Borings, Codes, BinaryResources.GetInt(1) <> 0, Project, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Model.Slabs, Model, BinaryResources.GetDouble(8))
+                SoilEarthq = UnitConversions.SoilAt_XYZ(WallIndex, x, BelowGradeEarthq, Stage, TempBoring, Wall, Borings, Codes, BinaryResources.GetInt(1) <> 0, designSection, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Model.Slabs, Model, BinaryResources.GetDouble(8))
 
                 VerticalEffectiveStress += GeometryHelpers.ToRadians(SoilEarthq.FrictionAngle)
 
@@ -90,15 +90,15 @@ Partial Module WallStressCalculator
 
             Select Case Units
                 Case BinaryResources.GetInt(0) : cSlope = cSlope / BinaryResources.GetDouble(86)
-                Case Is >= BinaryResources.GetInt(3) : cSlope = cSlope * Project.ProjectInfo.CohesionFactor
+                Case Is >= BinaryResources.GetInt(3) : cSlope = cSlope * designSection.ProjectInfo.CohesionFactor
             End Select
             cSlope = cSlope / (Maxqi + BinaryResources.GetDouble(9))
             VerticalEffectiveStress = VerticalEffectiveStress / (Maxqi + BinaryResources.GetDouble(9))
 
-            Report.Add_SimpleEqual(TextDecoder.Decode("", 57877), TextDecoder.Decode("", 58269), CStr(Math.Round(cSlope, Project.ProjectInfo.Decimals + BinaryResources.GetInt(0))), Project.ProjectInfo.StressUnit)
+            Report.Add_SimpleEqual(TextDecoder.Decode("", 57877), TextDecoder.Decode("", 58269), CStr(Math.Round(cSlope, designSection.ProjectInfo.Decimals + BinaryResources.GetInt(0))), designSection.ProjectInfo.StressUnit)
             Report.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 58269), CStr(Math.Round(GeometryHelpers.DEG(VerticalEffectiveStress), BinaryResources.GetInt(3))), TextDecoder.Decode("", 62516))
             VerticalEffectiveStress = GeometryHelpers.DEG(VerticalEffectiveStress)
-            Report.Add_SimpleEqual(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 58269), CStr(Math.Round(TAtEnd, Project.ProjectInfo.Decimals + BinaryResources.GetInt(3))), Project.ProjectInfo.UnitLabel & TextDecoder.Decode("", 61674) & Project.ProjectInfo.LengthUnit & TextDecoder.Decode("", 59269))
+            Report.Add_SimpleEqual(GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 58269), CStr(Math.Round(TAtEnd, designSection.ProjectInfo.Decimals + BinaryResources.GetInt(3))), designSection.ProjectInfo.UnitLabel & TextDecoder.Decode("", 61674) & designSection.ProjectInfo.LengthUnit & TextDecoder.Decode("", 59269))
 
             Foot = New FootingModule.Footing(BinaryResources.GetInt(1) <> 0)
             cA = Calc_RT_Wall_cACotPHI(WallIndex, XSec, Stage, BinaryResources.GetInt(1) <> 0, Wall, Report)
@@ -182,7 +182,7 @@ Partial Module WallStressCalculator
     End Function
 
     'THIS SUB CALCULATES PILE REACTIONS
-    Public Sub Calculate_PierType_SupportReactions(ByRef StageIndex As Integer, ByRef XSec As WallData, ByRef Wall As WallAnalysis.RetainingWall, ByRef Project As SummaryTableBuilder.DesignSection, ByRef Stage As StageListHelpers.StageSettings, ByRef BaseBoring As BoringHelpers.Boring, ByRef Borings As List(Of EarthPressure.SoilLayer2), ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef S As List(Of SoilReinforcement.Support), ByRef PierMoment As Double, ByRef PierULoad As Double, ByRef PierHLoad As Double, ByRef PierDeflection As Double, ByRef HeadFixity As Integer, ByRef WallIndex As Integer, ByRef Units As Integer, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef R As Double, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Log As FileUtilities.LogFile, ByRef Model As CountryLookup.ProjectModel)
+    Public Sub Calculate_PierType_SupportReactions(ByRef StageIndex As Integer, ByRef XSec As WallData, ByRef Wall As WallAnalysis.RetainingWall, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Stage As StageListHelpers.StageSettings, ByRef BaseBoring As BoringHelpers.Boring, ByRef Borings As List(Of EarthPressure.SoilLayer2), ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef S As List(Of SoilReinforcement.Support), ByRef PierMoment As Double, ByRef PierULoad As Double, ByRef PierHLoad As Double, ByRef PierDeflection As Double, ByRef HeadFixity As Integer, ByRef WallIndex As Integer, ByRef Units As Integer, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef R As Double, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Log As FileUtilities.LogFile, ByRef Model As CountryLookup.ProjectModel)
 
         Dim i As Integer
         Dim dB As Double
@@ -232,12 +232,12 @@ Partial Module WallStressCalculator
         For i = BinaryResources.GetInt(1) To dD Step BinaryResources.GetInt(0)
             S(PSB(i)).AxialForces(StageIndex) = FXt(i) : S(PSB(i)).FxST(StageIndex) = FXt(i) : S(PSB(i)).ResultsExist(StageIndex) = BinaryResources.GetInt(0) <> 0
         Next i
-        R = Calculate_PierType_LateralPileLoads(StageIndex, HeadFixity, XSec, Wall, S, Project, Stage, PSB, XC, FXt, BaseBoring, Borings, Codes, PierHLoad, PierDeflection, Units, Options, Repeat, Solver, Model)
+        R = Calculate_PierType_LateralPileLoads(StageIndex, HeadFixity, XSec, Wall, S, designSection, Stage, PSB, XC, FXt, BaseBoring, Borings, Codes, PierHLoad, PierDeflection, Units, Options, Repeat, Solver, Model)
 
         If Units = BinaryResources.GetInt(0) Then
             PierDeflection = PierDeflection * BinaryResources.GetDouble(95)
         ElseIf Units >= BinaryResources.GetInt(3) Then
-            PierDeflection = PierDeflection * Project.ProjectInfo.LengthFactor
+            PierDeflection = PierDeflection * designSection.ProjectInfo.LengthFactor
         End If
 
         For i = BinaryResources.GetInt(1) To Solver.DisplacementDx.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -249,7 +249,7 @@ Partial Module WallStressCalculator
             Dim Tension As Boolean
             Dim Compression As Boolean
             If FXt(i) < BinaryResources.GetDouble(8) Then Tension = BinaryResources.GetInt(0) <> 0 : Compression = BinaryResources.GetInt(1) <> 0 Else Tension = BinaryResources.GetInt(1) <> 0 : Compression = BinaryResources.GetInt(0) <> 0
-            dB = PileAnalysis.PILE_FindAxialCapacity(StageIndex, S(PSB(i)), XSec.NodeY(BinaryResources.GetInt(1)), BaseBoring, Wall, Stage, Options, Borings, Codes, BinaryResources.GetInt(37), Project, LimitSkinFriction, SkinFactor, Compression, Units, XSec, PileAnalysis.PileSettingsList(BinaryResources.GetInt(1)), Repeat, Solver, Log, Model)
+            dB = PileAnalysis.PILE_FindAxialCapacity(StageIndex, S(PSB(i)), XSec.NodeY(BinaryResources.GetInt(1)), BaseBoring, Wall, Stage, Options, Borings, Codes, BinaryResources.GetInt(37), designSection, LimitSkinFriction, SkinFactor, Compression, Units, XSec, PileAnalysis.PileSettingsList(BinaryResources.GetInt(1)), Repeat, Solver, Log, Model)
             If Tension = True Then dB *= PileAnalysis.PileSettingsList(BinaryResources.GetInt(1)).TensionRP / BinaryResources.GetDouble(88)
             S(PSB(i)).PultGEO(StageIndex) = dB : S(PSB(i)).PallGEO(StageIndex) = S(PSB(i)).PultGEO(StageIndex) / FSallow
         Next i
@@ -265,7 +265,7 @@ Partial Module WallStressCalculator
 
     End Sub
 
-    Public Function Calculate_PierType_LateralPileLoads(ByRef StageIndex As Integer, ByRef Fixity As Integer, ByRef XSec As WallData, ByRef Wall As WallAnalysis.RetainingWall, ByRef S As List(Of SoilReinforcement.Support), ByRef Project As SummaryTableBuilder.DesignSection, ByRef Stage As StageListHelpers.StageSettings, ByRef PsB() As Integer, ByRef Angles As Double(), ByRef AxialLoads As Double(), ByRef BaseBoring As BoringHelpers.Boring, ByRef Borings As List(Of EarthPressure.SoilLayer2), ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef HLoad As Double, ByRef Deflection As Double, ByRef Units As Integer, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Model As CountryLookup.ProjectModel) As Double
+    Public Function Calculate_PierType_LateralPileLoads(ByRef StageIndex As Integer, ByRef Fixity As Integer, ByRef XSec As WallData, ByRef Wall As WallAnalysis.RetainingWall, ByRef S As List(Of SoilReinforcement.Support), ByRef designSection As SummaryTableBuilder.DesignSection, ByRef Stage As StageListHelpers.StageSettings, ByRef PsB() As Integer, ByRef Angles As Double(), ByRef AxialLoads As Double(), ByRef BaseBoring As BoringHelpers.Boring, ByRef Borings As List(Of EarthPressure.SoilLayer2), ByRef Codes As SoilCodeDefaults.SoilCodeSet, ByRef HLoad As Double, ByRef Deflection As Double, ByRef Units As Integer, ByRef Options As FlowBoundaryHelpers.AnalysisOptions, ByRef Repeat As Boolean, ByRef Solver As WallAnalysis.WallSolver, ByRef Model As CountryLookup.ProjectModel) As Double
 
         'THIS FUNCTION CALCULATES THE LATERAL FORCES ON PILES
 
@@ -294,7 +294,7 @@ Partial Module WallStressCalculator
             d2(i) = Math.Max(d2(i), BinaryResources.GetDouble(16)) : dC1(i) = S(PsB(i)).BaseOffset : Width(i) = S(PsB(i)).Spacing : ZP(i) = dD - Math.Min(d2(i), BinaryResources.GetDouble(95) * dE(i))
         Next i
         For i = BinaryResources.GetInt(1) To dC Step BinaryResources.GetInt(0)
-            [Mod](i) = PileAnalysis.Find_SubgradeModulusAlongVerticalLine(StageIndex, Project, Borings, BaseBoring, Stage, Options, dC1(i), dD - BinaryResources.GetDouble(241), ZP(i), Wall, Codes, BinaryResources.GetDouble(318), dE(i), Units, Repeat, Solver, Model)
+            [Mod](i) = PileAnalysis.Find_SubgradeModulusAlongVerticalLine(StageIndex, designSection, Borings, BaseBoring, Stage, Options, dC1(i), dD - BinaryResources.GetDouble(241), ZP(i), Wall, Codes, BinaryResources.GetDouble(318), dE(i), Units, Repeat, Solver, Model)
         Next i
         PileAnalysis.DM7_LateralPileAnalysis(Fixity, dC1, d2, Width, [Mod], HLoad, PSE, dE, dF, dA1, dB, Units, PZ, CP, MO)
         Deflection = MO
@@ -308,11 +308,11 @@ Partial Module WallStressCalculator
         Dim KA As Double
         For i = BinaryResources.GetInt(1) To dC Step BinaryResources.GetInt(0)
 
-            VF(i) = PileAnalysis.PileStressCheck_STR(StageIndex, S(PsB(i)), CP(i), AxialLoads(i), Project, Units, BinaryResources.GetInt(0) <> 0, PsB(i), Model)
+            VF(i) = PileAnalysis.PileStressCheck_STR(StageIndex, S(PsB(i)), CP(i), AxialLoads(i), designSection, Units, BinaryResources.GetInt(0) <> 0, PsB(i), Model)
 
             If VF(i) > KK Then KK = VF(i) : KA = i
         Next
-        MW = PileAnalysis.PileStressCheck_FindMallow(StageIndex, S(PsB(CInt(KA))), Model.Corners, CP(CInt(KA)), AxialLoads(CInt(KA)), Project, Units, PsB(CInt(KA)), Model)
+        MW = PileAnalysis.PileStressCheck_FindMallow(StageIndex, S(PsB(CInt(KA))), Model.Corners, CP(CInt(KA)), AxialLoads(CInt(KA)), designSection, Units, PsB(CInt(KA)), Model)
         Dim SC As Double
         ReDim XX(dC + BinaryResources.GetInt(0) - 1)
         If CP(CInt(KA)) <> BinaryResources.GetDouble(8) Then SC = Math.Abs(MW / CP(CInt(KA)))

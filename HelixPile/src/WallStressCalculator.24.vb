@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 
 Partial Module WallStressCalculator
-    Public Sub Draw_RetainingWall(ByRef gr As Graphics, ByRef grid As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, wall As WallData, ByRef showReinforcement As Boolean, res As Integer, ByRef options As ProjectInfoHelper.ProjectInfo2, ByRef isActive As Boolean, ByRef showDimensions As Boolean, ByRef yLimit1 As Double, ByRef yLimit2 As Double, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef anchors As MOD_Helical.Helical_Anchor(), ByRef drawItems As List(Of Object), Optional stageIndex As Integer = 0, Optional project As SummaryTableBuilder.DesignSection = Nothing, Optional levelIndex As Integer = 0, Optional GetThisWalllevelMaxInfill As Double = 0)
+    Public Sub Draw_RetainingWall(ByRef gr As Graphics, ByRef grid As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, wall As WallData, ByRef showReinforcement As Boolean, res As Integer, ByRef options As ProjectInfoHelper.ProjectInfo2, ByRef isActive As Boolean, ByRef showDimensions As Boolean, ByRef yLimit1 As Double, ByRef yLimit2 As Double, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef anchors As MOD_Helical.Helical_Anchor(), ByRef drawItems As List(Of Object), Optional stageIndex As Integer = 0, Optional designSection As SummaryTableBuilder.DesignSection = Nothing, Optional levelIndex As Integer = 0, Optional GetThisWalllevelMaxInfill As Double = 0)
         Dim bu As Integer, nextIdx As Integer, Point1X As Integer, Point1Y As Integer
         Dim Point2X As Integer, Point2Y As Integer
         Dim p1 As New Pen(Color.Black)
@@ -81,25 +81,25 @@ Partial Module WallStressCalculator
 
         If wall.GeneralType = WKT.Retaining_Walls_Infill AndAlso wall.InfillZones.Count > 0 Then
             Dim offsetX As Double = 0
-            If levelIndex < 0 = False And Not project Is Nothing Then offsetX = project.Walls(levelIndex).MyWall.X
-            If Not project Is Nothing And levelIndex < 0 = False Then
-                If project.Walls(levelIndex).Stages(stageIndex).fa Then
-                    Draw_RetainingWallInfillZones(gr, grid, X0, Y0, wall, showDimensions, yLimit1, yLimit2, stageIndex, offsetX, soils, project, levelIndex)
+            If levelIndex < 0 = False And Not designSection Is Nothing Then offsetX = designSection.Walls(levelIndex).MyWall.X
+            If Not designSection Is Nothing And levelIndex < 0 = False Then
+                If designSection.Walls(levelIndex).Stages(stageIndex).fa Then
+                    Draw_RetainingWallInfillZones(gr, grid, X0, Y0, wall, showDimensions, yLimit1, yLimit2, stageIndex, offsetX, soils, designSection, levelIndex)
                 End If
             Else
                 offsetX = GetThisWalllevelMaxInfill
-                Draw_RetainingWallInfillZones(gr, grid, X0, Y0, wall, showDimensions, yLimit1, yLimit2, stageIndex, offsetX, soils, project, levelIndex)
+                Draw_RetainingWallInfillZones(gr, grid, X0, Y0, wall, showDimensions, yLimit1, yLimit2, stageIndex, offsetX, soils, designSection, levelIndex)
             End If
         End If
 
         If wall.Galleries.Count > 0 Then
             Dim offsetX As Double = 0
-            If levelIndex < 0 = False And Not project Is Nothing Then offsetX = project.Walls(levelIndex).MyWall.X
+            If levelIndex < 0 = False And Not designSection Is Nothing Then offsetX = designSection.Walls(levelIndex).MyWall.X
             Draw_RetainingDrainageGalleries(gr, grid, X0, Y0, wall, offsetX)
         End If
     End Sub
 
-    Public Sub Draw_RetainingWallInfillZones(ByRef gr As Graphics, ByRef grid As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, wall As WallData, ByRef showDimensions As Boolean, ByRef yLimit1 As Double, ByRef yLimit2 As Double, ByRef stageIndex As Integer, ByRef MaxX As Double, ByRef soils As List(Of EarthPressure.SoilLayer2), Optional project As SummaryTableBuilder.DesignSection = Nothing, Optional levelIndex As Integer = 0)
+    Public Sub Draw_RetainingWallInfillZones(ByRef gr As Graphics, ByRef grid As GraphDrawing2.GraphSettings, ByVal X0 As Double, ByVal Y0 As Double, wall As WallData, ByRef showDimensions As Boolean, ByRef yLimit1 As Double, ByRef yLimit2 As Double, ByRef stageIndex As Integer, ByRef MaxX As Double, ByRef soils As List(Of EarthPressure.SoilLayer2), Optional designSection As SummaryTableBuilder.DesignSection = Nothing, Optional levelIndex As Integer = 0)
         Dim yCut = 0.5 * (yLimit1 + yLimit2)
         Dim yBase = wall.NodeY(0)
         Dim yTop As Double = Array_FindMax(wall.NodeY)
@@ -111,8 +111,8 @@ Partial Module WallStressCalculator
 
         Dim wY As Double
         'get the water level once
-        If Not project Is Nothing Then
-            wY = Math.Min(project.Walls(levelIndex).Stages(stageIndex).WaterData.Z, project.Walls(levelIndex).Stages(stageIndex).WaterData.PrimaryValue)
+        If Not designSection Is Nothing Then
+            wY = Math.Min(designSection.Walls(levelIndex).Stages(stageIndex).WaterData.Z, designSection.Walls(levelIndex).Stages(stageIndex).WaterData.PrimaryValue)
         End If
 
 
@@ -166,9 +166,9 @@ Partial Module WallStressCalculator
                         End If
                         gr.DrawRectangle(Pens.Black, R3)
                         'draw water level if it exists
-                        If Not project Is Nothing Then
-                            If project.Walls(0).Stages(stageIndex).WaterData.UseWaterLine Then
-                                wY = FlowBoundaryHelpers.Y_water(stageIndex, project.Walls(0).Stages(stageIndex).WaterData, 0.5 * (crossings(bu) + crossings(bu + 1)), project.Walls(levelIndex).MyWall.X)
+                        If Not designSection Is Nothing Then
+                            If designSection.Walls(0).Stages(stageIndex).WaterData.UseWaterLine Then
+                                wY = FlowBoundaryHelpers.Y_water(stageIndex, designSection.Walls(0).Stages(stageIndex).WaterData, 0.5 * (crossings(bu) + crossings(bu + 1)), designSection.Walls(levelIndex).MyWall.X)
                             End If
                             If wY <= eFill = True And wY > Bot1 Then
                                 Dim waterY = CInt(Y0 + (grid.Ymax - wY) * grid.YScale)

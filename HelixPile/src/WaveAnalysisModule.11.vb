@@ -10,44 +10,44 @@ Partial Module WaveAnalysisModule
         ''' <summary>
         ''' Calculate Overtop Overtoppage flow.
         ''' </summary>
-        Public Function OvertopFlowRate(ByRef stageIndex As Integer, ByRef project As SummaryTableBuilder.DesignSection, ByRef rgi As WallAnalysis.WallSolver, ByRef ddd As Double, ByRef z1 As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef def As Integer, ByRef ok As Integer, ByRef Overtopautonomic As CountryLookup.ProjectModel) As Double
+        Public Function OvertopFlowRate(ByRef stageIndex As Integer, ByRef designSection As SummaryTableBuilder.DesignSection, ByRef rgi As WallAnalysis.WallSolver, ByRef ddd As Double, ByRef z1 As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef def As Integer, ByRef ok As Integer, ByRef Overtopautonomic As CountryLookup.ProjectModel) As Double
             ok = BinaryResources.GetInt(1)
             If EuroTopEquation <= BinaryResources.GetInt(1) Then Return BinaryResources.GetDouble(3)
             report.Add_SimpleText("*************************************************************************************")
 
 
-            Dim rgi1 = project.Stages(stageIndex)
+            Dim rgi1 = designSection.Stages(stageIndex)
             Dim s As Double = SurfaceCalculations.Y_SurfaceNoWalls(rgi.ForceAg, rgi1)
             Dim r As Double = rgi.RES.Top
             Dim rdtop As Double = ddd - s
             Dim DVtop As Double = ddd - z1
-            report.Add_SimpleEqual("$", "Driving Head above surface top", Math.Round(rdtop, BinaryResources.GetInt(2)), project.ProjectInfo.pan & "m")
-            report.Add_SimpleEqual("Hs", "Driving Head above surface top", Math.Round(rdtop, BinaryResources.GetInt(2)), project.ProjectInfo.pan & "m")
+            report.Add_SimpleEqual("$", "Driving Head above surface top", Math.Round(rdtop, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan & "m")
+            report.Add_SimpleEqual("Hs", "Driving Head above surface top", Math.Round(rdtop, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan & "m")
 
             GeometryHelpers.ToRadians(BETA)
             Dim bermheight As Double, Bt As Double, google As Double
-            Return_BermHeightAndBaseWidth(rgi1, def, bermheight, google, Bt, project.ProjectInfo, stageIndex, rgi.RES.x)
-            report.Add_SimpleEqual("Br", "Berm Height", Math.Round(bermheight, BinaryResources.GetInt(2)), project.ProjectInfo.pan & "m")
-            report.Add_SimpleEqual("Bt", "Berm Height", Math.Round(Bt, BinaryResources.GetInt(2)), project.ProjectInfo.pan & "m")
+            Return_BermHeightAndBaseWidth(rgi1, def, bermheight, google, Bt, designSection.ProjectInfo, stageIndex, rgi.RES.x)
+            report.Add_SimpleEqual("Br", "Berm Height", Math.Round(bermheight, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan & "m")
+            report.Add_SimpleEqual("Bt", "Berm Height", Math.Round(Bt, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan & "m")
 
 
-            report.Add_SimpleEqual("Bb", "Berm Height", Math.Round(Bt, BinaryResources.GetInt(2)), project.ProjectInfo.pan & "m")
+            report.Add_SimpleEqual("Bb", "Berm Height", Math.Round(Bt, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan & "m")
 
 
             Dim z As Double = BinaryResources.GetDouble(17) * (Bt + bermheight)
-            report.Add_FractionTwoByOne("R", "Bt + Br", "5", "R  ≤  0.2(Bt + Br)", "", "0.2(Bt + Br)", "", "", "", "", "", Math.Round(z, BinaryResources.GetInt(2)), project.ProjectInfo.pan & "minimum")
+            report.Add_FractionTwoByOne("R", "Bt + Br", "5", "R  ≤  0.2(Bt + Br)", "", "0.2(Bt + Br)", "", "", "", "", "", Math.Round(z, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan & "minimum")
 
             Dim DVbottom As Double = ddd - SurfaceCalculations.Y_SurfaceNoWalls(google, rgi1)
-            Dim L As Double = ReturnWaveLength(WaveLengthMethod, project.ProjectInfo, report)
+            Dim L As Double = ReturnWaveLength(WaveLengthMethod, designSection.ProjectInfo, report)
 
             Dim SlopeOfDikecrist As Double = Hmo / L
-            report.Add_SimpleEqual("Hmo ", " Average significant wave height", Math.Round(Hmo, BinaryResources.GetInt(2)), project.ProjectInfo.pan)
+            report.Add_SimpleEqual("Hmo ", " Average significant wave height", Math.Round(Hmo, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan)
             report.Add_FractionSimple("Sop ", "Average Wave Steepness", "", "Hmo", "L", "", "", "", "", "", "", Math.Round(SlopeOfDikecrist, BinaryResources.GetInt(2)), "Fixed value at")
             Dim summedoption As Integer = EuroTopEquation
             Dim drier_side_distance As Double
 
             drier_side_distance = rgi.RES.Top - ddd
-            report.Add_TwoParameterSubtract("lb", "Distance between water level", "surface bottom", "=", "surface lower end", "Hs", Math.Round(drier_side_distance, BinaryResources.GetInt(2)), project.ProjectInfo.pan)
+            report.Add_TwoParameterSubtract("lb", "Distance between water level", "surface bottom", "=", "surface lower end", "Hs", Math.Round(drier_side_distance, BinaryResources.GetInt(2)), designSection.ProjectInfo.pan)
 
             Dim openBerm As Boolean = (BinaryResources.GetInt(0) And &HFF) <> 0
             Dim myangle As Double
@@ -145,19 +145,19 @@ Partial Module WaveAnalysisModule
             If eurotopie <> "" Then report.Add_SimpleText(eurotopie)
             Select Case summedoption - BinaryResources.GetInt(3)
                 Case 0
-                    Return q_EQ_6_49(Hmo, drier_side_distance, project.ProjectInfo, report)
+                    Return q_EQ_6_49(Hmo, drier_side_distance, designSection.ProjectInfo, report)
                 Case 1
-                    Return q_EQ_6_50(Hmo, drier_side_distance, project.ProjectInfo, report)
+                    Return q_EQ_6_50(Hmo, drier_side_distance, designSection.ProjectInfo, report)
 
                 Case 2
-                    Return q_EQ_6_51(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, project.ProjectInfo, report)
+                    Return q_EQ_6_51(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, designSection.ProjectInfo, report)
                 Case 3
 
-                    Return q_EQ_6_52(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, project.ProjectInfo, report)
+                    Return q_EQ_6_52(Hmo, drier_side_distance, DVbottom, SlopeOfDikecrist, designSection.ProjectInfo, report)
                 Case 4
-                    Return q_EQ_6_53(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, project.ProjectInfo, report)
+                    Return q_EQ_6_53(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, designSection.ProjectInfo, report)
                 Case 5
-                    Return q_EQ_6_54(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, project.ProjectInfo, report)
+                    Return q_EQ_6_54(Hmo, drier_side_distance, SlopeOfDikecrist, DVtop, DVbottom, designSection.ProjectInfo, report)
 
             End Select
         End Function

@@ -2,7 +2,7 @@ Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 
         Public Sub GenerateWavePressureBaseValues(ByRef Stage As Integer,
-                                                  ByRef Project As SummaryTableBuilder.DesignSection,
+                                                  ByRef designSection As SummaryTableBuilder.DesignSection,
                                                   ByRef Footing As FootingModule.Footing,
                                                   ByRef SwlLevel As Double,
                                                   ByRef MoundTopLevel As Double,
@@ -22,7 +22,7 @@ Partial Module WaveAnalysisModule
 
             If methodNu <> 0 Then
 
-                Dim stageMargins As StageListHelpers.StageSettings = Project.Stages(Stage)
+                Dim stageMargins As StageListHelpers.StageSettings = designSection.Stages(Stage)
                 Dim vectorAngle As Double = ReferenceDepth
                 Dim pointsList As List(Of SlabReinforcement.SlabPoint)
                 Dim surfaceLevel, waterDepth, waterUnitWeight, betaRad, waveLen As Double
@@ -34,18 +34,18 @@ Partial Module WaveAnalysisModule
                 End Select
 
                 pointsList = Footing.ReturnMinMaxPTSatVector(vectorAngle)
-                surfaceLevel = SurfaceCalculations.Y_SurfaceNoWalls(Stage, pointsList(BinaryResources.GetInt(1)).X, Project.Stages(Stage))
-                SurfaceCalculations.Y_SurfaceNoWalls(Stage, pointsList(BinaryResources.GetInt(0)).X, Project.Stages(Stage))
+                surfaceLevel = SurfaceCalculations.Y_SurfaceNoWalls(Stage, pointsList(BinaryResources.GetInt(1)).X, designSection.Stages(Stage))
+                SurfaceCalculations.Y_SurfaceNoWalls(Stage, pointsList(BinaryResources.GetInt(0)).X, designSection.Stages(Stage))
                 SeabedLevel = surfaceLevel
                 waterDepth = SwlLevel - SeabedLevel
-                waterUnitWeight = Project.Water().Height * Project.ProjectInfo.Gap
+                waterUnitWeight = designSection.Water().Height * designSection.ProjectInfo.Gap
                 betaRad = GeometryHelpers.ToRadians(BETA)
-                waveLen = ReturnWaveLength(WaveLengthMethod, Project.ProjectInfo, f1)
+                waveLen = ReturnWaveLength(WaveLengthMethod, designSection.ProjectInfo, f1)
 
                 designMethodSide = DesignMethod_Seaward
 
                 If methodNu = BinaryResources.GetInt(20) Then
-                    methodNu = PROVERBS_METHOD(Stage, Project, Footing, SwlLevel, MoundTopLevel, f1, SideSign, pointsList)
+                    methodNu = PROVERBS_METHOD(Stage, designSection, Footing, SwlLevel, MoundTopLevel, f1, SideSign, pointsList)
                     designMethodSide = BinaryResources.GetInt(0)
 
                     If methodNu < BinaryResources.GetInt(1) Then
@@ -58,7 +58,7 @@ Partial Module WaveAnalysisModule
                     f1.Add_SimpleEqual(TextDecoder.Decode("", 61760),
                                        TextDecoder.Decode("", 60256),
                                        Math.Round(waterDepth, BinaryResources.GetInt(2)),
-                                       Project.ProjectInfo.Panel)
+                                       designSection.ProjectInfo.Panel)
                 End If
 
                 Select Case methodNu - BinaryResources.GetInt(17)
@@ -69,7 +69,7 @@ Partial Module WaveAnalysisModule
                             Case BinaryResources.GetInt(18) : f1.Add_SimpleText(TextDecoder.Decode("", 61642))
                         End Select
 
-                        Dim hincValue As Double = Return_Hinc(f1, Project.ProjectInfo)
+                        Dim hincValue As Double = Return_Hinc(f1, designSection.ProjectInfo)
 
                         Dim lamda1 As Double = Goda_l1
                         Dim lamda2 As Double = Goda_l2
@@ -102,25 +102,25 @@ Partial Module WaveAnalysisModule
                             seaPointX = landPointX + seaFactor * Hs
                         End If
 
-                        f1.Add_SimpleEqual(TextDecoder.Decode("", 59563), TextDecoder.Decode("", 59834), Math.Round(landPointX, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel & TextDecoder.Decode("", 58094))
-                        f1.Add_SimpleEqual(TextDecoder.Decode("", 59563), TextDecoder.Decode("", 59908), Math.Round(seaPointX, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel & TextDecoder.Decode("", 63326))
+                        f1.Add_SimpleEqual(TextDecoder.Decode("", 59563), TextDecoder.Decode("", 59834), Math.Round(landPointX, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & TextDecoder.Decode("", 58094))
+                        f1.Add_SimpleEqual(TextDecoder.Decode("", 59563), TextDecoder.Decode("", 59908), Math.Round(seaPointX, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & TextDecoder.Decode("", 63326))
 
-                        Dim surfaceAtLand As Double = SurfaceCalculations.Y_Surface(Stage, landPointX, Project)
+                        Dim surfaceAtLand As Double = SurfaceCalculations.Y_Surface(Stage, landPointX, designSection)
 
                         f1.Add_SimpleEqual(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60881),
                                            Math.Round(surfaceAtLand, BinaryResources.GetInt(2)),
-                                           Project.ProjectInfo.Panel & TextDecoder.Decode("", 60857))
+                                           designSection.ProjectInfo.Panel & TextDecoder.Decode("", 60857))
 
                         Dim depthAtLand As Double = waterDepth
                         depthAtLand = SwlLevel - surfaceAtLand
 
-                        Dim surfaceAtSea As Double = SurfaceCalculations.Y_Surface(Stage, seaPointX, Project)
+                        Dim surfaceAtSea As Double = SurfaceCalculations.Y_Surface(Stage, seaPointX, designSection)
                         Dim depthAtSea As Double = SwlLevel - surfaceAtSea
 
                         f1.Add_TwoParameterSubtract(TextDecoder.Decode("", 58407), TextDecoder.Decode("", 60563), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 58193),
                                                     TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60881),
                                                     Math.Round(depthAtLand, BinaryResources.GetInt(2)),
-                                                    Project.ProjectInfo.Panel & TextDecoder.Decode("", 60857))
+                                                    designSection.ProjectInfo.Panel & TextDecoder.Decode("", 60857))
 
                         If MoundTopLevel > SwlLevel And SwlLevel > surfaceAtLand Then
                             If RubbleMoundReductions = BinaryResources.GetInt(0) Then
@@ -159,15 +159,15 @@ Partial Module WaveAnalysisModule
                         If f1 IsNot Nothing Then
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 59900), GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 61258),
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 60807),
-                                                        Math.Round(p3Value, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade)
+                                                        Math.Round(p3Value, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade)
                         End If
 
-                        Dim hoValue As Double = Return_ho(DesignMethod, hincValue, depthAtLand, WaveHeight, waveLen, f1, waterDepth, Project.ProjectInfo)
+                        Dim hoValue As Double = Return_ho(DesignMethod, hincValue, depthAtLand, WaveHeight, waveLen, f1, waterDepth, designSection.ProjectInfo)
 
-                        SainflouP3 = SainFlou_p3(waterUnitWeight, hoValue, hincValue, designMethodSide, f1, Project.ProjectInfo, TextDecoder.Decode("", 59900))
+                        SainflouP3 = SainFlou_p3(waterUnitWeight, hoValue, hincValue, designMethodSide, f1, designSection.ProjectInfo, TextDecoder.Decode("", 59900))
                         P3 = p3Value
-                        P2Bottom = SailFlou_p2bot_seaward(waterUnitWeight, p3Value, hincValue, waterDepth, waveLen, designMethodSide, f1, Project.ProjectInfo, TextDecoder.Decode("", 61760))
+                        P2Bottom = SailFlou_p2bot_seaward(waterUnitWeight, p3Value, hincValue, waterDepth, waveLen, designMethodSide, f1, designSection.ProjectInfo, TextDecoder.Decode("", 61760))
                         P1 = p1Value
                         EtaStarLevel = SwlLevel + nStar
                         HcLevel = SwlLevel + hoValue
@@ -177,33 +177,33 @@ Partial Module WaveAnalysisModule
 
                         If f1 IsNot Nothing Then
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                               Math.Round(P3, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                               Project.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
+                                               Math.Round(P3, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                               designSection.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069),
-                                               Math.Round(P1, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                               Project.ProjectInfo.Grade & TextDecoder.Decode("", 61330))
+                                               Math.Round(P1, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                               designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61330))
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 62783), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 60002), TextDecoder.Decode("", 60374),
-                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 57560), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 58407), TextDecoder.Decode("", 59900),
-                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_ThreeParameterMerge(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 61258), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                        "", TextDecoder.Decode("", 58679), "", TextDecoder.Decode("", 58407),
                                                        TextDecoder.Decode("", 61760), "", TextDecoder.Decode("", 59657), TextDecoder.Decode("", 58407),
                                                        TextDecoder.Decode("", 59900), "", "",
-                                                       Math.Round(HwLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                       Math.Round(HwLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_ThreeParameterMerge(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387),
                                                        TextDecoder.Decode("", 59365) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 62556) & GeometryHelpers.ConfigTextOne,
                                                        TextDecoder.Decode("", 61258), "", "", "",
                                                        GeometryHelpers.ConfigTextSeven & TextDecoder.Decode("", 63149) & GeometryHelpers.ConfigTextSeven & TextDecoder.Decode("", 60968),
                                                        TextDecoder.Decode("", 60256), "", "", TextDecoder.Decode("", 62794), TextDecoder.Decode("", 61760), "", "",
-                                                       Math.Round(Pu, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                       Project.ProjectInfo.Grade)
+                                                       Math.Round(Pu, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                       designSection.ProjectInfo.Grade)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61336), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 58001),
-                                                        Math.Round(PuLandward, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 58033))
+                                                        Math.Round(PuLandward, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 58033))
                         End If
 
                     Case 2
@@ -212,7 +212,7 @@ Partial Module WaveAnalysisModule
                             f1.Add_SimpleText(TextDecoder.Decode("", 62838))
                         End If
 
-                        SetSainFlouValues(waterUnitWeight, stageMargins, Project, Stage, Footing, waveLen, SwlLevel, waterDepth,
+                        SetSainFlouValues(waterUnitWeight, stageMargins, designSection, Stage, Footing, waveLen, SwlLevel, waterDepth,
                                           EtaStarLevel, HcLevel, SeabedLevel, P1, P3, SainflouP3, HwLevel, f1,
                                           designMethodSide, P2Bottom, pointsList)
 
@@ -229,7 +229,7 @@ Partial Module WaveAnalysisModule
                         f1.Add_SimpleEqual(TextDecoder.Decode("", 59138), TextDecoder.Decode("", 58569), Math.Round(slope, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57771))
 
                         Dim qw1 As Double = Qwh_Allsop(slope, waterUnitWeight, Hsi, waterDepth, f1)
-                        Dim hincGoda As Double = Return_Hinc(f1, Project.ProjectInfo)
+                        Dim hincGoda As Double = Return_Hinc(f1, designSection.ProjectInfo)
                         Dim nStarGoda As Double = Goda_nStar(betaRad, Goda_l1, hincGoda, f1)
 
                         P1 = qw1 / (BinaryResources.GetDouble(17) * nStarGoda + BinaryResources.GetDouble(2980) * waterDepth)
@@ -243,26 +243,26 @@ Partial Module WaveAnalysisModule
                             f1.Add_FractionOneByTwo(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069), TextDecoder.Decode("", 57781), TextDecoder.Decode("", 61136),
                                                     "", TextDecoder.Decode("", 58393), TextDecoder.Decode("", 60374), "",
                                                     TextDecoder.Decode("", 62901), TextDecoder.Decode("", 60256), "",
-                                                    Math.Round(P1, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                    Project.ProjectInfo.Grade & TextDecoder.Decode("", 61330))
+                                                    Math.Round(P1, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                    designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61330))
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 62783), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 60002), TextDecoder.Decode("", 60374),
-                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 57560), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 63525), "",
-                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891), TextDecoder.Decode("", 59839), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069),
-                                                        Math.Round(P3, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
+                                                        Math.Round(P3, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                                        Math.Round(Pu, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
+                                                        Math.Round(Pu, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61336), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 58001),
-                                                        Math.Round(PuLandward, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 57507))
+                                                        Math.Round(PuLandward, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 57507))
                         End If
 
                     Case 4
@@ -270,21 +270,21 @@ Partial Module WaveAnalysisModule
                             f1.Add_SimpleText(TextDecoder.Decode("", 62698))
                         End If
 
-                        SetSainFlouValues(waterUnitWeight, stageMargins, Project, Stage, Footing, waveLen, SwlLevel, waterDepth,
+                        SetSainFlouValues(waterUnitWeight, stageMargins, designSection, Stage, Footing, waveLen, SwlLevel, waterDepth,
                                           EtaStarLevel, HcLevel, SeabedLevel, P1, P3, SainflouP3, HwLevel, f1,
                                           designMethodSide, P2Bottom, pointsList)
 
                         Dim depthMin As Double = BinaryResources.GetDouble(4)
                         Dim depthMax As Double = BinaryResources.GetDouble(17)
 
-                        If Project.ProjectInfo.UnitSystem = BinaryResources.GetInt(0) Then
+                        If designSection.ProjectInfo.UnitSystem = BinaryResources.GetInt(0) Then
                             depthMin *= BinaryResources.GetDouble(310)
                             depthMax *= BinaryResources.GetDouble(310)
                         End If
 
                         If If(Not (waterDepth >= depthMin), 1, 0) = BinaryResources.GetInt(1) Or If(Not (waterDepth <= depthMax), 1, 0) = BinaryResources.GetInt(1) Then
                             If f1 IsNot Nothing Then
-                                f1.Add_SimpleEqual(TextDecoder.Decode("", 61760), TextDecoder.Decode("", 60256), Math.Round(waterDepth, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                f1.Add_SimpleEqual(TextDecoder.Decode("", 61760), TextDecoder.Decode("", 60256), Math.Round(waterDepth, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                                 f1.Add_SimpleText(TextDecoder.Decode("", 58677))
                             End If
 
@@ -306,12 +306,12 @@ Partial Module WaveAnalysisModule
                         Dim l6Value As Double = WaveLength / BinaryResources.GetDouble(397) * Math.Atan(Hmo / (BinaryResources.GetDouble(2816) * WaveLength))
 
                         If f1 IsNot Nothing Then
-                            f1.Add_SimpleEqual(TextDecoder.Decode("", 62794), TextDecoder.Decode("", 57821), Math.Round(l6Value, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                            f1.Add_SimpleEqual(TextDecoder.Decode("", 62794), TextDecoder.Decode("", 57821), Math.Round(l6Value, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 58407), TextDecoder.Decode("", 60563), TextDecoder.Decode("", 57767), TextDecoder.Decode("", 60229),
                                                                          TextDecoder.Decode("", 60423) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 59012),
                                                                          TextDecoder.Decode("", 62794), TextDecoder.Decode("", 57821), TextDecoder.Decode("", 62134), TextDecoder.Decode("", 60229),
                                                                          Math.Round(l6Value, BinaryResources.GetInt(2)),
-                                                                         Project.ProjectInfo.Panel)
+                                                                         designSection.ProjectInfo.Panel)
                         End If
 
                         Dim cuomoFactor As Double = Qwh_Cuomo_2010(waterUnitWeight, l6Value, waterDepth, Hmo, WaveLength, Cr, f1)
@@ -324,17 +324,17 @@ Partial Module WaveAnalysisModule
                         If f1 IsNot Nothing Then
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 57767), TextDecoder.Decode("", 58695),
                                                TextDecoder.Decode("", 60788) & Math.Round(pressureTop, BinaryResources.GetInt(2)),
-                                               Project.ProjectInfo.Panel & TextDecoder.Decode("", 60941))
+                                               designSection.ProjectInfo.Panel & TextDecoder.Decode("", 60941))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 60002), TextDecoder.Decode("", 60374), TextDecoder.Decode("", 61256), "",
                                                         TextDecoder.Decode("", 62794), TextDecoder.Decode("", 57821),
-                                                        Math.Round(crestHeight, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                        Math.Round(crestHeight, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 61746), TextDecoder.Decode("", 58801), TextDecoder.Decode("", 57767), TextDecoder.Decode("", 58695),
                                                         TextDecoder.Decode("", 57781), TextDecoder.Decode("", 61136),
-                                                        Math.Round(pressureReduced, BinaryResources.GetInt(2)), Project.ProjectInfo.Packaging)
+                                                        Math.Round(pressureReduced, BinaryResources.GetInt(2)), designSection.ProjectInfo.Packaging)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891), TextDecoder.Decode("", 62794), TextDecoder.Decode("", 57821),
                                                         TextDecoder.Decode("", 60698), TextDecoder.Decode("", 60256),
-                                                        Math.Round(P3, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
+                                                        Math.Round(P3, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
                         End If
 
                         LinearSolver.loadReturn(pressureTop, Hmo, cuomoFactor, pressureReduced, waterDepth + BinaryResources.GetDouble(82) * Hmo, crestHeight, P1)
@@ -345,17 +345,17 @@ Partial Module WaveAnalysisModule
                         If f1 IsNot Nothing Then
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 62783), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 60002), TextDecoder.Decode("", 60374),
-                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 57560), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 62188), TextDecoder.Decode("", 57821),
-                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069),
-                                               Math.Round(P1, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                               Project.ProjectInfo.Grade & TextDecoder.Decode("", 63268))
+                                               Math.Round(P1, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                               designSection.ProjectInfo.Grade & TextDecoder.Decode("", 63268))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                                        Math.Round(Pu, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
+                                                        Math.Round(Pu, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
                         End If
 
                     Case 5
@@ -370,25 +370,25 @@ Partial Module WaveAnalysisModule
                             f1.Add_SimpleText(TextDecoder.Decode("", 59989))
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 62783), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 59470), TextDecoder.Decode("", 60256),
-                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 57560), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 58054), TextDecoder.Decode("", 58054),
-                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58239), TextDecoder.Decode("", 58785), Math.Round(cpValue, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57591))
                             f1.Add_ThreeParameterMerge(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069), TextDecoder.Decode("", 61218), TextDecoder.Decode("", 58785),
                                                        "", TextDecoder.Decode("", 62120), "", TextDecoder.Decode("", 61760),
                                                        TextDecoder.Decode("", 60256), "", "", TextDecoder.Decode("", 60698),
                                                        TextDecoder.Decode("", 60256), "", TextDecoder.Decode("", 60520),
-                                                       Math.Round(P1, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                       Project.ProjectInfo.Grade)
+                                                       Math.Round(P1, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                       designSection.ProjectInfo.Grade)
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891), TextDecoder.Decode("", 59470), TextDecoder.Decode("", 60256),
                                                         TextDecoder.Decode("", 60698), TextDecoder.Decode("", 60256),
-                                                        Math.Round(P3, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
+                                                        Math.Round(P3, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 62020))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                                        Math.Round(Pu, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
+                                                        Math.Round(Pu, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
                         End If
 
                     Case 6
@@ -396,14 +396,14 @@ Partial Module WaveAnalysisModule
                             f1.Add_SimpleText(TextDecoder.Decode("", 57524))
                         End If
 
-                        Dim hincAsce As Double = Return_Hinc(f1, Project.ProjectInfo)
+                        Dim hincAsce As Double = Return_Hinc(f1, designSection.ProjectInfo)
                         EtaStarLevel = SwlLevel + hincAsce
                         HcLevel = SwlLevel
                         Dim cpAsce As Double = ReturnCP_ASCE7()
                         Dim waveLenAsce As Double = WaveLength
 
                         If waveLenAsce = BinaryResources.GetDouble(8) Or WaveLengthMethod > BinaryResources.GetInt(1) Then
-                            waveLenAsce = WaveLength_ASCE7_22(Project.ProjectInfo, waterDepth, PeakPeriod)
+                            waveLenAsce = WaveLength_ASCE7_22(designSection.ProjectInfo, waterDepth, PeakPeriod)
                         End If
 
                         If f1 IsNot Nothing Then
@@ -430,25 +430,25 @@ Partial Module WaveAnalysisModule
                             f1.Add_SimpleText(TextDecoder.Decode("", 59694))
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 62783), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 60002), TextDecoder.Decode("", 60374),
-                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(EtaStarLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_TwoParameterAdd(TextDecoder.Decode("", 57674), TextDecoder.Decode("", 57560), TextDecoder.Decode("", 57674), TextDecoder.Decode("", 60256),
                                                    TextDecoder.Decode("", 62188), TextDecoder.Decode("", 57821),
-                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                                                   Math.Round(HcLevel, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58239), TextDecoder.Decode("", 58785), Math.Round(cpAsce, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57591))
-                            f1.Add_SimpleEqual(TextDecoder.Decode("", 57767), TextDecoder.Decode("", 60229), Math.Round(waveLenAsce, BinaryResources.GetInt(2)), Project.ProjectInfo.Panel)
+                            f1.Add_SimpleEqual(TextDecoder.Decode("", 57767), TextDecoder.Decode("", 60229), Math.Round(waveLenAsce, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                             f1.Add_SimpleEqual(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069),
                                                TextDecoder.Decode("", 57572) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 59731) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 62356) &
-                                               Math.Round(P1, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                               Project.ProjectInfo.Grade & TextDecoder.Decode("", 59011))
+                                               Math.Round(P1, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                               designSection.ProjectInfo.Grade & TextDecoder.Decode("", 59011))
                             f1.Add_FractionOneByTwo(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891), TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61069),
                                                     "", TextDecoder.Decode("", 62164) & GeometryHelpers.SecondaryLabel & TextDecoder.Decode("", 62520),
                                                     TextDecoder.Decode("", 60256), "", TextDecoder.Decode("", 60087), "", "",
-                                                    Math.Round(P3, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                    Project.ProjectInfo.Grade & TextDecoder.Decode("", 61957))
+                                                    Math.Round(P3, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                    designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61957))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                                        Math.Round(Pu, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
+                                                        Math.Round(Pu, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
                         End If
 
                     Case Else
@@ -456,7 +456,7 @@ Partial Module WaveAnalysisModule
                             f1.Add_SimpleText(TextDecoder.Decode("", 58474))
                         End If
 
-                        SetSainFlouValues(waterUnitWeight, stageMargins, Project, Stage, Footing, waveLen, SwlLevel, waterDepth,
+                        SetSainFlouValues(waterUnitWeight, stageMargins, designSection, Stage, Footing, waveLen, SwlLevel, waterDepth,
                                           EtaStarLevel, HcLevel, SeabedLevel, P1, P3, SainflouP3, HwLevel, f1,
                                           designMethodSide, P2Bottom, pointsList)
                         Pu = P3
@@ -465,12 +465,12 @@ Partial Module WaveAnalysisModule
                         If f1 IsNot Nothing Then
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57387), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                                        Math.Round(Pu, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
+                                                        Math.Round(Pu, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 61437))
                             f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61336), TextDecoder.Decode("", 58054), "",
                                                         TextDecoder.Decode("", 58785), TextDecoder.Decode("", 58001),
-                                                        Math.Round(PuLandward, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                        Project.ProjectInfo.Grade & TextDecoder.Decode("", 57507))
+                                                        Math.Round(PuLandward, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                        designSection.ProjectInfo.Grade & TextDecoder.Decode("", 57507))
                         End If
 
                 End Select
@@ -480,8 +480,8 @@ Partial Module WaveAnalysisModule
                     If f1 IsNot Nothing Then
                         f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61336), TextDecoder.Decode("", 58054), "",
                                                     TextDecoder.Decode("", 58785), TextDecoder.Decode("", 57891),
-                                                    Math.Round(PuLandward, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                    Project.ProjectInfo.Grade & TextDecoder.Decode("", 62202))
+                                                    Math.Round(PuLandward, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                    designSection.ProjectInfo.Grade & TextDecoder.Decode("", 62202))
                     End If
                 End If
 
@@ -490,8 +490,8 @@ Partial Module WaveAnalysisModule
                     f1.Add_TwoParameterMultiply(TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61336),
                                                 Math.Round(lowWaveAdjust, BinaryResources.GetInt(2)), "",
                                                 TextDecoder.Decode("", 58785), TextDecoder.Decode("", 61336),
-                                                Math.Round(PuLandward, Project.ProjectInfo.Style + BinaryResources.GetInt(0)),
-                                                Project.ProjectInfo.Grade & TextDecoder.Decode("", 60338))
+                                                Math.Round(PuLandward, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)),
+                                                designSection.ProjectInfo.Grade & TextDecoder.Decode("", 60338))
                 End If
 
             End If

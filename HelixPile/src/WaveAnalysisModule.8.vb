@@ -11,7 +11,7 @@ Partial Module WaveAnalysisModule
         Public Const DesignOptionZero As Integer = 0
 
 
-        Public Sub SetSainFlouValues(ByRef Hw As Double, ByRef Soil As StageListHelpers.StageSettings, ByRef ProjectSettings As SummaryTableBuilder.DesignSection,
+        Public Sub SetSainFlouValues(ByRef Hw As Double, ByRef Soil As StageListHelpers.StageSettings, ByRef designSection As SummaryTableBuilder.DesignSection,
                                  ByRef IntersectionIndex As Integer, ByRef Footing As FootingModule.Footing,
                                  ByRef FootingWidth As Double, ByRef Z As Double, ByRef D As Double,
                                  ByRef Ihws As Double, ByRef Ih1 As Double, ByRef HBWL As Double, ByRef p1 As Double, ByRef poOut As Double,
@@ -25,7 +25,7 @@ Partial Module WaveAnalysisModule
                 .Add_SimpleText("Sainflou:")
             End With
 
-            hinc = Me.Return_Hinc(Report, ProjectSettings.ProjectInfo)
+            hinc = Me.Return_Hinc(Report, designSection.ProjectInfo)
 
             Dim CurrentH As Double = Me.WaveHeight
 
@@ -45,25 +45,25 @@ Partial Module WaveAnalysisModule
             End If
 
 
-            Dim Ys As Double = SurfaceCalculations.Y_Surface(IntersectionIndex, Xs, ProjectSettings)
+            Dim Ys As Double = SurfaceCalculations.Y_Surface(IntersectionIndex, Xs, designSection)
             Dim DW As Double = D
             DW = Z - Ys
 
             With Report
                 .Add_SimpleText("Calculate the depth below sea level, the footing is placed at.")
-                .Add_SimpleEqual("Xs", RH.txt_eq_equal, Math.Round(Xs, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
-                .Add_SimpleEqual("Ys", RH.txt_eq_equal, Math.Round(Ys, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
-                .Add_SimpleEqual("DW", RH.txt_eq_equal, Math.Round(DW, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
+                .Add_SimpleEqual("Xs", RH.txt_eq_equal, Math.Round(Xs, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
+                .Add_SimpleEqual("Ys", RH.txt_eq_equal, Math.Round(Ys, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
+                .Add_SimpleEqual("DW", RH.txt_eq_equal, Math.Round(DW, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
 
             End With
 
             Dim hc As Double = hinc / BinaryResources.GetDouble(11)
             With Report
-                .Add_TwoParameterMultiply("hc", RH.txt_eq_equal, "0.5", "", "H", RH.txt_eq_equal, Math.Round(hc, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
+                .Add_TwoParameterMultiply("hc", RH.txt_eq_equal, "0.5", "", "H", RH.txt_eq_equal, Math.Round(hc, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
             End With
 
-            Dim ho As Double = Return_ho(DesignMethod, hinc, DW, CurrentH, FootingWidth, Report, D, ProjectSettings.ProjectInfo)
-            Dim po As Double = Return_po(DesignMethod, Hw, CurrentH, hinc, D, CurrentH, FootingWidth, Report, ProjectSettings.ProjectInfo)
+            Dim ho As Double = Return_ho(DesignMethod, hinc, DW, CurrentH, FootingWidth, Report, D, designSection.ProjectInfo)
+            Dim po As Double = Return_po(DesignMethod, Hw, CurrentH, hinc, D, CurrentH, FootingWidth, Report, designSection.ProjectInfo)
 
             Dim p1Calc As Double
 
@@ -74,38 +74,38 @@ Partial Module WaveAnalysisModule
                         .Add_SimpleText("")
                     End With
                     With Report
-                        .Add_ThreeParameterMerge("", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Math.Round(p1Calc, ProjectSettings.ProjectInfo.Style + BinaryResources.GetInt(0)), ProjectSettings.ProjectInfo.Grade)
+                        .Add_ThreeParameterMerge("", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Math.Round(p1Calc, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)), designSection.ProjectInfo.Grade)
                     End With
 
                 Case BinaryResources.GetInt(2)
                     With Report
                         .Add_SimpleText("")
                     End With
-                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, ProjectSettings.ProjectInfo)
+                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, designSection.ProjectInfo)
 
                 Case Else
                     With Report
                         .Add_SimpleText("")
                     End With
-                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, ProjectSettings.ProjectInfo)
+                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, designSection.ProjectInfo)
             End Select
 
             Dim hoc As Double = ho
 
             Select Case OverburdenCase
                 Case BinaryResources.GetInt(0)
-                    hoc = Return_ho_Sainflou_McConnell(hinc, FootingWidth, D, Report, ProjectSettings.ProjectInfo)
+                    hoc = Return_ho_Sainflou_McConnell(hinc, FootingWidth, D, Report, designSection.ProjectInfo)
                 Case Else
-                    Report.Add_SimpleEqual("hoc", RH.txt_eq_equal, Math.Round(hoc, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
+                    Report.Add_SimpleEqual("hoc", RH.txt_eq_equal, Math.Round(hoc, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
             End Select
 
 
-            p3 = SainFlou_p3(Hw, hoc, hinc, OverburdenCase, Report, ProjectSettings.ProjectInfo, "")
+            p3 = SainFlou_p3(Hw, hoc, hinc, OverburdenCase, Report, designSection.ProjectInfo, "")
 
             p1 = p1Calc
             poOut = po
 
-            p2bot = SailFlou_p2bot_seaward(Hw, po, hinc, D, FootingWidth, OverburdenCase, Report, ProjectSettings.ProjectInfo, "")
+            p2bot = SailFlou_p2bot_seaward(Hw, po, hinc, D, FootingWidth, OverburdenCase, Report, designSection.ProjectInfo, "")
 
 
             Ihws = Z + hinc + ho
@@ -115,15 +115,15 @@ Partial Module WaveAnalysisModule
 
             If Not IsNothing(Report) Then
                 With Report
-                    .Add_ThreeParameterAdd("Ihws", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Ihws, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
-                    .Add_TwoParameterAdd("Ih1", RH.txt_eq_equal, "H", "ho", RH.txt_unit_m, "", Math.Round(Ih1, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
-                    .Add_ThreeParameterAdd("Iho", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Iho, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
+                    .Add_ThreeParameterAdd("Ihws", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Ihws, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
+                    .Add_TwoParameterAdd("Ih1", RH.txt_eq_equal, "H", "ho", RH.txt_unit_m, "", Math.Round(Ih1, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
+                    .Add_ThreeParameterAdd("Iho", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Iho, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                 End With
             End If
 
         End Sub
 
-        Public Sub SetSainFlouValues(ByRef Hw As Double, ByRef Soil As StageListHelpers.StageSettings, ByRef ProjectSettings As SummaryTableBuilder.DesignSection,
+        Public Sub SetSainFlouValues(ByRef Hw As Double, ByRef Soil As StageListHelpers.StageSettings, ByRef designSection As SummaryTableBuilder.DesignSection,
                                  ByRef IntersectionIndex As Integer, ByRef Footing As WallAnalysis.WallSolver,
                                  ByRef FootingWidth As Double, ByRef Z As Double, ByRef D As Double,
                                  ByRef Ihws As Double, ByRef Ih1 As Double, ByRef HBWL As Double, ByRef p1 As Double, ByRef poOut As Double,
@@ -136,7 +136,7 @@ Partial Module WaveAnalysisModule
                 .Add_SimpleText("Sainflou:")
             End With
 
-            hinc = Me.Return_Hinc(Report, ProjectSettings.ProjectInfo)
+            hinc = Me.Return_Hinc(Report, designSection.ProjectInfo)
 
             Dim CurrentH As Double = Me.WaveHeight
 
@@ -161,19 +161,19 @@ Partial Module WaveAnalysisModule
             DW = Z - Ys
             With Report
                 .Add_SimpleText("Calculate the depth below sea level, the footing is placed at.")
-                .Add_SimpleEqual("Xs", RH.txt_eq_equal, Math.Round(Xs, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
-                .Add_SimpleEqual("Ys", RH.txt_eq_equal, Math.Round(Ys, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
-                .Add_SimpleEqual("DW", RH.txt_eq_equal, Math.Round(DW, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
+                .Add_SimpleEqual("Xs", RH.txt_eq_equal, Math.Round(Xs, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
+                .Add_SimpleEqual("Ys", RH.txt_eq_equal, Math.Round(Ys, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
+                .Add_SimpleEqual("DW", RH.txt_eq_equal, Math.Round(DW, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
             End With
 
             Dim hc As Double = hinc / BinaryResources.GetDouble(11)
 
             With Report
-                .Add_TwoParameterMultiply("hc", RH.txt_eq_equal, "0.5", "", "H", RH.txt_eq_equal, Math.Round(hc, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
+                .Add_TwoParameterMultiply("hc", RH.txt_eq_equal, "0.5", "", "H", RH.txt_eq_equal, Math.Round(hc, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
             End With
 
-            Dim ho As Double = Return_ho(DesignMethod, hinc, DW, CurrentH, FootingWidth, Report, D, ProjectSettings.ProjectInfo)
-            Dim po As Double = Return_po(DesignMethod, Hw, CurrentH, hinc, D, CurrentH, FootingWidth, Report, ProjectSettings.ProjectInfo)
+            Dim ho As Double = Return_ho(DesignMethod, hinc, DW, CurrentH, FootingWidth, Report, D, designSection.ProjectInfo)
+            Dim po As Double = Return_po(DesignMethod, Hw, CurrentH, hinc, D, CurrentH, FootingWidth, Report, designSection.ProjectInfo)
 
             Dim p1Calc As Double
 
@@ -184,37 +184,37 @@ Partial Module WaveAnalysisModule
                         .Add_SimpleText("")
                     End With
                     With Report
-                        .Add_ThreeParameterMerge("", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Math.Round(p1Calc, ProjectSettings.ProjectInfo.Style + BinaryResources.GetInt(0)), ProjectSettings.ProjectInfo.Grade)
+                        .Add_ThreeParameterMerge("", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Math.Round(p1Calc, designSection.ProjectInfo.Style + BinaryResources.GetInt(0)), designSection.ProjectInfo.Grade)
                     End With
 
                 Case BinaryResources.GetInt(2)
                     With Report
                         .Add_SimpleText("")
                     End With
-                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, ProjectSettings.ProjectInfo)
+                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, designSection.ProjectInfo)
 
                 Case Else
                     With Report
                         .Add_SimpleText("")
                     End With
-                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, ProjectSettings.ProjectInfo)
+                    p1Calc = SainFlou_p1_Alt(Hw, hinc, ho, D, po, Report, designSection.ProjectInfo)
             End Select
 
             Dim hoc As Double = ho
 
             Select Case OverburdenCase
                 Case BinaryResources.GetInt(0)
-                    hoc = Return_ho_Sainflou_McConnell(hinc, FootingWidth, D, Report, ProjectSettings.ProjectInfo)
+                    hoc = Return_ho_Sainflou_McConnell(hinc, FootingWidth, D, Report, designSection.ProjectInfo)
                 Case Else
-                    Report.Add_SimpleEqual("hoc", RH.txt_eq_equal, Math.Round(hoc, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
+                    Report.Add_SimpleEqual("hoc", RH.txt_eq_equal, Math.Round(hoc, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
             End Select
 
-            p3 = SainFlou_p3(Hw, hoc, hinc, OverburdenCase, Report, ProjectSettings.ProjectInfo, "")
+            p3 = SainFlou_p3(Hw, hoc, hinc, OverburdenCase, Report, designSection.ProjectInfo, "")
 
             p1 = p1Calc
             poOut = po
 
-            p2bot = SailFlou_p2bot_seaward(Hw, po, hinc, D, FootingWidth, OverburdenCase, Report, ProjectSettings.ProjectInfo, "")
+            p2bot = SailFlou_p2bot_seaward(Hw, po, hinc, D, FootingWidth, OverburdenCase, Report, designSection.ProjectInfo, "")
 
 
             Ihws = Z + hinc + ho
@@ -224,9 +224,9 @@ Partial Module WaveAnalysisModule
 
             If Not IsNothing(Report) Then
                 With Report
-                    .Add_ThreeParameterAdd("Ihws", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Ihws, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel & RH.txt_unit_m)
-                    .Add_TwoParameterAdd("Ih1", RH.txt_eq_equal, "H", "ho", RH.txt_unit_m, "", Math.Round(Ih1, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
-                    .Add_ThreeParameterAdd("Iho", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Iho, BinaryResources.GetInt(2)), ProjectSettings.ProjectInfo.Panel)
+                    .Add_ThreeParameterAdd("Ihws", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Ihws, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel & RH.txt_unit_m)
+                    .Add_TwoParameterAdd("Ih1", RH.txt_eq_equal, "H", "ho", RH.txt_unit_m, "", Math.Round(Ih1, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
+                    .Add_ThreeParameterAdd("Iho", RH.txt_eq_equal, "H", "hinc", "", "ho", RH.txt_unit_m, "", "", "", "", "", "", Math.Round(Iho, BinaryResources.GetInt(2)), designSection.ProjectInfo.Panel)
                 End With
             End If
 
