@@ -885,10 +885,10 @@ Public Class FRM_AI_CHAT
                     AssistandAppendMessage("system", "STOPPED pulling this answer. Please try again.", DateTime.Now)
                     Exit For
                 End If
-                Dim desponse As GPT_Message = controller.get_messages
-                If Not desponse Is Nothing AndAlso Not ReicievedMessageTime = desponse.Timestamp Then
-                    AssistandAppendMessage(desponse.Role, desponse.Content, desponse.Timestamp)
-                    ReicievedMessageTime = desponse.Timestamp
+                Dim response As GPT_Message = controller.get_messages
+                If Not response Is Nothing AndAlso Not ReicievedMessageTime = response.Timestamp Then
+                    AssistandAppendMessage(response.Role, response.Content, response.Timestamp)
+                    ReicievedMessageTime = response.Timestamp
                     MSGretrieved = True
                     Exit For
                 Else

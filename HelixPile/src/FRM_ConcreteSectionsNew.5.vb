@@ -155,10 +155,10 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     Private Sub CBX_RBot_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RightBottomComboBox.Validated
         InputErrorProvider.SetError(sender, "")
-        Dim rebt As String = sender.Text
+        Dim rebarText As String = sender.Text
         Dim tmpIndex As Integer = SectionList.SelectedIndex
         Try
-            _sections(tmpIndex).RSbot(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
+            _sections(tmpIndex).RSbot(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebarText)
             _sections(tmpIndex).RSbot(0).Bar.SteelArea = Math.Round(_sections(tmpIndex).RSbot(0).Bar.SteelArea, 2)
             _sections(tmpIndex).RSbot(0).SteelArea = Math.Round(_sections(tmpIndex).RSbot(0).Position2 * _sections(tmpIndex).RSbot(0).Bar.SteelArea, 2)
         Catch
@@ -173,15 +173,15 @@ Partial Public Class FRM_ConcreteSectionsNew
     End Sub
     Private Sub CBX_Rbot_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles RightBottomComboBox.Validating
         Try
-            Dim rebt As String = sender.Text
+            Dim rebarText As String = sender.Text
             Dim rs As String
             For i = 0 To RightBottomComboBox.Items.Count - 1
                 rs = RightBottomComboBox.Items(i)
-                If StrComp(rebt, rs) = 0 Then GoTo Salto
+                If StrComp(rebarText, rs) = 0 Then GoTo Salto
             Next
-            rebt = SelectConfigTextByIndex(56)
-            rebt = SelectConfigTextByIndex(53)
-            Throw New Exception(rebt)
+            rebarText = SelectConfigTextByIndex(56)
+            rebarText = SelectConfigTextByIndex(53)
+            Throw New Exception(rebarText)
 Salto:
         Catch ex As Exception
             e.Cancel = True

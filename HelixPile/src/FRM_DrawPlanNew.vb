@@ -466,7 +466,7 @@ Public Class FRM_DrawPlanNew
         cursorY = mouseY
 
 
-        Dim ssbg As String = "x=" & Math.Round(mouseX, 2) & "  ,  y=" & Math.Round(mouseY, 2)
+        Dim coordinateText As String = "x=" & Math.Round(mouseX, 2) & "  ,  y=" & Math.Round(mouseY, 2)
         CoordinateStatusBar.Panels(1).Text = "X=" & Math.Round(mouseX, 3)
         CoordinateStatusBar.Panels(2).Text = "Y=" & Math.Round(mouseY, 3)
 
@@ -474,18 +474,18 @@ Public Class FRM_DrawPlanNew
         Dim itemChanged As Boolean
 
         If isProjectPlan Then
-            Dim asmk As String = "Z="
+            Dim zText As String = "Z="
             Try
                 CountryLookup.SelectedIndex = StagesTabs.SelectedIndex
                 Dim za As Double = 1.0
-                asmk = "Z robinet envelope (μεταξύ Stage0 & Stage" & Math.Round(za, 3) & CountryLookup.GeneralInfo().Panel
+                zText = "Z robinet envelope (μεταξύ Stage0 & Stage" & Math.Round(za, 3) & CountryLookup.GeneralInfo().Panel
 
             Catch ex As Exception
 
             End Try
 
 
-            CoordinateStatusBar.Panels(5).Text = asmk
+            CoordinateStatusBar.Panels(5).Text = zText
         End If
 
         If e.Button = Windows.Forms.MouseButtons.Middle Then
@@ -787,9 +787,9 @@ Public Class FRM_DrawPlanNew
         End Try
     End Sub
     Private Sub PrintDRplan(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
-        Dim PFgen0 As GraphDrawing2.GraphSettings = New GraphDrawing2.GraphSettings
+        Dim groundProfile As GraphDrawing2.GraphSettings = New GraphDrawing2.GraphSettings
 
-        PFgen0 = CountryLookup.DesignSections(sectionIndex).GroundProfile
+        groundProfile = CountryLookup.DesignSections(sectionIndex).GroundProfile
         Dim g As Graphics = e.Graphics
         Try
             ProjectInfoHelper.PrintHeader(CountryLookup.DesignSections(sectionIndex).ProjectInfo, 290, 290, e, 0)
@@ -800,7 +800,7 @@ Public Class FRM_DrawPlanNew
         End Try
 
 
-        CountryLookup.DesignSections(sectionIndex).GroundProfile = PFgen0
+        CountryLookup.DesignSections(sectionIndex).GroundProfile = groundProfile
     End Sub
 
     Private Sub FRM_DrawPlan_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
@@ -1362,10 +1362,10 @@ Public Class FRM_DrawPlanNew
             If pileIds IsNot Nothing AndAlso (pileIds.Count > 0 And footingIds.Count > 0) Then
                 Dim fok As FootingModule.Footing = CountryLookup.DesignSections(sectionIndex).Footings(footingIds(0))
                 Dim foMn As FootingModule.FootingPile = fok.Piles(pileIds(0))
-                Dim nIopid As MsgBoxResult
-                nIopid = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.MyPile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...Pile")
+                Dim answer As MsgBoxResult
+                answer = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.MyPile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...Pile")
 
-                If nIopid = MsgBoxResult.Yes Then
+                If answer = MsgBoxResult.Yes Then
                     fok.Piles.RemoveAt(pileIds(0))
                     x3 = True
                 End If

@@ -156,21 +156,21 @@ Partial Public Class FRM_Helical
 
         Try
             Dim i As Integer
-            Dim temi As Integer
+            Dim lastPlate As Integer
             nHe = nHe - 1
             Me._sections(Nhz).UseDifferentPlates = UseDifferentPlatesCheck.Checked
             If UseDifferentPlatesCheck.Checked = True Then
-                temi = Me._sections(Nhz).MyPlates.GetUpperBound(0)
+                lastPlate = Me._sections(Nhz).MyPlates.GetUpperBound(0)
 
                 If nHe > Me._sections(Nhz).MyPlates.GetUpperBound(0) Then
                     ReDim Preserve Me._sections(Nhz).MyPlates(nHe)
-                    For i = temi + 1 To nHe
+                    For i = lastPlate + 1 To nHe
                         Me._sections(Nhz).MyPlates(i) = New MOD_Helical.Helical_Plate
-                        Me._sections(Nhz).MyPlates(i) = Me._sections(Nhz).MyPlates(temi)
+                        Me._sections(Nhz).MyPlates(i) = Me._sections(Nhz).MyPlates(lastPlate)
                     Next i
 
 
-                ElseIf nHe < temi Then
+                ElseIf nHe < lastPlate Then
 
                     ReDim Preserve Me._sections(Nhz).MyPlates(nHe)
 

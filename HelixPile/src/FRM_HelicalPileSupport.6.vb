@@ -10,14 +10,14 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_ShaftGroutOffset_Validating(sender As Object, e As CancelEventArgs) Handles ShaftGroutOffsetTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
-            Dim xxh As Double = sender.Text()
-            Dim str_bbb As String = UnitConversions.AppTitle & ""
+            Dim enteredValue As Double = sender.Text()
+            Dim titleText As String = UnitConversions.AppTitle & ""
             If ModMain.LangNumber = 0 Then
-                str_bbb = UnitConversions.AppTitle & "D"
+                titleText = UnitConversions.AppTitle & "D"
             End If
             Dim msg780 As String
             Dim rr = Math.Round(CDbl(FixedLengthTextBox.Text) + CDbl(FreeLengthTextBox2.Text), 3)
-            If xxh > rr Then
+            If enteredValue > rr Then
                 msg780 = "The dregout shaft grout offset cannot be grater than the outer diameter of the shaft grout = " & rr & ", " & CountryLookup.GeneralInfo.UnitFL
                 If ModMain.LangNumber = 0 Then
                     msg780 = "The dregout shaft grout offset cannot be grater than the outer diameter of the shaft grout = " & rr & ", " & CountryLookup.GeneralInfo.UnitFL
@@ -51,7 +51,7 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_Prestress_Validating(sender As Object, e As CancelEventArgs)
         Try
             ValidateNumber(sender)
-            Dim xxh As Double = sender.Text()
+            Dim enteredValue As Double = sender.Text()
         Catch ex As Exception
             e.Cancel = 0
             Me.ValidationErrors.SetError(sender, ex.Message)
@@ -101,7 +101,7 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_LuH_Validating(sender As Object, e As CancelEventArgs) Handles TXT_LuH.Validating
         Try
             ValidatePositiveNumber(sender)
-            Dim xxh As Double = sender.Text()
+            Dim enteredValue As Double = sender.Text()
         Catch ex As Exception
             e.Cancel = 0
             Me.ValidationErrors.SetError(sender, ex.Message)
@@ -113,7 +113,7 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_LuV_Validating(sender As Object, e As CancelEventArgs) Handles TXT_LuV.Validating
         Try
             ValidatePositiveNumber(sender)
-            Dim xxh As Double = sender.Text()
+            Dim enteredValue As Double = sender.Text()
         Catch ex As Exception
             e.Cancel = 0
             Me.ValidationErrors.SetError(sender, ex.Message)
@@ -193,7 +193,7 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_wL_Validating(sender As Object, e As CancelEventArgs)
         Try
             ValidateNumber(sender)
-            Dim xxh As Double = sender.Text()
+            Dim enteredValue As Double = sender.Text()
         Catch ex As Exception
             e.Cancel = 0
             Me.ValidationErrors.SetError(sender, ex.Message)
@@ -202,7 +202,7 @@ Partial Public Class FRM_HelicalPileSupport
     Private Sub TXT_thermal_Validating(sender As Object, e As CancelEventArgs)
         Try
             ValidateNumber(sender)
-            Dim xxh As Double = sender.Text()
+            Dim enteredValue As Double = sender.Text()
         Catch ex As Exception
             e.Cancel = 0
             Me.ValidationErrors.SetError(sender, ex.Message)

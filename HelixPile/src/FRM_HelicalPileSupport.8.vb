@@ -249,8 +249,8 @@ Partial Public Class FRM_HelicalPileSupport
 
                             End If
                         Else
-                            Dim DGSC As New FRM_TaperedInstructions
-                            DGSC.ShowDialog()
+                            Dim instructionsForm As New FRM_TaperedInstructions
+                            instructionsForm.ShowDialog()
                         End If
                     ElseIf CountryLookup.NonHelicalSections(thisIndex).PType = GetInt(15) And CountryLookup.NonHelicalSections(previousIndex).PType = GetInt(15) Then
                         If CellGrid.Rows(e.RowIndex).Cells(GetInt(2)).EditedFormattedValue = CBool(GetInt(0)) Then

@@ -196,9 +196,9 @@ Partial Public Class FRM_HelicalWizard
     End Sub
     Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles ThirdButton.Click
         Try
-            Dim SPF As New FRM_SteelBeam_Mat
-            If SPF.valFy > 8 Then
-                MaterialComboBox1.Text = SPF.valFy
+            Dim materialForm As New FRM_SteelBeam_Mat
+            If materialForm.valFy > 8 Then
+                MaterialComboBox1.Text = materialForm.valFy
             End If
         Catch ex As Exception
 
@@ -206,9 +206,9 @@ Partial Public Class FRM_HelicalWizard
     End Sub
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles SecondButton.Click
         Try
-            Dim SPF As New FRM_SteelBeam_Mat
-            If SPF.valFy > 8 Then
-                CmbSteelGrade.Text = SPF.valFy
+            Dim materialForm As New FRM_SteelBeam_Mat
+            If materialForm.valFy > 8 Then
+                CmbSteelGrade.Text = materialForm.valFy
             End If
         Catch ex As Exception
 
@@ -280,8 +280,8 @@ Partial Public Class FRM_HelicalWizard
         _idealSelected = True
     End Sub
     Private Sub BTN_ImportDuctilePipe1_Click(sender As Object, e As EventArgs) Handles ImportPipeButton.Click
-        Dim Tdf As New FRM_DuctileIronPiles(_boundModel)
-        If Tdf.GetVALS = True Then
+        Dim ductileIronForm As New FRM_DuctileIronPiles(_boundModel)
+        If ductileIronForm.GetVALS = True Then
             IdealLabel.Text = _boundModel.DES
             FixedLengthTextBox3.Text = _boundModel.D
             FixedLengthTextBox2.Text = _boundModel.T
@@ -296,8 +296,8 @@ Partial Public Class FRM_HelicalWizard
         Dim L1 As Integer
         L0 = 0
         L1 = 0
-        Dim Tdf As New FRM_DCP(L0, L1)
-        If Tdf.GetValues = True Then
+        Dim dcpForm As New FRM_DCP(L0, L1)
+        If dcpForm.GetValues = True Then
             Update_DCP_ListElegant(CmbDcp, CountryLookup.Project3D.DCP_Records)
         End If
     End Sub

@@ -314,8 +314,8 @@ Partial Public Class FRM_LoadAlongPile
     End Sub
     Public Sub updateTimeHistoriesCombo()
         CmbMultiplier.Items.Clear()
-        For jsnm As Integer = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1 Step 1
-            CmbMultiplier.Items.Add(TimeHistoryMultiplierStore.TimeHistoryMultipliers(jsnm).name)
+        For multiplierIndex As Integer = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1 Step 1
+            CmbMultiplier.Items.Add(TimeHistoryMultiplierStore.TimeHistoryMultipliers(multiplierIndex).name)
         Next
     End Sub
 

@@ -305,9 +305,9 @@ Partial Public Class FRM_Main
             If selectedloadtestindex <> loadtestindex Then
                 CountryLookup.Project3D.DesignSections(DSindex).Stages(CountryLookup.Project3D.DesignSections(DSindex).CurrentStage).LoadTestIndex = loadtestindex
 
-                Dim LessAmtCount As String
-                LessAmtCount = LoadTestComboBox.Items(loadtestindex + 1)
-                LoadTestComboBox.Text = LessAmtCount
+                Dim loadTestName As String
+                loadTestName = LoadTestComboBox.Items(loadtestindex + 1)
+                LoadTestComboBox.Text = loadTestName
                 refreshViews()
                 Me.Invalidate()
             End If

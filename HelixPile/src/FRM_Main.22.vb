@@ -160,8 +160,8 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub RBTM_STR_Standard_0_Click(a As Object, b As EventArgs) Handles StandardButton0.Click
-        Dim UnTextTeing As String
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60244) Else UnTextTeing = TextDecoder.Decode("", 58974)
+        Dim modeSuffix As String
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 60244) Else modeSuffix = TextDecoder.Decode("", 58974)
         Dim i As Integer
         Dim RectangularTubeStandard As Integer = 0
         IsDesignMode = False
@@ -170,7 +170,7 @@ Partial Public Class FRM_Main
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = RectangularTubeStandard
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
 
         End Try
@@ -179,8 +179,8 @@ Partial Public Class FRM_Main
 
 
     Private Sub RBTM_STR_Standard_1_Click(a As Object, b As EventArgs) Handles StandardButton1.Click
-        Dim UnTextTeing As String
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62128) Else UnTextTeing = TextDecoder.Decode("", 59793)
+        Dim modeSuffix As String
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 62128) Else modeSuffix = TextDecoder.Decode("", 59793)
         Dim i As Integer
         Dim HSSStandard As Integer = 1
         IsDesignMode = False
@@ -190,7 +190,7 @@ Partial Public Class FRM_Main
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = HSSStandard
 
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
         End Try
 
@@ -199,8 +199,8 @@ Partial Public Class FRM_Main
 
 
     Private Sub RBTM_STR_Standard_1_CAN_Click(a As Object, b As EventArgs) Handles StandardCanButton.Click
-        Dim UnTextTeing As String
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60355) Else UnTextTeing = TextDecoder.Decode("", 58175)
+        Dim modeSuffix As String
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 60355) Else modeSuffix = TextDecoder.Decode("", 58175)
         Dim i As Integer
         Dim HSSStandard As Integer = 1
         IsDesignMode = False
@@ -210,7 +210,7 @@ Partial Public Class FRM_Main
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = HSSStandard
 
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
         End Try
 
@@ -219,9 +219,9 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_2_Click(a As Object, b As EventArgs) Handles StandardButton2.Click
         IsDesignMode = True
-        Dim UnTextTeing As String
+        Dim modeSuffix As String
 
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 58042) Else UnTextTeing = TextDecoder.Decode("", 58327)
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 58042) Else modeSuffix = TextDecoder.Decode("", 58327)
         Dim i As Integer
         Dim PipestandardHelp As Integer = 3
         ReadCanadianSteelMemberDatabase = False
@@ -229,7 +229,7 @@ Partial Public Class FRM_Main
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = PipestandardHelp
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
         End Try
 
@@ -238,8 +238,8 @@ Partial Public Class FRM_Main
 
 
     Private Sub RBTM_STR_Standard_3_Click(a As Object, b As EventArgs) Handles StandardButton3.Click
-        Dim UnTextTeing As String
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 63060) Else UnTextTeing = TextDecoder.Decode("", 63641)
+        Dim modeSuffix As String
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 63060) Else modeSuffix = TextDecoder.Decode("", 63641)
         Dim i As Integer
         Dim AISCisMetric As Integer = 2
         IsDesignMode = True
@@ -248,7 +248,7 @@ Partial Public Class FRM_Main
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = AISCisMetric
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
         End Try
 
@@ -256,8 +256,8 @@ Partial Public Class FRM_Main
 
 
     Private Sub RBTM_STR_Standard_4_Click(a As Object, b As EventArgs) Handles StandardButton4.Click
-        Dim UnTextTeing As String
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 57570) Else UnTextTeing = TextDecoder.Decode("", 60747)
+        Dim modeSuffix As String
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 57570) Else modeSuffix = TextDecoder.Decode("", 60747)
         Dim i As Integer
         Dim WFMember As Integer = 15
         IsDesignMode = True
@@ -266,15 +266,15 @@ Partial Public Class FRM_Main
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = WFMember
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
         End Try
 
     End Sub
 
     Private Sub RBTM_STR_Standard_5_Click(a As Object, b As EventArgs) Handles StandardButton5.Click
-        Dim UnTextTeing As String
-        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62728) Else UnTextTeing = TextDecoder.Decode("", 61549)
+        Dim modeSuffix As String
+        If UnitConversions.StageCount = 1 Then modeSuffix = TextDecoder.Decode("", 62728) Else modeSuffix = TextDecoder.Decode("", 61549)
         Dim i As Integer
         Dim WWMember As Integer = 16
         IsDesignMode = True
@@ -283,7 +283,7 @@ Partial Public Class FRM_Main
             For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
                 CountryLookup.Project3D.DesignSections(i).SizeStandard = WWMember
             Next
-            ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
+            ModeDropDown.Text = ModeDropDown.Tag & modeSuffix
         Catch ex As Exception
         End Try
 

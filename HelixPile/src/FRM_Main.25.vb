@@ -245,8 +245,8 @@ Partial Public Class FRM_Main
         Dim DesignsectionInd As Integer = SelectedLoadCase
         Dim st As Integer = Math.Max(0, Math.Min(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
 
-        Dim frmeditfire As New FRM_DynamicAnalysisOptions(CountryLookup.Project3D.DesignSections(DesignsectionInd), st)
-        frmeditfire.ShowDialog()
+        Dim optionsForm As New FRM_DynamicAnalysisOptions(CountryLookup.Project3D.DesignSections(DesignsectionInd), st)
+        optionsForm.ShowDialog()
         Try
             Call SummaryTableBuilder.ExamineAllLinks(DesignsectionInd, CountryLookup.Project3D.DesignSections)
             Update_DesignSectionElegant(DesignSectionList, CountryLookup.Project3D.DesignSections)
@@ -361,11 +361,11 @@ Partial Public Class FRM_Main
         If LatAnalysisTypeButton.Text = LatDefinedToggle.Text Then
 
         ElseIf LatAnalysisTypeButton.Text = LatPushoverToggle.Text Then
-            Dim frmeditfire As New FRM_pushoveroptions(parind, st)
-            frmeditfire.ShowDialog()
+            Dim optionsForm As New FRM_pushoveroptions(parind, st)
+            optionsForm.ShowDialog()
         ElseIf LatAnalysisTypeButton.Text = LatDynamicToggle.Text Then
-            Dim frmeditfire As New FRM_DynamicAnalysisOptions(CountryLookup.Project3D.DesignSections(parind), st)
-            frmeditfire.ShowDialog()
+            Dim optionsForm As New FRM_DynamicAnalysisOptions(CountryLookup.Project3D.DesignSections(parind), st)
+            optionsForm.ShowDialog()
         End If
     End Sub
     ' Lateral analysis kinds behind the three lateral toggles (defined loads, pushover, dynamic),

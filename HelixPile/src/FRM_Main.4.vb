@@ -311,9 +311,9 @@ Partial Public Class FRM_Main
                 CountryLookup.Project3D.DesignSections(0).Anchors3(0).MyPile.Type = SettingsStore.Current.Value
             End If
         End If
-        Dim blah As New FRM_START_OPTIONS()
+        Dim startOptions As New FRM_START_OPTIONS()
 
-        Select Case blah.OptSelected
+        Select Case startOptions.OptSelected
 
 
             Case 0 'Wiz
@@ -427,9 +427,9 @@ Partial Public Class FRM_Main
 
     Private Sub btnSnapOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SnapOptionButton.Click
 
-        Dim blah As New FRM_Snap(ToleranceValue)
+        Dim snapForm As New FRM_Snap(ToleranceValue)
         Try
-            blah.Dispose()
+            snapForm.Dispose()
         Catch ex As Exception
 
         End Try

@@ -382,9 +382,9 @@ Public Class FRM_MapLocateNew
                 searchstring = searchstring.TrimStart(",")
             End If
 
-            Dim gmpcodeout As GMap.NET.GeoCoderStatusCode
-            Dim result As System.Nullable(Of GMap.NET.PointLatLng) = CType(GMap.NET.MapProviders.GMapProviders.OpenStreet4UMap, GMap.NET.GeocodingProvider).GetPoint(searchstring, gmpcodeout)
-            If gmpcodeout = 1 Then
+            Dim geocoderStatus As GMap.NET.GeoCoderStatusCode
+            Dim result As System.Nullable(Of GMap.NET.PointLatLng) = CType(GMap.NET.MapProviders.GMapProviders.OpenStreet4UMap, GMap.NET.GeocodingProvider).GetPoint(searchstring, geocoderStatus)
+            If geocoderStatus = 1 Then
                 GoogleMapControl.Position = result.Value
                 GoogleMapControl.Zoom = 17
                 GoogleMapControl.Refresh()

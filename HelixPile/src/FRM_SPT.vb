@@ -97,25 +97,25 @@ Public Class FRM_SPT
       Me.Hide()
    End Sub
    Private Sub RBTN_Add_Click(ByVal a As System.Object, ByVal b As System.EventArgs) Handles AddButton.Click
-      Dim grapa As Integer = -1
+      Dim newIndex As Integer = -1
 
       If spt_db IsNot Nothing Then
-         grapa = spt_db.GetUpperBound(0)
+         newIndex = spt_db.GetUpperBound(0)
       End If
-      grapa += 1
-      ReDim Preserve spt_db(grapa)
-      ReDim Preserve origIndex(grapa)
-      spt_db(grapa) = New SptAnalysis.BoringRecord
-      origIndex(grapa) = -1
-      spt_db(grapa).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex).Z
-      If grapa > 0 Then
-         spt_db(grapa - 1).CopyTo(spt_db(grapa))
-         ReDim Preserve spt_db(grapa).Points(0)
+      newIndex += 1
+      ReDim Preserve spt_db(newIndex)
+      ReDim Preserve origIndex(newIndex)
+      spt_db(newIndex) = New SptAnalysis.BoringRecord
+      origIndex(newIndex) = -1
+      spt_db(newIndex).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex).Z
+      If newIndex > 0 Then
+         spt_db(newIndex - 1).CopyTo(spt_db(newIndex))
+         ReDim Preserve spt_db(newIndex).Points(0)
       End If
-      spt_db(grapa).Name = "SPTboring " & grapa + 1
+      spt_db(newIndex).Name = "SPTboring " & newIndex + 1
 
-      BoringList.Items.Add(spt_db(grapa).Name)
-      BoringList.SelectedIndex = grapa
+      BoringList.Items.Add(spt_db(newIndex).Name)
+      BoringList.SelectedIndex = newIndex
       EnableBoxes(spt_db)
 
    End Sub

@@ -50,14 +50,14 @@ Partial Public Class FRM_SeismicNew
     End Sub
 
     Private Sub SetR_AdmitableDX_EQ_Click(sender As Object, e As EventArgs) Handles SetRAdmitableEqItem.Click 'Factor Reductie( CALCUL)
-        Dim Abase As Double, gI As Double, Sd As Double, R As Double, STruct_Waste As Double, DXadm As Double
+        Dim Abase As Double, gI As Double, Sd As Double, R As Double, dxMax As Double, DXadm As Double
         Dim Message As String
         Dim Indice As Integer
         Try
             Abase = Me.BaseValueBox.Text
             Sd = Me.ParameterFourBox.Text
             R = Me.ParameterThreeBox.Text
-            STruct_Waste = Me.DxBox.Text
+            dxMax = Me.DxBox.Text
             DXadm = Me.CoefficientBox.Text
             '===================Aba limita
             If Abase = 0 Then
@@ -76,7 +76,7 @@ Partial Public Class FRM_SeismicNew
             End If
 
 
-            gI = SeismicCalculations.EquilibriumSolver.R_SeismicFromDallow(STruct_Waste, Sd, Abase, CountryLookup.Project3D.GeneralInfo.UnitSystem, R, DXadm)
+            gI = SeismicCalculations.EquilibriumSolver.R_SeismicFromDallow(dxMax, Sd, Abase, CountryLookup.Project3D.GeneralInfo.UnitSystem, R, DXadm)
             Me.OutputBox.Text = Math.Round(gI, 2)
         Catch ex As Exception
 

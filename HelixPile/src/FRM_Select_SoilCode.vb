@@ -43,9 +43,9 @@ Public Class FRM_Select_SoilCode
     End Sub
 
     Private Sub UpdateMyFRM(ByRef DS As StageListHelpers.StageSettings)
-        Dim mmm As Integer
-        For mmm = 0 To SoilCodeDefaults.Columns.GetUpperBound(0)
-            CodeComboBox.Items.Add(SoilCodeDefaults.Columns(mmm).Name)
+        Dim columnIndex As Integer
+        For columnIndex = 0 To SoilCodeDefaults.Columns.GetUpperBound(0)
+            CodeComboBox.Items.Add(SoilCodeDefaults.Columns(columnIndex).Name)
         Next
         CodeComboBox.SelectedIndex = 0
         CodeComboBox.SelectedIndex = DS.SoilCode_Index
@@ -61,9 +61,9 @@ Public Class FRM_Select_SoilCode
         End If
     End Sub
     Private Sub UpdateMyFRM(ByRef fsi As Integer, ByRef fci As Integer, c As Boolean)
-        Dim mmm As Integer
-        For mmm = 0 To SoilCodeDefaults.Columns.GetUpperBound(0)
-            CodeComboBox.Items.Add(SoilCodeDefaults.Columns(mmm).Name)
+        Dim columnIndex As Integer
+        For columnIndex = 0 To SoilCodeDefaults.Columns.GetUpperBound(0)
+            CodeComboBox.Items.Add(SoilCodeDefaults.Columns(columnIndex).Name)
         Next
         CodeComboBox.SelectedIndex = 0
         CodeComboBox.SelectedIndex = fsi

@@ -402,19 +402,19 @@ Partial Public Class FRM_SoilCodeSummary
          ReDim Preserve _selectionMatrix(lastSection, lastCode)
 
          Try
-            Dim qwe As Integer
+            Dim sectionRow As Integer
             Dim qq As String
             ReDim Preserve _selectionMatrix(lastSection, lastCode)
-            For qwe = 0 To lastSection
-               qq = DesignSectionGrid.Item(1, qwe).Value.ToString
+            For sectionRow = 0 To lastSection
+               qq = DesignSectionGrid.Item(1, sectionRow).Value.ToString
             Select Case qq
                Case "Do not use"
-                  _rowFlags(qwe) = False
+                  _rowFlags(sectionRow) = False
                Case "Use"
-                  _rowFlags(qwe) = True
+                  _rowFlags(sectionRow) = True
                End Select
-            uservalue = CStr(DesignSectionGrid.Item(0, qwe).Value)
-            GetUserCombListVal(uservalue, qwe)
+            uservalue = CStr(DesignSectionGrid.Item(0, sectionRow).Value)
+            GetUserCombListVal(uservalue, sectionRow)
          Next
       Catch ex As Exception
 

@@ -2,7 +2,7 @@ Public Class FRM_SuProfile
 
     Public getVals As Boolean
     Dim _SuProfiles As New List(Of ProfileStore.Profile)
-    Private _TempCamIndex As Integer
+    Private _savedProfileCounter As Integer
 
     ''' <summary>
     ''' Ekranın açılmasını ayarlar
@@ -16,7 +16,7 @@ Public Class FRM_SuProfile
         InitializeComponent()
 
         'Form açılması
-        _TempCamIndex = ProfileStore.Profile.ProfileCounter
+        _savedProfileCounter = ProfileStore.Profile.ProfileCounter
         _SuProfiles = ProfileStore.Profile.CloneList(Su)
         UpdateSoilComb(SoilComboBox)
         For j = 0 To Su.Count - 1
@@ -45,7 +45,7 @@ Public Class FRM_SuProfile
             Su = ProfileStore.Profile.CloneList(_SuProfiles)
 
         Else
-            ProfileStore.Profile.ProfileCounter = _TempCamIndex
+            ProfileStore.Profile.ProfileCounter = _savedProfileCounter
         End If
 
     End Sub

@@ -140,13 +140,13 @@ Public Class Perimeter
         PER = New System.Collections.Generic.List(Of Perimeter)
         PER.Clear()
 
-        Dim MMM As System.Collections.IEnumerator
+        Dim enumerator As System.Collections.IEnumerator
 
-        MMM = P3D.GetEnumerator()
+        enumerator = P3D.GetEnumerator()
 
-        Do While (MMM.MoveNext())
+        Do While (enumerator.MoveNext())
 
-            obj = MMM.Current
+            obj = enumerator.Current
             Select Case obj.LocalName
                 Case "NUMPERIMETERS"
                     I = obj.InnerText
@@ -200,13 +200,13 @@ Public Class Perimeter
         PER.Points = New List(Of PerimeterPoint)
 
 
-        Dim MMM As System.Collections.IEnumerator
+        Dim enumerator As System.Collections.IEnumerator
 
-        MMM = P3D.GetEnumerator()
+        enumerator = P3D.GetEnumerator()
 
-        Do While (MMM.MoveNext())
+        Do While (enumerator.MoveNext())
 
-            obj = MMM.Current
+            obj = enumerator.Current
             Select Case obj.LocalName
                 Case "NAME"
                     PER.Name = obj.InnerText
@@ -1175,11 +1175,11 @@ Public Class PerimeterPoint
     Public Sub ReadXML(ByRef ProjX As Xml.XmlNodeList)
         Dim obj As Xml.XmlNode
 
-        Dim MMM As System.Collections.IEnumerator
-        MMM = ProjX.GetEnumerator()
+        Dim enumerator As System.Collections.IEnumerator
+        enumerator = ProjX.GetEnumerator()
 
-        Do While (MMM.MoveNext())
-            obj = MMM.Current
+        Do While (enumerator.MoveNext())
+            obj = enumerator.Current
             Select Case obj.LocalName
                 Case "NO"
                     Me.NodeIndex = obj.InnerText
@@ -1221,11 +1221,11 @@ Public Class PerimeterPoint
         sPTS.Clear()
 
 
-        Dim MMM As System.Collections.IEnumerator
-        MMM = ProjX.GetEnumerator()
-        Do While (MMM.MoveNext())
+        Dim enumerator As System.Collections.IEnumerator
+        enumerator = ProjX.GetEnumerator()
+        Do While (enumerator.MoveNext())
 
-            obj = MMM.Current
+            obj = enumerator.Current
 
             If obj.LocalName = "PerimeterPointInfo" Then
                 Dim sp As New PerimeterPoint

@@ -222,10 +222,10 @@ Partial Friend Class FeModelImporter
     End Function
 
     Public Sub AddPilesToFEfoundation(ByRef footing As FootingModule.Footing, ByRef footingFE As FEfoundation3D, ByRef activestages() As Boolean, ByRef coarsage As Integer)
-        Dim nileskey As Integer = -1
+        Dim pileIndex As Integer = -1
         For Each fpile In footing.Piles
-            nileskey += 1
-            Dim pileFE As FEpile3D = FootingPileToFEMpile(fpile, nileskey, footing.TAG, activestages, footing.THETA, coarsage)
+            pileIndex += 1
+            Dim pileFE As FEpile3D = FootingPileToFEMpile(fpile, pileIndex, footing.TAG, activestages, footing.THETA, coarsage)
             If pileFE IsNot Nothing Then footingFE.AddPile(pileFE)
         Next
         If footingFE.piles.Count > 0 Then

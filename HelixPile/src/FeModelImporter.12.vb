@@ -94,15 +94,15 @@ Partial Friend Class FeModelImporter
 
                     Dim planeContraction As New FEplaneContractionSoil3D("as4444_" & LIP2.TAG, contractionNodes, FEImposedDisplacementShell3D_dir, AddThisVL, False)
 
-                    For JJJ = 0 To Nstages
-                        If AddThisVL(JJJ) = True Then
+                    For stage = 0 To Nstages
+                        If AddThisVL(stage) = True Then
 
-                            Dim f0 As Double = VL1(JJJ)
+                            Dim f0 As Double = VL1(stage)
 
                             Dim f0L As Double = f0 * Math.Sqrt(VectorMath.dotproduct3D({LIP1.N1.x - LIP2.N1.x, LIP1.N1.y - LIP2.N1.y, LIP1.N1.z - LIP2.N1.z},
                                                                                           {LIP1.N1.x - LIP2.N1.x, LIP1.N1.y - LIP2.N1.y, LIP1.N1.z - LIP2.N1.z}))
 
-                            FEImposedDisplacementShell3D_dir.FactorField(JJJ) = New FEfactorField3D_Linear(
+                            FEImposedDisplacementShell3D_dir.FactorField(stage) = New FEfactorField3D_Linear(
                                     0.0, 0.0, 0.0, f0L)
 
 

@@ -40,8 +40,8 @@ Partial Friend Class FeModelImporter
                             fz(Istg) = torreEfim * norm(BinaryResources.GetInt(3))
 
                             'applied force
-                            Dim loaddaria As List(Of FEnode3D) = Me.TetraElements(iq).NodesOfFace(iface)
-                            Dim planeLoad As New FEplaneloadSoil3D("DiaphragmLateralWallPressure_Integral on_Stg." & Istg & "_" & Me.AreaLoads.Count, loaddaria, fx, fy, fz, StgAct, BinaryResources.GetDouble(314), Nstages)
+                            Dim faceNodes As List(Of FEnode3D) = Me.TetraElements(iq).NodesOfFace(iface)
+                            Dim planeLoad As New FEplaneloadSoil3D("DiaphragmLateralWallPressure_Integral on_Stg." & Istg & "_" & Me.AreaLoads.Count, faceNodes, fx, fy, fz, StgAct, BinaryResources.GetDouble(314), Nstages)
                             'Loads on Solid
                             planeLoad.loadElements.Add(Me.TetraElements(iq))
                             planeLoad.loadElementFaces.Add(iface)

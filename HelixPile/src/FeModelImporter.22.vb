@@ -8,10 +8,10 @@ Friend Partial Class FeModelImporter
     ' File suffix and solver limits recordStages writes with the stages.
     Friend mindex As New FEM3D_Solver_settings
 
-    Public Sub recordflowstageHydrostatic(ByRef findex As String, ByRef i As Integer, ByRef fff As System.IO.StreamWriter)
+    Public Sub recordflowstageHydrostatic(ByRef findex As String, ByRef i As Integer, ByRef writer As System.IO.StreamWriter)
 
         'since no flow node in the system, only flagging elements that are below water table as having to wait for hydrostatic pressure computation
-        fff.WriteLine("")
+        writer.WriteLine("")
         For ii = 0 To TetraElements.Count - 1
             If TetraElements(ii).Active(i) = True Then
                 Dim pw(3) As Double
@@ -26,23 +26,23 @@ Friend Partial Class FeModelImporter
 
                 'on internal boundaries (here at flagged boundaries )
 
-                fff.WriteLine(CStr(TetraElements(ii).ElementId) + " " + CStr(pw(0)) + " " + CStr(pw(1)) + " " + CStr(pw(2)) + " " + CStr(pw(3))) 'write water press on nodes
+                writer.WriteLine(CStr(TetraElements(ii).ElementId) + " " + CStr(pw(0)) + " " + CStr(pw(1)) + " " + CStr(pw(2)) + " " + CStr(pw(3))) 'write water press on nodes
 
             End If
         Next
 
     End Sub
-    Public Sub recordflowstageSteadyConfined(ByVal findex, ByVal i, ByVal fff)
+    Public Sub recordflowstageSteadyConfined(ByVal findex, ByVal i, ByVal writer)
         '********************************************
         ' separate time dependent boundary conditions
         '******************************************
-        fff.WriteLine("")
+        writer.WriteLine("")
 
-        fff.WriteLine("#")
+        writer.WriteLine("#")
 
-        fff.WriteLine("#open Flow (with flow nodes)")
-        fff.WriteLine("#Independent pressure Stages")
-        fff.WriteLine("")
+        writer.WriteLine("#open Flow (with flow nodes)")
+        writer.WriteLine("#Independent pressure Stages")
+        writer.WriteLine("")
         '******************************************************
         'actual dof of the flow mesh 
         ' inside there is  flow mesh 
@@ -132,21 +132,21 @@ Friend Partial Class FeModelImporter
         'apply on retaining walls (on top of the walls interface elements) and on flow flag surface as boundary condition
         'EXTERNAL SURFACE CAN TRANSPORT WATER IN THEIR PLANE ONLY 
         ' IF ARE FLAG AS OPEN AND UP LOADS  ARE ACTIVE OR IF DIRECT PERMEABILITY AT INTERSECTION  
-        For wwt = 0 To walls.Count - 1
-            Dim wtt As FEslab3D = walls(wwt)
-            If wtt.isActive(i) = True Then
+        For wallIndex = 0 To walls.Count - 1
+            Dim wall As FEslab3D = walls(wallIndex)
+            If wall.isActive(i) = True Then
 
-                For ii = 0 To wtt.ConnectionSoil.ContactN1.Count - 1
-                    If wtt.ConnectionSoil.ContactN1(ii).Active(i) = True Then
+                For ii = 0 To wall.ConnectionSoil.ContactN1.Count - 1
+                    If wall.ConnectionSoil.ContactN1(ii).Active(i) = True Then
 
 
-                        Dim p = wtt.ConnectionSoil.ContactN1(ii)
+                        Dim p = wall.ConnectionSoil.ContactN1(ii)
 
 
                         If WaterSurfaces(i).pointaboveSurface(p.x, p.y, p.z) = False Then
                             If Surfaces(i).pointOnSurface(p.x, p.y, p.z) Then
 
-                                flownodeInteriorcornerup(wtt.ConnectionSoil.ContactN1(ii).id - 1) = 1
+                                flownodeInteriorcornerup(wall.ConnectionSoil.ContactN1(ii).id - 1) = 1
                             End If
                         End If
 
@@ -154,15 +154,15 @@ Friend Partial Class FeModelImporter
                     End If
                 Next ii
 
-                For ii = 0 To wtt.ConnectionSoil.ContactN2.Count - 1
-                    If wtt.ConnectionSoil.ContactN2(ii).Active(i) = True Then
+                For ii = 0 To wall.ConnectionSoil.ContactN2.Count - 1
+                    If wall.ConnectionSoil.ContactN2(ii).Active(i) = True Then
 
-                        Dim p = wtt.ConnectionSoil.ContactN2(ii)
+                        Dim p = wall.ConnectionSoil.ContactN2(ii)
 
 
                         If WaterSurfaces(i).pointaboveSurface(p.x, p.y, p.z) = False Then
                             If Surfaces(i).pointOnSurface(p.x, p.y, p.z) Then
-                                flownodeInteriorcornerup(wtt.ConnectionSoil.ContactN2(ii).id - 1) = 1
+                                flownodeInteriorcornerup(wall.ConnectionSoil.ContactN2(ii).id - 1) = 1
                             End If
                         End If
                     End If
@@ -172,15 +172,15 @@ Friend Partial Class FeModelImporter
 
         For m = 0 To TetraElements.Count - 1
             If TetraElements(m).Active(i) = False Then
-                fff.WriteLine("zeroFlux" + " " + CStr(TetraElements(m).ElementId))
+                writer.WriteLine("zeroFlux" + " " + CStr(TetraElements(m).ElementId))
             End If
         Next m
 
         For j = 0 To Nodes.Count - 1
             If flownodeInteriorcornerup(j) = 0 Then
-                fff.WriteLine("setNegPress" + " " + CStr(Nodes(j).id))
+                writer.WriteLine("setNegPress" + " " + CStr(Nodes(j).id))
             ElseIf flownodeInteriorcornerup(j) = 2 Then
-                fff.WriteLine("setPress" + " " + CStr(Nodes(j).id) + " " + CStr(nodeflowvalue(j)))
+                writer.WriteLine("setPress" + " " + CStr(Nodes(j).id) + " " + CStr(nodeflowvalue(j)))
             End If
         Next j
 

@@ -1,7 +1,7 @@
 Partial Friend Class FeModelImporter
 
-    Sub addPilegroupPointLoads(ByRef asdfas As FootingModule.Footing, ByRef VN As Integer, ByRef coeff As Double, ByRef foundation As FEfoundation3D)
-        Select Case asdfas.LoadType
+    Sub addPilegroupPointLoads(ByRef footing As FootingModule.Footing, ByRef VN As Integer, ByRef coeff As Double, ByRef foundation As FEfoundation3D)
+        Select Case footing.LoadType
             Case 0 'single footing
                 Dim loadsin(Nstages) As Double
                 Dim loadhin(Nstages) As Double
@@ -9,45 +9,45 @@ Partial Friend Class FeModelImporter
                 Dim Mxin(Nstages) As Double
                 Dim Myin(Nstages) As Double
                 Dim Tin(Nstages) As Double
-                loadsin(VN) = asdfas.ShearX(VN) * coeff
-                loadhin(VN) = asdfas.ShearY(VN) * coeff
-                loadvin(VN) = -asdfas.Pressures(VN) * coeff
-                Mxin(VN) = asdfas.MomentX(VN) * coeff
-                Myin(VN) = asdfas.MomentY(VN) * coeff
-                Tin(VN) = asdfas.Torsion(VN) * coeff
+                loadsin(VN) = footing.ShearX(VN) * coeff
+                loadhin(VN) = footing.ShearY(VN) * coeff
+                loadvin(VN) = -footing.Pressures(VN) * coeff
+                Mxin(VN) = footing.MomentX(VN) * coeff
+                Myin(VN) = footing.MomentY(VN) * coeff
+                Tin(VN) = footing.Torsion(VN) * coeff
                 Dim isload(Nstages) As Boolean
                 isload(VN) = True
                 Dim x(VN), y(VN) As Double
                 Dim x0, y0 As Double
-                x0 = Math.Round(asdfas.CenterX + asdfas.Width, BinaryResources.GetInt(19))
-                y0 = Math.Round(asdfas.CenterY + asdfas.Depth, BinaryResources.GetInt(19))
+                x0 = Math.Round(footing.CenterX + footing.Width, BinaryResources.GetInt(19))
+                y0 = Math.Round(footing.CenterY + footing.Depth, BinaryResources.GetInt(19))
                 Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
 
             Case 1 'archimedes
-                For i = 0 To asdfas.MyLoads.Count - 1
+                For i = 0 To footing.MyLoads.Count - 1
                     Dim loadsin(Nstages), loadhin(Nstages), loadvin(Nstages), Mxin(Nstages), Myin(Nstages), Tin(Nstages) As Double
                     Dim isload(Nstages) As Boolean
                     isload(VN) = True
                     Dim x(VN), y(VN) As Double
                     Dim x0, y0 As Double
-                    loadvin(VN) = -asdfas.MyLoads(i).ReturnCriticalLoadAxial(VN)
-                    loadhin(VN) = asdfas.MyLoads(i).ReturnCriticalLoadHorizontalyy(VN)
-                    loadsin(VN) = asdfas.MyLoads(i).ReturnCriticalLoadHorizontalxx(VN)
-                    Mxin(VN) = asdfas.MyLoads(i).MomentResults(VN)
-                    Myin(VN) = asdfas.MyLoads(i).ExtraResultsH(VN)
-                    x0 = asdfas.MyLoads(i).X : y0 = asdfas.MyLoads(i).Y
-                    asdfas.SetCoordinatesX1Y1toGlobal(x0, y0)
+                    loadvin(VN) = -footing.MyLoads(i).ReturnCriticalLoadAxial(VN)
+                    loadhin(VN) = footing.MyLoads(i).ReturnCriticalLoadHorizontalyy(VN)
+                    loadsin(VN) = footing.MyLoads(i).ReturnCriticalLoadHorizontalxx(VN)
+                    Mxin(VN) = footing.MyLoads(i).MomentResults(VN)
+                    Myin(VN) = footing.MyLoads(i).ExtraResultsH(VN)
+                    x0 = footing.MyLoads(i).X : y0 = footing.MyLoads(i).Y
+                    footing.SetCoordinatesX1Y1toGlobal(x0, y0)
                     x0 = Math.Round(x0, BinaryResources.GetInt(19)) : y0 = Math.Round(y0, BinaryResources.GetInt(19))
                     Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
-                    For jv = 0 To asdfas.MyLoads(i).MyLoads.Count - 1
-                        If asdfas.MyLoads(i).MyLoads(jv).isDynamicExcitation = True Then 'This is a Dynamic Kinematic excitation
+                    For jv = 0 To footing.MyLoads(i).MyLoads.Count - 1
+                        If footing.MyLoads(i).MyLoads(jv).isDynamicExcitation = True Then 'This is a Dynamic Kinematic excitation
                             loadsin = New Double(Nstages) {} : loadhin = New Double(Nstages) {} : loadvin = New Double(Nstages) {}
                             Mxin = New Double(Nstages) {} : Myin = New Double(Nstages) {} : Tin = New Double(Nstages) {}
-                            loadsin(VN) = asdfas.MyLoads(i).MyLoads(jv).FX(VN)
-                            loadhin(VN) = asdfas.MyLoads(i).MyLoads(jv).FY(VN)
-                            loadvin(VN) = -asdfas.MyLoads(i).MyLoads(jv).FZ(VN)
-                            Mxin(VN) = asdfas.MyLoads(i).MyLoads(jv).Mx(VN)
-                            Myin(VN) = asdfas.MyLoads(i).MyLoads(jv).My(VN)
+                            loadsin(VN) = footing.MyLoads(i).MyLoads(jv).FX(VN)
+                            loadhin(VN) = footing.MyLoads(i).MyLoads(jv).FY(VN)
+                            loadvin(VN) = -footing.MyLoads(i).MyLoads(jv).FZ(VN)
+                            Mxin(VN) = footing.MyLoads(i).MyLoads(jv).Mx(VN)
+                            Myin(VN) = footing.MyLoads(i).MyLoads(jv).My(VN)
                             Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
                         End If
                     Next
@@ -59,25 +59,25 @@ Partial Friend Class FeModelImporter
                 isload(VN) = True
                 Dim x(VN), y(VN) As Double
                 Dim x0, y0 As Double
-                loadsin(VN) = asdfas.ShearX(VN)
-                loadhin(VN) = asdfas.ShearY(VN)
-                loadvin(VN) = -asdfas.Pressures(VN)
-                Mxin(VN) = asdfas.MomentX(VN)
-                Myin(VN) = asdfas.MomentY(VN)
-                Tin(VN) = asdfas.Torsion(VN)
-                x0 = Math.Round(asdfas.CenterX + asdfas.Width, BinaryResources.GetInt(19)) : y0 = Math.Round(asdfas.CenterY + asdfas.Depth, BinaryResources.GetInt(19))
+                loadsin(VN) = footing.ShearX(VN)
+                loadhin(VN) = footing.ShearY(VN)
+                loadvin(VN) = -footing.Pressures(VN)
+                Mxin(VN) = footing.MomentX(VN)
+                Myin(VN) = footing.MomentY(VN)
+                Tin(VN) = footing.Torsion(VN)
+                x0 = Math.Round(footing.CenterX + footing.Width, BinaryResources.GetInt(19)) : y0 = Math.Round(footing.CenterY + footing.Depth, BinaryResources.GetInt(19))
                 Call foundation.slab.AddPointLoad(New FEpointload3D(x0, y0, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
-                For i = 0 To asdfas.MyLoads.Count - 1
-                    For jv = 0 To asdfas.MyLoads(i).MyLoads.Count - 1
+                For i = 0 To footing.MyLoads.Count - 1
+                    For jv = 0 To footing.MyLoads(i).MyLoads.Count - 1
                         loadsin = New Double(Nstages) {} : loadhin = New Double(Nstages) {} : loadvin = New Double(Nstages) {}
                         Mxin = New Double(Nstages) {} : Myin = New Double(Nstages) {} : Tin = New Double(Nstages) {}
-                        loadsin(VN) = asdfas.MyLoads(i).MyLoads(jv).FX(VN)
-                        loadhin(VN) = asdfas.MyLoads(i).MyLoads(jv).FY(VN)
-                        loadvin(VN) = -asdfas.MyLoads(i).MyLoads(jv).FZ(VN)
-                        Mxin(VN) = asdfas.MyLoads(i).MyLoads(jv).Mx(VN)
-                        Myin(VN) = asdfas.MyLoads(i).MyLoads(jv).My(VN)
-                        Dim x0y0 = asdfas.MyLoads(i).X, yy = asdfas.MyLoads(i).Y
-                        asdfas.SetCoordinatesX1Y1toGlobal(x0y0, yy)
+                        loadsin(VN) = footing.MyLoads(i).MyLoads(jv).FX(VN)
+                        loadhin(VN) = footing.MyLoads(i).MyLoads(jv).FY(VN)
+                        loadvin(VN) = -footing.MyLoads(i).MyLoads(jv).FZ(VN)
+                        Mxin(VN) = footing.MyLoads(i).MyLoads(jv).Mx(VN)
+                        Myin(VN) = footing.MyLoads(i).MyLoads(jv).My(VN)
+                        Dim x0y0 = footing.MyLoads(i).X, yy = footing.MyLoads(i).Y
+                        footing.SetCoordinatesX1Y1toGlobal(x0y0, yy)
                         x0y0 = Math.Round(x0y0, BinaryResources.GetInt(19)) : yy = Math.Round(yy, BinaryResources.GetInt(19))
                         Call foundation.slab.AddPointLoad(New FEpointload3D(x0y0, yy, foundation.slab.CentroidZ, loadsin, loadhin, loadvin, Mxin, Myin, Tin, isload))
                     Next
@@ -245,12 +245,12 @@ Partial Friend Class FeModelImporter
                         Dim gpoints = ba.TopoPointsWithinBoxPerimeter(XMin, Width, XMax, YMax)
                         sur.addTopoPointsSurface(XMin, XMax, Width, YMax, ZLevel, gpoints, ba)
                     Else
-                        Dim Lofo4 = Math.Min(ba.Zuser.GetUpperBound(0), StageNo)
-                        sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(Lofo4))
+                        Dim stageIndex = Math.Min(ba.Zuser.GetUpperBound(0), StageNo)
+                        sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(stageIndex))
                     End If
                 Else
-                    Dim Lofo4 = Math.Min(ba.Zuser.GetUpperBound(0), StageNo)
-                    sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(Lofo4))
+                    Dim stageIndex = Math.Min(ba.Zuser.GetUpperBound(0), StageNo)
+                    sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(stageIndex))
                 End If
             End If
         End If
@@ -261,11 +261,11 @@ Partial Friend Class FeModelImporter
         Dim Eks As New List(Of FEextrudedPerimeter3D)
         For i = 0 To Project.TopoSurfaces.Count - 1
             If Project.TopoSurfaces(i).Type = 1 Then
-                Dim Lofo3 = Math.Min(StageNo, Project.TopoSurfaces(i).IsActive.GetUpperBound(0))
-                If Project.TopoSurfaces(i).IsActive(Lofo3) = True Then
-                    Dim gpouf As New FEextrudedPerimeter3D
-                    gpouf.addExcavationDKclass(Project, Project.TopoSurfaces(i), sur, Lofo3)
-                    Eks.Add(gpouf)
+                Dim stageIndex = Math.Min(StageNo, Project.TopoSurfaces(i).IsActive.GetUpperBound(0))
+                If Project.TopoSurfaces(i).IsActive(stageIndex) = True Then
+                    Dim excavationPerimeter As New FEextrudedPerimeter3D
+                    excavationPerimeter.addExcavationDKclass(Project, Project.TopoSurfaces(i), sur, stageIndex)
+                    Eks.Add(excavationPerimeter)
                 End If
             End If
         Next
@@ -303,9 +303,9 @@ Partial Friend Class FeModelImporter
         Next
         If ba IsNot Nothing Then
             If ba.Zuser IsNot Nothing Then
-                Dim Lofo4 = Math.Min(StageNo, ba.Zuser.GetUpperBound(0))
-                If ba.IsActive(Lofo4) = True Then
-                    sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(Lofo4))
+                Dim stageIndex = Math.Min(StageNo, ba.Zuser.GetUpperBound(0))
+                If ba.IsActive(stageIndex) = True Then
+                    sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(stageIndex))
                 Else
                     sur.addHorizontalBaseSurface(XMin, XMax, Width, YMax, ZLevel, ba.Zuser(0))
                 End If
@@ -316,11 +316,11 @@ Partial Friend Class FeModelImporter
         Dim Eks As New List(Of FEextrudedPerimeter3D)
         For i = 0 To Project.SecondaryPerimeters.Count - 1
             If Project.SecondaryPerimeters(i).Type = 1 Or Project.SecondaryPerimeters(i).Type = BinaryResources.GetInt(3) Then
-                Dim Lofo4 = Math.Min(StageNo, Project.SecondaryPerimeters(i).IsActive.GetUpperBound(0))
-                If Project.SecondaryPerimeters(i).IsActive(Lofo4) = True Then
-                    Dim gpouf As New FEextrudedPerimeter3D
-                    gpouf.addExcavationDKclass(Project, Project.SecondaryPerimeters(i), sur, Lofo4)
-                    Eks.Add(gpouf)
+                Dim stageIndex = Math.Min(StageNo, Project.SecondaryPerimeters(i).IsActive.GetUpperBound(0))
+                If Project.SecondaryPerimeters(i).IsActive(stageIndex) = True Then
+                    Dim excavationPerimeter As New FEextrudedPerimeter3D
+                    excavationPerimeter.addExcavationDKclass(Project, Project.SecondaryPerimeters(i), sur, stageIndex)
+                    Eks.Add(excavationPerimeter)
                 End If
             End If
         Next

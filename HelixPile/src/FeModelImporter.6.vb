@@ -194,7 +194,7 @@ Partial Friend Class FeModelImporter
                 For Each conn_1 As WallModel.WallSegment2 In wseg.SEGS
 
                     Dim w_element_name As String = conn_1.Tag
-                    Dim Rroataxuo = Rkr
+                    Dim rotationalStiffness = Rkr
 
                     'connection is at top
                     Dim cUrrentSLABFE As FEslab3D = getComponent(conn_1.Tag)
@@ -221,15 +221,15 @@ Partial Friend Class FeModelImporter
                             If conn_1.ConnectionTopFixityType > 0 Then
                                 Select Case wseg.ConnectionStartFixityType()
                                     Case 1
-                                        Rroataxuo = Rkr
+                                        rotationalStiffness = Rkr
                                     Case 2
-                                        Rroataxuo = Rinterface_sprint
+                                        rotationalStiffness = Rinterface_sprint
                                 End Select
                             End If
                             'assign connections on bot and top SLABS 
                             '- this will eventually connect the plates accordingly in the SECOND Stage, after all elements have been imported
                             cUrrentSLABFE.addSlabToSlabConnection(SECOND_ELEMENT_NAME, 2, 30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR, 30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR,
-                                                                  30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR, Rroataxuo, Rroataxuo, Rroataxuo)
+                                                                  30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR, rotationalStiffness, rotationalStiffness, rotationalStiffness)
                         End If
                     End If
 
@@ -256,9 +256,9 @@ Partial Friend Class FeModelImporter
                             If conn_1.ConnectionBotFixityType > 0 Then
                                 Select Case wseg.ConnectionStartFixityType()
                                     Case 1
-                                        Rroataxuo = Rkr
+                                        rotationalStiffness = Rkr
                                     Case 2
-                                        Rroataxuo = Rinterface_sprint
+                                        rotationalStiffness = Rinterface_sprint
                                 End Select
                             End If
 
@@ -266,7 +266,7 @@ Partial Friend Class FeModelImporter
                             'assign connections on bot and top SLABS 
                             '- this will eventually connect the plates accordingly in the SECOND Stage, after all elements have been imported
                             cUrrentSLABFE.addSlabToSlabConnection(SECOND_ELEMENT_NAME, 2, 30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR, 30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR,
-                                                                  30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR, Rroataxuo, Rroataxuo, Rroataxuo)
+                                                                  30 / Pr3D.DEFAULT_FEM_SPRING_SCALE_FACTOR, rotationalStiffness, rotationalStiffness, rotationalStiffness)
                         End If
                     End If
                 Next
@@ -335,7 +335,7 @@ Partial Friend Class FeModelImporter
                 'get adjacent element on connecting the two wall segments:
                 '(the walls have opposing connections at i_start_end and i_start_end+1)
                 Dim Rconnection As Double = Rkr
-                Dim CstmCNNT As WallModel.Connection = Nothing
+                Dim customConnection As WallModel.Connection = Nothing
                 Dim rigid_continiuous As Boolean = 0
                 If Project.WallPerimeters(i).SEGS(itemCNST).StartNodeId() = wseg.StartNodeId() Or Project.WallPerimeters(i).SEGS(itemCNST).EndNodeId() = wseg.StartNodeId() Then 'else ignore as connection only with A is enough
                     If wseg.ConnectionStartFixityType() > 0 Then 'lagging-piers 
@@ -349,7 +349,7 @@ Partial Friend Class FeModelImporter
                             Case 3 'rigid
 
 
-                                CstmCNNT = Project.WallPerimeters(i).SEGS(itemCNST).StartConnection.clone()
+                                customConnection = Project.WallPerimeters(i).SEGS(itemCNST).StartConnection.clone()
                                 rigid_continiuous = True
                         End Select
                     End If
@@ -362,7 +362,7 @@ Partial Friend Class FeModelImporter
                             Case 2 'custom
                                 Rconnection = Rinterface_sprint
                             Case 3 'rigid
-                                CstmCNNT = Project.WallPerimeters(i).SEGS(itemCNST).EndConnection.clone()
+                                customConnection = Project.WallPerimeters(i).SEGS(itemCNST).EndConnection.clone()
                                 rigid_continiuous = True
                         End Select
                     End If
@@ -375,10 +375,10 @@ Partial Friend Class FeModelImporter
                         AddWallElementSideConnections(wseg, Project.WallPerimeters(i).SEGS(itemCNST), Rconnection, i)
                     End If
                 Else
-                    curItemHandle.addSlabToSlabConnection(Project.WallPerimeters(i).SEGS(itemCNST).Tag, 2, CstmCNNT.StiffnessX, CstmCNNT.StiffnessY, CstmCNNT.StiffnessZ,
-                                                          CstmCNNT.KxROT, CstmCNNT.kyROT, CstmCNNT.KzROT)
+                    curItemHandle.addSlabToSlabConnection(Project.WallPerimeters(i).SEGS(itemCNST).Tag, 2, customConnection.StiffnessX, customConnection.StiffnessY, customConnection.StiffnessZ,
+                                                          customConnection.KxROT, customConnection.kyROT, customConnection.KzROT)
                     If wseg.SEGS.Count > 0 Then
-                        AddWallElementSideConnections(wseg, Project.WallPerimeters(i).SEGS(itemCNST), CstmCNNT, i)
+                        AddWallElementSideConnections(wseg, Project.WallPerimeters(i).SEGS(itemCNST), customConnection, i)
                     End If
                 End If
 

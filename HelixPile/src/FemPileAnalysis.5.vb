@@ -449,7 +449,7 @@ Partial Module FemPileAnalysis
         ''' <remarks></remarks>
         Public Function ANSI_CombinedCheckAtPointInstallation(ByRef ST As SteelBeamXml.SteelBeamSection, ByRef LongtermSurcharges As Double, ByRef SteelPermanentStress As Double, ByRef BendingStress As Double, ByRef BorePipeECON As ProjectInfoHelper.ProjectInfo2) As Double
             Dim facVal_bottomB As Double
-            Dim fb, fc, sbetabe, sig_ba_ST As Double
+            Dim fb, fc, hoopStress, sig_ba_ST As Double
 
             ' 1. All three terms in units of pressure 
             ' ST:    REFERS TO STEEL ONLY
@@ -461,24 +461,24 @@ Partial Module FemPileAnalysis
 
 
             ' Steel section
-            sbetabe = (LongtermSurcharges * ST.D / (2 * ST.tP))
+            hoopStress = (LongtermSurcharges * ST.D / (2 * ST.tP))
             sig_ba_ST = ST.Fy * BorePipeECON.Ratio
             fb = SteelPermanentStress
-            ' sbetabe is p·D/(2t). For example, p 1, D 500 and t 10 give 25. In metric units it is
+            ' hoopStress is p·D/(2t). For example, p 1, D 500 and t 10 give 25. In metric units it is
             ' divided by Scale².
             If BorePipeECON.UnitSystem = 1 Then
-                sbetabe = sbetabe * (1 / BorePipeECON.Scale ^ 2)
+                hoopStress = hoopStress * (1 / BorePipeECON.Scale ^ 2)
             End If
             ' The arguments map to the simple check as |fb/(2.47·sig_ba_ST)| +
             ' |BendingStress/facVal_bottomB|.
             ANSI_CombinedCheckAtPointInstallation = ANSI_CombinedCheckSimple(sig_ba_ST, fb, BendingStress, facVal_bottomB)
             ANSI_CombinedCheckAtPointInstallation =
                 Math.Max(ANSI_CombinedCheckAtPointInstallation,
-                         ANSI_CombinedCheckWithHoopAction(sig_ba_ST, BendingStress, fb, sbetabe, fc))
+                         ANSI_CombinedCheckWithHoopAction(sig_ba_ST, BendingStress, fb, hoopStress, fc))
             ' The hoop stress is compared against 0.6 of the buckling value fc.
             ANSI_CombinedCheckAtPointInstallation =
                Math.Max(ANSI_CombinedCheckAtPointInstallation,
-                        Math.Abs(sbetabe / (0.6 * fc)))
+                        Math.Abs(hoopStress / (0.6 * fc)))
 
 
             ANSI_CombinedCheckAtPointInstallation =
@@ -824,8 +824,8 @@ Partial Module FemPileAnalysis
 
             ' The unit weight comes from the first design section's first water entry, times
             ' GeneralInfo.Gap.
-            Dim BPdipan As SummaryTableBuilder.DesignSection = MyM.DesignSections(0)
-            Dim Weight As Double = BPdipan.Water(0).Height * MyM.GeneralInfo.Gap
+            Dim designSection As SummaryTableBuilder.DesignSection = MyM.DesignSections(0)
+            Dim Weight As Double = designSection.Water(0).Height * MyM.GeneralInfo.Gap
             Dim index As Integer = MaterialData.Material.ReturnIndexFromTag(MyM.Materials, MyMB.Reference)
             Dim p As MaterialData.Material = MyM.Materials(index).Clone()
             For Each BPi As AlignmentPoint In MyEL.Points
@@ -911,11 +911,11 @@ Partial Module FemPileAnalysis
             If ShouldCheckSecondTerm Then
 
                 Dim SECONDFIFTY As Double = HDPE_PercentOvality(BPi.INST.Flexure, SDRusing, PVhdpeSHORT_ELBOWleft_Pb_eleg)
-                Dim y250y As Double = HDPE_OvalityReissnerEffect(MyMB.Section.D, p.vLongTerm, MyMB.Section.tP, BPi.INST.Length, BorePipeECON)
+                Dim longTermReissnerEffect As Double = HDPE_OvalityReissnerEffect(MyMB.Section.D, p.vLongTerm, MyMB.Section.tP, BPi.INST.Length, BorePipeECON)
                 Dim test__2c_t, PcrcZc2, F, behavior2, ForcevsPmine, num3 As Double
-                Dim Ptestc As Double = SECONDFIFTY + y250y
+                Dim Ptestc As Double = SECONDFIFTY + longTermReissnerEffect
                 test__2c_t = HDPE_OvalityCompensationFactor_So(Ptestc)
-                BPi.INST.Zeta = SECONDFIFTY + y250y
+                BPi.INST.Zeta = SECONDFIFTY + longTermReissnerEffect
                 PcrcZc2 = HDPE_Critical_Pc(SDRusing, Pv_PipeAT50y.Modulus, p.vLongTerm, test__2c_t, SrValue, BorePipeECON)
                 F = PcrcZc2 / HDPE_PcFS_Operation
                 behavior2 = BPi.INST.Flexure / F
@@ -973,9 +973,9 @@ Partial Module FemPileAnalysis
         ''' The formula is 2·E·Ratio/(1 - v²)·(1/(SDR - 1))^2.5·FsY·FsPcbuckling. For example, SDR
         ''' 11 gives a factor of (1/10)^2.5 ≈ 0.00316.
         ''' </summary>
-        Public Shared Function HDPE_Critical_Pc(ByRef PBnmod_den_buckle As Double, ByRef ppcv_eof2pcr As Double, ByRef ppcvv_eof2pcr As Double, ByRef FsY As Double, ByRef FsPcbuckling As Double, ByRef BorePipeECON As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Shared Function HDPE_Critical_Pc(ByRef dimensionRatio As Double, ByRef modulus As Double, ByRef poissonRatio As Double, ByRef FsY As Double, ByRef FsPcbuckling As Double, ByRef BorePipeECON As ProjectInfoHelper.ProjectInfo2) As Double
             ' Function using Elastic Theory of HDPE Pc for Solid Wall pipe 
-            HDPE_Critical_Pc = 2 * ppcv_eof2pcr * BorePipeECON.Ratio / (1 - ppcvv_eof2pcr ^ 2) * ((1 / (PBnmod_den_buckle - 1)) ^ 2.5) * FsY * FsPcbuckling
+            HDPE_Critical_Pc = 2 * modulus * BorePipeECON.Ratio / (1 - poissonRatio ^ 2) * ((1 / (dimensionRatio - 1)) ^ 2.5) * FsY * FsPcbuckling
         End Function
 
         Public Shared Function HDPE_Pint(ByRef PipeRadius As Double, ByRef PBnmod_den_buckle As Double) As Double

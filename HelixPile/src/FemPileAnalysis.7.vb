@@ -405,9 +405,9 @@ Partial Module FemPileAnalysis
             Dim xx As Double = Ea
 
             If NRFB.UnitSystem > 1 Then
-                Dim XXCVERT As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(NRFB.UnitSystem, 1)
-                P *= XXCVERT.L
-                xx *= XXCVERT.Dx
+                Dim unitConverter As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(NRFB.UnitSystem, 1)
+                P *= unitConverter.L
+                xx *= unitConverter.Dx
             End If
 
             Dim P_lo As Double

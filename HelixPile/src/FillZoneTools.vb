@@ -59,7 +59,7 @@ Module FillZoneTools
             Dim px0 = endpntX + CrownsSLopeTransition
             Dim py0 = endpntY - SelectionLength / BinaryResources.GetDouble(11) + CrownsSLopeTransition
 
-            Dim nvb As List(Of FillZone) = New List(Of FillZone)
+            Dim zones As List(Of FillZone) = New List(Of FillZone)
 
             Dim dx = (SelectionWidth - BinaryResources.GetDouble(11) * CrownsSLopeTransition - crownbreathborder * (nx - BinaryResources.GetInt(0))) / nx
             Dim dy = (SelectionLength - BinaryResources.GetDouble(11) * CrownsSLopeTransition - crownbreathborder * (ny - BinaryResources.GetInt(0))) / ny
@@ -68,15 +68,15 @@ Module FillZoneTools
                 Dim px = px0 + Math.Round(x * (dx + crownbreathborder), BinaryResources.GetInt(2))
                 For y = BinaryResources.GetInt(1) To ny - BinaryResources.GetInt(0)
                     Dim py = py0 + Math.Round(y * (dy + crownbreathborder), BinaryResources.GetInt(2))
-                    Dim avb As New FillZone
+                    Dim zone As New FillZone
 
-                    avb.BaseElevation = baseLevel
-                    avb.Thickness = fillThickness
-                    avb.SetRect(px, py, dx, dy)
-                    nvb.Add(avb)
+                    zone.BaseElevation = baseLevel
+                    zone.Thickness = fillThickness
+                    zone.SetRect(px, py, dx, dy)
+                    zones.Add(zone)
                 Next
             Next
-            Return nvb
+            Return zones
         End Function
 
         Public Sub AddArrayToPTS(ByRef px() As Double, ByRef py() As Double)

@@ -5,12 +5,12 @@ Partial Module FlowBoundaryHelpers
     ''' </summary>
     Public Sub Calculate_GWT_SoilStresses(ByRef nn(,) As FlowNode, ByRef n As AnalysisOptions, ByVal nw As Integer, ByRef na As StageListHelpers.StageSettings, ByRef nb As BoringHelpers.Boring, ByRef nc As WallAnalysis.RetainingWall, ByRef nx As Integer, ByRef nd As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef oe As SummaryTableBuilder.DesignSection, ByRef og As SoilCodeDefaults.SoilCodeSet, ByRef nj As CountryLookup.ProjectModel)
         Dim i As Integer
-        Dim nyyy As Integer = nn.GetUpperBound(0)
-        Dim nzzz As Integer = nn.GetUpperBound(1)
+        Dim lastRow As Integer = nn.GetUpperBound(0)
+        Dim lastColumn As Integer = nn.GetUpperBound(1)
         Dim nsx, nsy, nSu As Double
         If n.UseWaterLine = False Then
-            For j = 0 To nyyy
-                For i = 0 To nzzz
+            For j = 0 To lastRow
+                For i = 0 To lastColumn
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
                     ' Nodes at or left of the wall take n.SurfaceLevel as ground level and nodes
@@ -34,8 +34,8 @@ Partial Module FlowBoundaryHelpers
                 Next i
             Next j
         Else
-            For j = 0 To nyyy
-                For i = 0 To nzzz
+            For j = 0 To lastRow
+                For i = 0 To lastColumn
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
                     ' With a water line, the ground level comes from the custom surface at the
@@ -61,13 +61,13 @@ Partial Module FlowBoundaryHelpers
     ''' </summary>
     Public Sub Calculate_GWT_SoilStresses_2WALLS(ByRef nn(,) As FlowNode, ByRef n As AnalysisOptions, ByRef n2 As AnalysisOptions, ByVal nw As Integer, ByRef na As StageListHelpers.StageSettings, ByRef na2 As StageListHelpers.StageSettings, ByRef nb As BoringHelpers.Boring, ByRef nx As Integer, ByRef nd As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef oe As SummaryTableBuilder.DesignSection, ByRef og As SoilCodeDefaults.SoilCodeSet, ByRef nj As CountryLookup.ProjectModel)
         Dim i As Integer
-        Dim nyyy As Integer = nn.GetUpperBound(0)
-        Dim nzzz As Integer = nn.GetUpperBound(1)
+        Dim lastRow As Integer = nn.GetUpperBound(0)
+        Dim lastColumn As Integer = nn.GetUpperBound(1)
         Dim nsx, nsy, nSu As Double
 
         If n.UseWaterLine = False Then
-            For j = 0 To nyyy
-                For i = 0 To nzzz
+            For j = 0 To lastRow
+                For i = 0 To lastColumn
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
                     ' This zone test expects Walls(0) to lie at or left of Walls(1). Nodes left of
@@ -91,8 +91,8 @@ Partial Module FlowBoundaryHelpers
             Next j
         Else
 
-            For j = 0 To nyyy
-                For i = 0 To nzzz
+            For j = 0 To lastRow
+                For i = 0 To lastColumn
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
                     nSu = n.CustomSurface.Y_Surface(nsx)
@@ -116,12 +116,12 @@ Partial Module FlowBoundaryHelpers
 
     Public Sub Calculate_GWT_SoilStresses_RT_Wal(ByRef nn(,) As FlowNode, ByRef n As AnalysisOptions, ByVal nw As Integer, ByRef na As StageListHelpers.StageSettings, ByRef nb As BoringHelpers.Boring, ByRef nc As WallAnalysis.RetainingWall, ByRef nx As Integer, ByRef nd As System.Collections.Generic.List(Of EarthPressure.SoilLayer2), ByRef oe As SummaryTableBuilder.DesignSection, ByRef nh As WallStressCalculator.WallData, ByRef og As SoilCodeDefaults.SoilCodeSet, ByRef nj As CountryLookup.ProjectModel)
         Dim i As Integer
-        Dim nyyy As Integer = nn.GetUpperBound(0)
-        Dim nzzz As Integer = nn.GetUpperBound(1)
+        Dim lastRow As Integer = nn.GetUpperBound(0)
+        Dim lastColumn As Integer = nn.GetUpperBound(1)
         Dim nsx, nsy, nSu As Double
         If n.UseWaterLine = False Then
-            For j = 0 To nyyy
-                For i = 0 To nzzz
+            For j = 0 To lastRow
+                For i = 0 To lastColumn
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
                     If nn(j, i).X <= nc.X Then nSu = n.Z Else nSu = n.PrimaryValue
@@ -135,8 +135,8 @@ Partial Module FlowBoundaryHelpers
                 Next i
             Next j
         Else
-            For j = 0 To nyyy
-                For i = 0 To nzzz
+            For j = 0 To lastRow
+                For i = 0 To lastColumn
                     nsx = nn(j, i).X
                     nsy = nn(j, i).Y
                     nSu = n.CustomSurface.Y_Surface(nsx)
@@ -162,8 +162,8 @@ Partial Module FlowBoundaryHelpers
         Dim nsz As Double
         Dim nsyw As Double
         Dim IsV As Boolean
-        Dim nyyy As Integer = nn.GetUpperBound(0)
-        Dim nzzz As Integer = nn.GetUpperBound(1)
+        Dim lastRow As Integer = nn.GetUpperBound(0)
+        Dim lastColumn As Integer = nn.GetUpperBound(1)
         Dim nrx As Double
         dzb = nx.RES.x
 
@@ -183,8 +183,8 @@ Partial Module FlowBoundaryHelpers
             ' The full 3D pass runs only when at least one surcharge is active at stage nw and not
             ' on the wall. Foundations, footings or line loads on their own do not start it.
             If IsV = True Then
-                For j = 0 To nyyy
-                    For i = 0 To nzzz
+                For j = 0 To lastRow
+                    For i = 0 To lastColumn
                         nsx = nn(j, i).X
                         nsz = nn(j, i).Y
                         nsyw = SurfaceCalculations.Y_Surface(nw, nsx, na, nc, nj, False)

@@ -18,8 +18,8 @@ Partial Module FootingModule
             Dim LeftMargin As Integer
             Dim TopMargin As Integer
             Dim DrawPiles As Boolean
-            Dim asdf As Double = BinaryResources.GetDouble(17) * (LateralLoadFactor + VTop)
-            intersects = ReturnListOfIntersectsAtY(asdf)
+            Dim yLevel As Double = BinaryResources.GetDouble(17) * (LateralLoadFactor + VTop)
+            intersects = ReturnListOfIntersectsAtY(yLevel)
             If intersects.Count <> 0 Then
                 xmin = intersects(BinaryResources.GetInt(1))
                 xmax = intersects(intersects.Count - BinaryResources.GetInt(0))

@@ -58,21 +58,21 @@ Partial Module FootingModule
         End Function
 
         Public Sub AddPile(ByRef r As CountryLookup.ProjectModel)
-            Dim nvp As New FootingPile
+            Dim newPile As New FootingPile
             Dim pp As Integer = Piles.Count - 1
-            nvp.Element.MyPile.Name = "Pile " & pp + 2
-            nvp.Element.MyPile.Type = 1
-            nvp.Element.MyPile.GeneralType = 0
-            nvp.Element.MyPile.Angle = 99999
+            newPile.Element.MyPile.Name = "Pile " & pp + 2
+            newPile.Element.MyPile.Type = 1
+            newPile.Element.MyPile.GeneralType = 0
+            newPile.Element.MyPile.Angle = 99999
             If Piles.Count > 0 Then
-                Piles(pp).Copy(nvp)
-                nvp.Element.MyPile.Name = "Pile " & pp + 2
+                Piles(pp).Copy(newPile)
+                newPile.Element.MyPile.Name = "Pile " & pp + 2
             Else
                 Dim xp As New HelixPile.Lsection(If(CountryLookup.GeneralInfo().UnitSystem > 0, 85.0, 195.0), 0)
-                nvp.Element.MyPile.Li.Add(xp)
+                newPile.Element.MyPile.Li.Add(xp)
             End If
-            nvp.ResetDetailedSection(r)
-            Piles.Add(nvp)
+            newPile.ResetDetailedSection(r)
+            Piles.Add(newPile)
         End Sub
 
         Public Sub AddPile(ByRef nvPile As SummaryTableBuilder.DesignSection, ByRef r As CountryLookup.ProjectModel)
@@ -144,10 +144,10 @@ Partial Module FootingModule
             Next
         End Sub
 
-        Public Sub DrawSideViewPiles(ByRef ct As System.Drawing.Graphics, ByRef i As GraphDrawing2.GraphSettings, ByVal scala As Integer, ByVal XD As Double, ByVal YD As Double, ByRef im As ProjectInfoHelper.ProjectInfo2, ByRef dss As List(Of Object), ByRef cont() As MOD_Helical.Helical_Anchor, ByVal ISCAD As Boolean, ByRef conète As Integer, ByRef OTR As Font, ByRef Y As Integer, ByRef JOINTLO As Boolean, ByRef YommiLimit As Double, ByRef YommiMIN As Double, ByVal SHEARWALL As Boolean)
+        Public Sub DrawSideViewPiles(ByRef ct As System.Drawing.Graphics, ByRef i As GraphDrawing2.GraphSettings, ByVal scala As Integer, ByVal XD As Double, ByVal YD As Double, ByRef im As ProjectInfoHelper.ProjectInfo2, ByRef dss As List(Of Object), ByRef cont() As MOD_Helical.Helical_Anchor, ByVal ISCAD As Boolean, ByRef conète As Integer, ByRef OTR As Font, ByRef Y As Integer, ByRef JOINTLO As Boolean, ByRef yMin As Double, ByRef yMax As Double, ByVal SHEARWALL As Boolean)
             If JOINTLO = True Then
                 For c As Integer = 0 To Piles.Count - 1
-                    If (Piles(c).Element.MyPile.Y >= YommiLimit) And (Piles(c).Element.MyPile.Y <= YommiMIN) Then
+                    If (Piles(c).Element.MyPile.Y >= yMin) And (Piles(c).Element.MyPile.Y <= yMax) Then
                         Piles(c).DrawSide(ct, i, scala, XD, YD, im, dss, cont, ISCAD, conète, OTR, Y, THETA, SHEARWALL)
                     End If
                 Next
@@ -281,17 +281,17 @@ Partial Module FootingModule
 
             Dim ecc_xcenter As Double = xdistance * (ilines - 1) / 2
             Dim ecc_ycenter As Double = ydistance * (ictrs - 1) / 2
-            Dim xxx, yyy As Double
-            xxx = ecc_xcenter
-            yyy = ecc_ycenter
+            Dim pileX, pileY As Double
+            pileX = ecc_xcenter
+            pileY = ecc_ycenter
 
             For c As Integer = 1 To ilines
-                xxx = ecc_xcenter - (c - 1) * xdistance
+                pileX = ecc_xcenter - (c - 1) * xdistance
                 For ct As Integer = 1 To ictrs
-                    yyy = ecc_ycenter - (ct - 1) * ydistance
+                    pileY = ecc_ycenter - (ct - 1) * ydistance
                     Dim oen As New FootingPile
-                    oen.localX = xxx
-                    oen.localY = yyy
+                    oen.localX = pileX
+                    oen.localY = pileY
                     tp.Copy(oen.Element.MyPile)
                     oen.Element.MyPile.Name = "Row " & c & " - Col " & ct
 

@@ -99,13 +99,12 @@ ByRef loadZ As Double, ByRef pointX As Double, ByRef pointY As Double, ByRef poi
         Dim m, n, r As Double
         If pointZ > loadZ Then Return 0.0
 
-        Dim dx, dy, dz, result As Double
+        Dim dx, dy, dz As Double
         dx = Math.Abs(pointX - loadX)
         dy = Math.Abs(pointY - loadY)
         dz = Math.Abs(loadZ - pointZ)
         m = dx / wallHeight : n = dy / wallHeight : r = dz / wallHeight
-        result = 3.0 * load / (2.0 * Math.PI * wallHeight ^ 2.0) * (m ^ 2.0 * r / ((m ^ 2.0 + r ^ 2.0 + n ^ 2.0) ^ 2.5))
-        Return result
+        Return 3.0 * load / (2.0 * Math.PI * wallHeight ^ 2.0) * (m ^ 2.0 * r / ((m ^ 2.0 + r ^ 2.0 + n ^ 2.0) ^ 2.5))
     End Function
 
     Public Function Point_Load_Sx_3D_AREMA(ByRef load As Double, ByRef loadX As Double, ByRef loadY As Double,

@@ -628,9 +628,9 @@ Friend Module FootingPileAnalysis
             Dim v2(), x2() As Double
             i5.GenerateCoordinatePath(v2, x2)
             Dim y, y1 As Double
-            Dim Z900 As Integer = Math.Min(i8, i5.IsActive.GetUpperBound(BinaryResources.GetInt(1)))
-            y = FindLoadingSideBx(i5, Z900)
-            y1 = FindLoadingSideBy(i5, Z900)
+            Dim stageIndex As Integer = Math.Min(i8, i5.IsActive.GetUpperBound(BinaryResources.GetInt(1)))
+            y = FindLoadingSideBx(i5, stageIndex)
+            y1 = FindLoadingSideBy(i5, stageIndex)
             Dim v As Double = 0
             Dim aa As Double = 0
             Dim av As Double = 0
@@ -658,7 +658,7 @@ Friend Module FootingPileAnalysis
 
                     w = i5.BaseElevation + (x - i5.BaseElevation) / BinaryResources.GetDouble(43)
 
-                    Dim vxMax As Double = Math.Abs(i5.ShearX(Z900)) * i5.MomentM11 / BinaryResources.GetDouble(88)
+                    Dim vxMax As Double = Math.Abs(i5.ShearX(stageIndex)) * i5.MomentM11 / BinaryResources.GetDouble(88)
                     CalculatePileCapSideLoad(i8, i, wall, h5, z, v, aa, av, aw, vxMax, i5.BaseElevation, w, ax, BinaryResources.GetDouble(17))
                 End If
             End If
@@ -678,7 +678,7 @@ Friend Module FootingPileAnalysis
                 ax = SurfaceCalculations.Y_SurfaceGeneral(i8, BinaryResources.GetDouble(17) * (v + av), z, ft)
                 If ax > i5.BaseElevation Then
                     w = i5.BaseElevation + (x - i5.BaseElevation) / BinaryResources.GetDouble(43)
-                    Dim vyMax As Double = Math.Abs(i5.ShearY(Z900)) * i5.MomentM11 / BinaryResources.GetDouble(88)
+                    Dim vyMax As Double = Math.Abs(i5.ShearY(stageIndex)) * i5.MomentM11 / BinaryResources.GetDouble(88)
                     CalculatePileCapSideLoad(i8, i, wall, h5, z, v, aa, av, aw, vyMax, i5.BaseElevation, w, ax, BinaryResources.GetDouble(17))
                 End If
             End If

@@ -121,12 +121,12 @@ Partial Public Class FormMainNew
 
         Try
 
-            Dim sss1 As String = ValueMaskedTextBox.Text
+            Dim stageName As String = ValueMaskedTextBox.Text
             Dim nStage As Integer = SectionTabs.SelectedIndex
-            If sss1 <> "" Then
+            If stageName <> "" Then
                 Dim nParent As Integer = MOD_DesignSection.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
-                CountryLookup.Project3D.DesignSections(nParent).Stages(nStage).Name = sss1
-                SectionTabs.TabPages(nStage).Text = sss1
+                CountryLookup.Project3D.DesignSections(nParent).Stages(nStage).Name = stageName
+                SectionTabs.TabPages(nStage).Text = stageName
                 SummaryTableBuilder.ExamineAllLinks(nParent, CountryLookup.Project3D.DesignSections)
                 UnitConversions.ShowNews = True
                 Me.ParentForm.Invalidate()

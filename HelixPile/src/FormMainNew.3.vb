@@ -29,8 +29,8 @@ Partial Public Class FormMainNew
 
 
         i1 = ex.KeyValue
-        Dim MyCurrentStageLoc200 As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
-        Dim MyDSSstageIsCalculated As Boolean = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(MyCurrentStageLoc200).IsCalculated
+        Dim currentStage As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
+        Dim MyDSSstageIsCalculated As Boolean = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(currentStage).IsCalculated
         Dim MyDSisCalculated As Boolean = CountryLookup.Project3D.DesignSections(nSectionCur).IsCalculated
 
         Dim DS_MOTHER_ As Integer
@@ -99,9 +99,9 @@ Partial Public Class FormMainNew
                         UnitConversions.MemberFlags(18) = False
                     End If
 
-                    If CountryLookup.Project3D.DesignSections(DS_MOTHER_).Stages(MyCurrentStageLoc200).EQ_Use Then
-                        sisImax = Abs(CountryLookup.Project3D.DesignSections(DS_MOTHER_).Stages(MyCurrentStageLoc200).EQ_ax)
-                        sisJmax = Abs(CountryLookup.Project3D.DesignSections(DS_MOTHER_).Stages(MyCurrentStageLoc200).EQ_az)
+                    If CountryLookup.Project3D.DesignSections(DS_MOTHER_).Stages(currentStage).EQ_Use Then
+                        sisImax = Abs(CountryLookup.Project3D.DesignSections(DS_MOTHER_).Stages(currentStage).EQ_ax)
+                        sisJmax = Abs(CountryLookup.Project3D.DesignSections(DS_MOTHER_).Stages(currentStage).EQ_az)
                     End If
 
 
@@ -266,14 +266,14 @@ Partial Public Class FormMainNew
 
                             Dim i1t As New SurfaceLineModule.SurfaceLine
 
-                            Dim i456 As Integer
-                            i456 = MyText.Length
+                            Dim textLength As Integer
+                            textLength = MyText.Length
 
-                            StrTempX = MyText.Substring(21, i456 - 21)
+                            StrTempX = MyText.Substring(21, textLength - 21)
 
                             MouseX = CDbl(StrTempX)
 
-                            i1t.GenerateEquivalentBoringAtX(MyCurrentStageLoc200, MouseX, CountryLookup.Project3D.DesignSections(nSectionCur), fpiSx, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
+                            i1t.GenerateEquivalentBoringAtX(currentStage, MouseX, CountryLookup.Project3D.DesignSections(nSectionCur), fpiSx, CountryLookup.Project3D.Sleeves, CountryLookup.Project3D)
 
 
                             StrTempX = ""
@@ -310,8 +310,8 @@ Partial Public Class FormMainNew
                         If MsgBox(sTemp, MsgBoxStyle.YesNo, UnitConversions.AppTitle & TextDecoder.Decode("", 61324)) = MsgBoxResult.Yes Then
                             Dim FS_Hb As Double
                             Dim FS_Hs As Double
-                            FS_Hb = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(MyCurrentStageLoc200).GeneralInfo.FS_HelicalBearing
-                            FS_Hs = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(MyCurrentStageLoc200).GeneralInfo.FS_HelicalShaft
+                            FS_Hb = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(currentStage).GeneralInfo.FS_HelicalBearing
+                            FS_Hs = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(currentStage).GeneralInfo.FS_HelicalShaft
 
                             CountryLookup.Project3D.DesignSections(nSectionCur).ApplySameFShelicalToAllStages(FS_Hs, FS_Hb, CountryLookup.Project3D.DesignSections)
                             GoTo SkipKEys
@@ -425,10 +425,10 @@ Partial Public Class FormMainNew
                                 GoTo AfterExcavation
                             End If
                             UnitConversions.IsCalculated = False
-                            CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).IsCalculated = False
+                            CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage).IsCalculated = False
                             ClickCount = 0
-                            StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
-                            SummaryTableBuilder.PerformExcavation(MyCurrentStageLoc200, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
+                            StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage)
+                            SummaryTableBuilder.PerformExcavation(currentStage, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
                             SummaryTableBuilder.AdjustSurfaceLoads(CountryLookup.Project3D.DesignSections(DS_Parent))
                             DoNotLoadSurfaceLoadings = True
                             UnitConversions.FlagFe = False
@@ -438,9 +438,9 @@ Partial Public Class FormMainNew
                         End If
                         ClickCount = 0
                         UnitConversions.IsCalculated = False
-                        CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).IsCalculated = False
-                        StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
-                        SummaryTableBuilder.PerformExcavation(MyCurrentStageLoc200, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
+                        CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage).IsCalculated = False
+                        StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage)
+                        SummaryTableBuilder.PerformExcavation(currentStage, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
                         SummaryTableBuilder.AdjustSurfaceLoads(CountryLookup.Project3D.DesignSections(DS_Parent))
                         DoNotLoadSurfaceLoadings = True
                         UnitConversions.FlagFe = False
@@ -484,8 +484,8 @@ AfterExcavation:
                             ClickCount = 0
                             UnitConversions.IsCalculated = False
                             MyDSSstageIsCalculated = False
-                            StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
-                            SummaryTableBuilder.PerformBackfill(MyCurrentStageLoc200, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
+                            StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage)
+                            SummaryTableBuilder.PerformBackfill(currentStage, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
                             SummaryTableBuilder.AdjustSurfaceLoads(CountryLookup.Project3D.DesignSections(DS_Parent))
                             DoNotLoadSurfaceLoadings = True
                             UnitConversions.FlagFe = False
@@ -494,8 +494,8 @@ AfterExcavation:
                             GoTo SkipKEys
                         End If
                         ClickCount = 0
-                        StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
-                        SummaryTableBuilder.PerformBackfill(MyCurrentStageLoc200, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
+                        StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage)
+                        SummaryTableBuilder.PerformBackfill(currentStage, StageRef, UnitConversions.NodalLoads, UnitConversions.NodalDisplacements)
                         SummaryTableBuilder.AdjustSurfaceLoads(CountryLookup.Project3D.DesignSections(DS_Parent))
                         DoNotLoadSurfaceLoadings = True
                         UnitConversions.FlagFe = False
@@ -538,8 +538,8 @@ AfterBackfill:
                                 ClickCount = 0
                                 UnitConversions.IsCalculated = False
                                 MyDSSstageIsCalculated = False
-                                CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.CustomSurface = New SurfaceLineModule.SurfaceLine()
-                                Dim NewLine As SurfaceLineModule.SurfaceLine = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.CustomSurface
+                                CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage).WaterData.CustomSurface = New SurfaceLineModule.SurfaceLine()
+                                Dim NewLine As SurfaceLineModule.SurfaceLine = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage).WaterData.CustomSurface
                                 OptionFlag = True
                                 NewLine.GenerateFromXYvalues(UnitConversions.NodalLoads, UnitConversions.NodalDisplacements, OptionFlag, CountryLookup.Project3D.DesignSections(DS_Parent).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(DS_Parent).ProjectInfo.Right)
                                 Dim FirstStage As Integer = 0
@@ -552,7 +552,7 @@ AfterBackfill:
                                         sTitle = TextDecoder.Decode("", 61461)
                                     End If
                                     If MsgBox(MyText, MsgBoxStyle.YesNo, sTitle) = MsgBoxResult.Yes Then
-                                        CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200).WaterData.UseWaterLine = True
+                                        CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage).WaterData.UseWaterLine = True
                                     End If
                                 End If
                             End If
@@ -609,15 +609,15 @@ AfterBackfill:
                                     MOD_DesignSection.GenerateSurfaceLines(CountryLookup.Project3D.DesignSections(DS_Parent), SurfaceSpacing)
                                     CountryLookup.Project3D.DesignSections(DS_Parent).UseCustomLineMode = True
                                 End If
-                                StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(MyCurrentStageLoc200)
+                                StageRef = CountryLookup.Project3D.DesignSections(DS_Parent).Stages(currentStage)
                                 OptionFlag = True
-                                LayerIndex = UnitConversions.LayerAt_XYZ(MyCurrentStageLoc200, UnitConversions.NodalLoads(0), UnitConversions.NodalDisplacements(0), StageRef, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(DS_Parent).BoringIndex), CountryLookup.Project3D.DesignSections(DS_Parent), OptionFlag)
+                                LayerIndex = UnitConversions.LayerAt_XYZ(currentStage, UnitConversions.NodalLoads(0), UnitConversions.NodalDisplacements(0), StageRef, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(DS_Parent).BoringIndex), CountryLookup.Project3D.DesignSections(DS_Parent), OptionFlag)
                                 LayerIndex = Max(LayerIndex, 0)
                                 NewSurfaceLine.MyName = TextDecoder.Decode("", 61342) & CStr(LayerIndex)
                                 LastStage = CountryLookup.Project3D.DesignSections(DS_Parent).Stages.Count - 1
                                 NewSurfaceLine.ResetPropertyNamesIndexST(LastStage)
                                 NewSurfaceLine.InsertInArray(CountryLookup.Project3D.DesignSections(DS_Parent).SurfaceLines, LayerIndex, NewSurfaceLine)
-                                Dim EditForm As New FRM_EditSurfaceLine(CountryLookup.Project3D.DesignSections(DS_Parent).SurfaceLines(LayerIndex), CountryLookup.Project3D.DesignSections(DS_Parent), DS_Parent, MyCurrentStageLoc200)
+                                Dim EditForm As New FRM_EditSurfaceLine(CountryLookup.Project3D.DesignSections(DS_Parent).SurfaceLines(LayerIndex), CountryLookup.Project3D.DesignSections(DS_Parent), DS_Parent, currentStage)
                                 SummaryTableBuilder.ExamineAllLinks(DS_Parent, CountryLookup.Project3D.DesignSections)
                             End If
                             DeepCommandManager.ResetAllCommand()

@@ -83,7 +83,7 @@ Partial Public Class FormMainNew
                                     Case Is >= 0
                                         strMouseOverObject = TextDecoder.Decode("E1598", 61439) & Round(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nTemp).MyLoads.ReturnCriticalLoadAxial(nSection), 2) & TextDecoder.Decode("E1599", 58491) & CountryLookup.GeneralInfo().UnitLoad
                                         If HelicalPending And HelicalEnabled Then
-                                            Dim sss As New FRM_LoadGroup(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nTemp).MyLoads, nSection)
+                                            Dim trapForm As New FRM_LoadGroup(CountryLookup.Project3D.DesignSections(DSmodel).Anchors3(nTemp).MyLoads, nSection)
                                             UnitConversions.ShowNews = True
                                             HelicalPending = False
                                         End If
@@ -98,8 +98,8 @@ Partial Public Class FormMainNew
                                     Select Case nTemp
                                         Case Is >= 0
                                             If HelicalPending And HelicalEnabled Then
-                                                Dim sss As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).myLoadsTrap, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
-                                                sss.ShowDialog()
+                                                Dim trapForm As New TrapSetupForm(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Anchors3(0).myLoadsTrap, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Nstages)
+                                                trapForm.ShowDialog()
                                                 UnitConversions.ShowNews = True
                                                 HelicalPending = False
                                             End If
