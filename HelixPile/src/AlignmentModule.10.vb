@@ -148,10 +148,10 @@ Partial Module AlignmentModule
                     Dim error2, error3 As Boolean
                     error2 = True
                     error3 = True
-                    Dim dlj5 As Integer = 1
+                    Dim outerTries As Integer = 1
                     While error3
-                        dlj5 = dlj5 + 1
-                        If dlj5 >= BinaryResources.GetInt(76) Then error3 = False
+                        outerTries = outerTries + 1
+                        If outerTries >= BinaryResources.GetInt(76) Then error3 = False
                         Dim lines2 = New List(Of Integer)
                         Dim points2 = New List(Of AlignmentPoint)
 
@@ -167,11 +167,11 @@ Partial Module AlignmentModule
                         newpoints2.Add(st1(no22).Segments(0).PointOfRef)
 
                         error2 = getnextpoint(b.RoadProject.OutputRoads, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
-                        Dim dlj As Integer = 0
+                        Dim innerTries As Integer = 0
                         While error2
-                            dlj = dlj + 1
+                            innerTries = innerTries + 1
                             error2 = getnextpoint(b.RoadProject.OutputRoads, newpoints2, st2(no22).Segments(0).PointOfRef, lines2, stationspreparedinteger, stationtransfer, stationtrans2, stationsareprepared, alignments(no22), error2, staionBeforeDoAny, e, d, True)
-                            If dlj >= BinaryResources.GetInt(41) Then error2 = False
+                            If innerTries >= BinaryResources.GetInt(41) Then error2 = False
 
                         End While
                         stationtrans2.Add(stationsareprepared)

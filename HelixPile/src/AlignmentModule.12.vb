@@ -69,11 +69,11 @@ Partial Module AlignmentModule
             For i = 0 To myV4.Count - 1
                 For j = i To myV4.Count - 1
                     If myV4(i)(1) > myV4(j)(1) Then
-                        Dim myll As New List(Of Double)
-                        myll.Add(myV4(i)(0))
-                        myll.Add(myV4(i)(1))
+                        Dim swapRow As New List(Of Double)
+                        swapRow.Add(myV4(i)(0))
+                        swapRow.Add(myV4(i)(1))
                         myV4(i) = myV4(j)
-                        myV4(j) = myll
+                        myV4(j) = swapRow
 
                     End If
                 Next
@@ -81,11 +81,11 @@ Partial Module AlignmentModule
             For i = 0 To myV3.Count - 1
                 For j = i To myV3.Count - 1
                     If myV3(i)(1) > myV3(j)(1) Then
-                        Dim myll As New List(Of Double)
-                        myll.Add(myV3(i)(0))
-                        myll.Add(myV3(i)(1))
+                        Dim swapRow As New List(Of Double)
+                        swapRow.Add(myV3(i)(0))
+                        swapRow.Add(myV3(i)(1))
                         myV3(i) = myV3(j)
-                        myV3(j) = myll
+                        myV3(j) = swapRow
 
                     End If
                 Next
@@ -177,13 +177,13 @@ Partial Module AlignmentModule
             For i = 0 To myV2.Count - 1
                 For j = i To myV2.Count - 1
                     If myV2(i)(1) > myV2(j)(1) Then
-                        Dim myll As New List(Of Double)
-                        myll.Add(myV2(i)(0))
-                        myll.Add(myV2(i)(1))
-                        myll.Add(myV2(i)(3)) ' angle i
-                        myll.Add(myV2(i)(2)) ' index i
+                        Dim swapRow As New List(Of Double)
+                        swapRow.Add(myV2(i)(0))
+                        swapRow.Add(myV2(i)(1))
+                        swapRow.Add(myV2(i)(3)) ' angle i
+                        swapRow.Add(myV2(i)(2)) ' index i
                         myV2(i) = myV2(j)
-                        myV2(j) = myll
+                        myV2(j) = swapRow
 
                     End If
                 Next
@@ -240,13 +240,13 @@ Partial Module AlignmentModule
                 If faseselegxou = 1 Then
                     For i = 0 To myStationsOption1.Count - 1
 
-                        Dim mynewb As New AlignmentPoint
+                        Dim newPoint As New AlignmentPoint
                         Dim myp As SlabReinforcement.SlabPoint
 
                         myp = wx.StationSettings.StationOptions(myStationsOption1(i)).Segments(0).PointOfRef
 
-                        mynewb.Point = myp.Clone
-                        aa.Points.Add(mynewb)
+                        newPoint.Point = myp.Clone
+                        aa.Points.Add(newPoint)
 
                     Next
 
@@ -346,21 +346,21 @@ Partial Module AlignmentModule
                 End If
             End If
 
-            Dim clonaa4 As Alignment = bb.Clone(True)
-            Dim clonaa5 As Alignment = bb.Clone(True)
+            Dim plusClone As Alignment = bb.Clone(True)
+            Dim minusClone As Alignment = bb.Clone(True)
 
-            For i = 0 To clonaa4.Points.Count - 1
-                clonaa4.Points(i).Point.X = clonaa4.Points(i).Point.X + mypointhatch * 11
-                clonaa4.Points(i).Point.Y = clonaa4.Points(i).Point.Y + mypointhatch * 11
+            For i = 0 To plusClone.Points.Count - 1
+                plusClone.Points(i).Point.X = plusClone.Points(i).Point.X + mypointhatch * 11
+                plusClone.Points(i).Point.Y = plusClone.Points(i).Point.Y + mypointhatch * 11
             Next
-            For i = 0 To clonaa5.Points.Count - 1
-                clonaa5.Points(i).Point.X = clonaa5.Points(i).Point.X - mypointhatch * 11
-                clonaa5.Points(i).Point.Y = clonaa5.Points(i).Point.Y - mypointhatch * 11
+            For i = 0 To minusClone.Points.Count - 1
+                minusClone.Points(i).Point.X = minusClone.Points(i).Point.X - mypointhatch * 11
+                minusClone.Points(i).Point.Y = minusClone.Points(i).Point.Y - mypointhatch * 11
             Next
             If multpcase = False Then
 
-                CreateSubwayAlignmentsNearAligment(clonaa5, wx, mymindistance, myrad, mypointhatch, mystationradius, mystationminradiushatch, mystationmaxradiushatch, True, newaligmentaacosts, 1)
-                CreateSubwayAlignmentsNearAligment(clonaa4, wx, mymindistance, myrad, mypointhatch, mystationradius, mystationminradiushatch, mystationmaxradiushatch, True, newaligmentaacosts, 3)
+                CreateSubwayAlignmentsNearAligment(minusClone, wx, mymindistance, myrad, mypointhatch, mystationradius, mystationminradiushatch, mystationmaxradiushatch, True, newaligmentaacosts, 1)
+                CreateSubwayAlignmentsNearAligment(plusClone, wx, mymindistance, myrad, mypointhatch, mystationradius, mystationminradiushatch, mystationmaxradiushatch, True, newaligmentaacosts, 3)
             End If
 
         End Sub

@@ -171,8 +171,8 @@ Partial Module AlignmentModule
         End Function
 
         Public Shared Function ClearCloseStations(ByRef st2 As StationPlanning.StationCandidate, ByRef Ste2 As StationPlanning.StationCandidate, ByRef orx As Double, ByRef ore As Double, ByRef PreventInterconect As Double) As Integer
-            Dim daferxe As Double = Math.Abs(GeometryHelpers.Node_Distance(st2.Segments(0).PointOfRef, Ste2.Segments(0).PointOfRef))
-            If daferxe < PreventInterconect Then
+            Dim stationDistance As Double = Math.Abs(GeometryHelpers.Node_Distance(st2.Segments(0).PointOfRef, Ste2.Segments(0).PointOfRef))
+            If stationDistance < PreventInterconect Then
                 If Math.Abs(orx) < Math.Abs(ore) Then
                     Return 1
                 Else

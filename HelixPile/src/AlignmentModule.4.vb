@@ -289,11 +289,11 @@ Partial Module AlignmentModule
 
             Dim AREA1 As Double
             Dim UNINTDEPTH As Integer = BinaryResources.GetInt(19)
-            Dim MINVALLILL As Double = BinaryResources.GetDouble(113)
+            Dim minDepth As Double = BinaryResources.GetDouble(113)
 
             If AC1.UnitSystem = 0 Then
                 UNINTDEPTH = BinaryResources.GetInt(71)
-                MINVALLILL = BinaryResources.GetDouble(317)
+                minDepth = BinaryResources.GetDouble(317)
             End If
 
             For Each s In Stations
@@ -301,7 +301,7 @@ Partial Module AlignmentModule
                 Dim S1 As Double = s.ReturnArea
 
                 Dim sfd1 As Double = s.Depth
-                If sfd1 <= 0 Then sfd1 = MINVALLILL
+                If sfd1 <= 0 Then sfd1 = minDepth
                 Dim nfloors_bystation As Integer = CInt(sfd1 / UNINTDEPTH)
                 S1 *= (nfloors_bystation)
                 AREA1 += S1

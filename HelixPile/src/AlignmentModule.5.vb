@@ -169,34 +169,34 @@ Partial Friend Module AlignmentModule
             Points.Add(New AlignmentPoint(iPoint, BinaryResources.GetInt(1)))
         End Sub
         Public Sub addRectangle(ByRef ixdim As Double, ByRef iydim As Double)
-            Dim iPCOOrddd As New List(Of SlabReinforcement.SlabPoint)
-            iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X, .Y = PointOfRef.Y - iydim / BinaryResources.GetDouble(11)})
-            iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X + ixdim, .Y = PointOfRef.Y - iydim / BinaryResources.GetDouble(11)})
-            iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X + ixdim, .Y = PointOfRef.Y + iydim / BinaryResources.GetDouble(11)})
-            iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X, .Y = PointOfRef.Y + iydim / BinaryResources.GetDouble(11)})
-            iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X, .Y = PointOfRef.Y - iydim / BinaryResources.GetDouble(11)})
+            Dim outlinePoints As New List(Of SlabReinforcement.SlabPoint)
+            outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X, .Y = PointOfRef.Y - iydim / BinaryResources.GetDouble(11)})
+            outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X + ixdim, .Y = PointOfRef.Y - iydim / BinaryResources.GetDouble(11)})
+            outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X + ixdim, .Y = PointOfRef.Y + iydim / BinaryResources.GetDouble(11)})
+            outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X, .Y = PointOfRef.Y + iydim / BinaryResources.GetDouble(11)})
+            outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X, .Y = PointOfRef.Y - iydim / BinaryResources.GetDouble(11)})
 
 
-            GeometryHelpers.Rotate_CoordinatesMult(iPCOOrddd, PointOfRef.X, PointOfRef.Y, AngleFromX)
+            GeometryHelpers.Rotate_CoordinatesMult(outlinePoints, PointOfRef.X, PointOfRef.Y, AngleFromX)
 
-            For i = BinaryResources.GetInt(1) To iPCOOrddd.Count - BinaryResources.GetInt(0)
-                Points.Add(New AlignmentPoint(iPCOOrddd(i), BinaryResources.GetInt(1)))
+            For i = BinaryResources.GetInt(1) To outlinePoints.Count - BinaryResources.GetInt(0)
+                Points.Add(New AlignmentPoint(outlinePoints(i), BinaryResources.GetInt(1)))
             Next
 
         End Sub
         Public Sub AddCircle(ByRef iRadius As Double)
-            Dim iPCOOrddd As New List(Of SlabReinforcement.SlabPoint)
+            Dim outlinePoints As New List(Of SlabReinforcement.SlabPoint)
             Dim nx As Double = BinaryResources.GetDouble(231)
             Dim iang = BinaryResources.GetDouble(397) - nx
             Dim deltaAng = nx
             For i As Double = BinaryResources.GetDouble(8) To iang Step deltaAng
-                iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X + iRadius * Math.Cos(i), .Y = PointOfRef.Y + iRadius * Math.Sin(i)})
+                outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = PointOfRef.X + iRadius * Math.Cos(i), .Y = PointOfRef.Y + iRadius * Math.Sin(i)})
             Next
-            iPCOOrddd.Add(New SlabReinforcement.SlabPoint With {.X = iPCOOrddd(BinaryResources.GetInt(1)).X, .Y = iPCOOrddd(BinaryResources.GetInt(1)).Y})
-            iPCOOrddd.Reverse()
+            outlinePoints.Add(New SlabReinforcement.SlabPoint With {.X = outlinePoints(BinaryResources.GetInt(1)).X, .Y = outlinePoints(BinaryResources.GetInt(1)).Y})
+            outlinePoints.Reverse()
 
-            For i As Integer = BinaryResources.GetInt(1) To iPCOOrddd.Count - BinaryResources.GetInt(0)
-                Points.Add(New AlignmentPoint(iPCOOrddd(i), BinaryResources.GetInt(0)))
+            For i As Integer = BinaryResources.GetInt(1) To outlinePoints.Count - BinaryResources.GetInt(0)
+                Points.Add(New AlignmentPoint(outlinePoints(i), BinaryResources.GetInt(0)))
             Next
         End Sub
         Public Function GenerateNodes() As List(Of SlabReinforcement.SlabPoint)

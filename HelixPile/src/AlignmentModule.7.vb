@@ -189,7 +189,7 @@ Partial Module AlignmentModule
             Dim x2 As New Drawing2D.GraphicsPath
             Dim ptar() As Point
             Dim ptaro() As Point
-            Dim ppp As New Pen(Color.Cyan, 2)
+            Dim cyanPen As New Pen(Color.Cyan, 2)
             If Me.Sensors.Count <> Profile.Points.Count - 1 Then
                 If Sensors.Count < Profile.Points.Count Then
                     For i = Me.Sensors.Count - 1 To Profile.Points.Count - 1
@@ -239,23 +239,23 @@ Partial Module AlignmentModule
                     x1 = New Drawing2D.GraphicsPath
                     x1.AddLines(ptar)
 
-                    Dim ppp1 As New Pen(Color.Blue, 1) With {
+                    Dim bluePen As New Pen(Color.Blue, 1) With {
                         .DashStyle = Drawing2D.DashStyle.Dash
                     }
-                    e.DrawPath(ppp1, x1)
+                    e.DrawPath(bluePen, x1)
 
 
                     Me.SecondarySensor.Path = New Drawing2D.GraphicsPath
-                    x1.Widen(ppp)
+                    x1.Widen(cyanPen)
                     Me.SecondarySensor.Path.AddPath(x1, True)
-                    If Me.SecondarySensor.IsEnabled = True Then e.DrawPath(ppp, x1)
+                    If Me.SecondarySensor.IsEnabled = True Then e.DrawPath(cyanPen, x1)
 
                     For i = 0 To ics
                         If Me.Sensors(i).IsEnabled = True Then
                             Me.Sensors(i).Path = New Drawing2D.GraphicsPath
                             Me.Sensors(i).Path.AddEllipse(ptar(i).X - 3, ptar(i).Y - 3, 15, 15)
                             Me.Sensors(i).Path.CloseFigure()
-                            e.DrawPath(ppp, Me.Sensors(i).Path)
+                            e.DrawPath(cyanPen, Me.Sensors(i).Path)
                         Else
                             Me.Sensors(i).Path = New Drawing2D.GraphicsPath
                             Me.Sensors(i).Path.AddEllipse(ptar(i).X - 3, ptar(i).Y - 3, 15, 15)
@@ -294,9 +294,9 @@ Partial Module AlignmentModule
                     e.DrawPath(p, cf)
 
                     Me.PrimarySensor.Path = New Drawing2D.GraphicsPath
-                    cf.Widen(ppp)
+                    cf.Widen(cyanPen)
                     Me.PrimarySensor.Path.AddPath(cf, True)
-                    If Me.PrimarySensor.IsEnabled = True Then e.DrawPath(ppp, Me.PrimarySensor.Path)
+                    If Me.PrimarySensor.IsEnabled = True Then e.DrawPath(cyanPen, Me.PrimarySensor.Path)
 
 
                     For k = 0 To ics
@@ -306,10 +306,10 @@ Partial Module AlignmentModule
                     x1 = New Drawing2D.GraphicsPath
                     x1.AddLines(ptar)
 
-                    Dim ppp1 As New Pen(Color.Blue, 1)
+                    Dim bluePen As New Pen(Color.Blue, 1)
 
-                    ppp1.DashStyle = Drawing2D.DashStyle.Dash
-                    e.DrawPath(ppp1, x1)
+                    bluePen.DashStyle = Drawing2D.DashStyle.Dash
+                    e.DrawPath(bluePen, x1)
 
             End Select
 
@@ -412,43 +412,43 @@ Partial Module AlignmentModule
             Dim ang2_ As Double = GeometryHelpers.FindAnglefromX(n3, n4)
             Dim ang3_ As Double = GeometryHelpers.FindAnglefromX(n4, n3)
 
-            Dim tlok As Double = ANG - ang2_
+            Dim deltaAng2 As Double = ANG - ang2_
 
 
-            While tlok > Math.PI + 50 * DegreestoRadians
-                tlok -= twopi
+            While deltaAng2 > Math.PI + 50 * DegreestoRadians
+                deltaAng2 -= twopi
             End While
-            Dim tlok2 As Double = ANG - ang3_
-            While tlok2 >= Math.PI + 50 * DegreestoRadians
-                tlok2 -= twopi
+            Dim deltaAng3 As Double = ANG - ang3_
+            While deltaAng3 >= Math.PI + 50 * DegreestoRadians
+                deltaAng3 -= twopi
             End While
 
 
-            If Math.Abs(tlok) < Math.Abs(AngTolerance) Then
+            If Math.Abs(deltaAng2) < Math.Abs(AngTolerance) Then
                 Dim tlen As Double = Math.Sqrt((n1.X - n3.X) ^ 2 + (n1.Y - n3.Y) ^ 2)
                 If tlen > MinStationLength And tlen < MaxStationLength Then
                     Dim ang21 As Double = GeometryHelpers.FindAnglefromX(n2, n3)
 
-                    Dim tlok3 As Double = ANG - ang21
-                    While tlok3 > twopi
-                        tlok3 -= twopi
+                    Dim deltaAng21 As Double = ANG - ang21
+                    While deltaAng21 > twopi
+                        deltaAng21 -= twopi
                     End While
-                    If Math.Abs(tlok3) < Math.Abs(MaxAngBetweenTunnels) And getifnodescantconnect(n1, n2, n3, n4) Then
+                    If Math.Abs(deltaAng21) < Math.Abs(MaxAngBetweenTunnels) And getifnodescantconnect(n1, n2, n3, n4) Then
 
                         rr = 1
                     End If
                 End If
 
-            ElseIf Math.Abs(tlok2) < Math.Abs(AngTolerance) Then
+            ElseIf Math.Abs(deltaAng3) < Math.Abs(AngTolerance) Then
                 Dim tlen As Double = Math.Sqrt((n1.X - n4.X) ^ 2 + (n1.Y - n4.Y) ^ 2)
                 If tlen > MinStationLength And tlen < MaxStationLength Then
                     Dim ang21 As Double = GeometryHelpers.FindAnglefromX(n4, n2)
 
-                    Dim tlok3 As Double = ANG - ang21
-                    While tlok3 >= Math.PI + 51 * DegreestoRadians
-                        tlok3 -= twopi
+                    Dim deltaAng21 As Double = ANG - ang21
+                    While deltaAng21 >= Math.PI + 51 * DegreestoRadians
+                        deltaAng21 -= twopi
                     End While
-                    If Math.Abs(tlok3) < Math.Abs(MaxAngBetweenTunnels) And getifnodescantconnect(n1, n2, n3, n4) Then
+                    If Math.Abs(deltaAng21) < Math.Abs(MaxAngBetweenTunnels) And getifnodescantconnect(n1, n2, n3, n4) Then
                         rr = 3
                     End If
 
@@ -459,21 +459,21 @@ Partial Module AlignmentModule
 
         End Function
         Public Shared Function getifnodescantconnect(ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef n3 As SlabReinforcement.SlabPoint, ByRef n4 As SlabReinforcement.SlabPoint) As Boolean
-            Dim rzu As Boolean = False
+            Dim cantConnect As Boolean = False
             Dim ang1 As Double = GeometryHelpers.FindAnglefromX(n1, n2)
             Dim ang2 As Double = GeometryHelpers.FindAnglefromX(n1, n4)
             Dim ang3 As Double = GeometryHelpers.FindAnglefromX(n1, n3)
             Dim ang4 As Double = GeometryHelpers.FindAnglefromX(n3, n4)
             Dim ang5 As Double = GeometryHelpers.FindAnglefromX(n2, n4)
             Dim ang6 As Double = GeometryHelpers.FindAnglefromX(n2, n3)
-            If (ang1 - ang2) * (ang1 - ang3) < 0 Then rzu = True
+            If (ang1 - ang2) * (ang1 - ang3) < 0 Then cantConnect = True
 
-            If (ang4 - ang5) * (ang4 - ang6) < 0 Then rzu = True
+            If (ang4 - ang5) * (ang4 - ang6) < 0 Then cantConnect = True
 
             Dim ang8 As Double = GeometryHelpers.FindAngle_From3Points(n3, n1, n4)
 
-            If ang8 < 12 * DegreestoRadians Then rzu = True
-            Return rzu
+            If ang8 < 12 * DegreestoRadians Then cantConnect = True
+            Return cantConnect
 
         End Function
 

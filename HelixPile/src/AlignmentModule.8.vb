@@ -283,15 +283,15 @@ Partial Module AlignmentModule
 
                                 Next
                                 For j2 = 0 To set2.Count - 1
-                                    Dim kll As New Station
-                                    kll.Depth = depth
+                                    Dim newStation As New Station
+                                    newStation.Depth = depth
                                     ' Station geometry is always taken from the first segment of
                                     ' the station option.
-                                    kll.PointOfRef = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).PointOfRef
-                                    kll.width = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).width
-                                    kll.Length = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Length
-                                    kll.Points = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Points
-                                    fw.Stations.Add(kll)
+                                    newStation.PointOfRef = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).PointOfRef
+                                    newStation.width = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).width
+                                    newStation.Length = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Length
+                                    newStation.Points = project.StationSettings.StationOptions(set2(CInt(j))(CInt(j2))).Segments(0).Points
+                                    fw.Stations.Add(newStation)
 
                                 Next
                                 Dim k1 As New AlignmentPoint
@@ -374,13 +374,13 @@ Partial Module AlignmentModule
 
                             Next
                             For j2 = 0 To f2.Count - 1
-                                Dim kll As New Station
-                                kll.Depth = depth
-                                kll.PointOfRef = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).PointOfRef
-                                kll.width = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).width
-                                kll.Length = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).Length
-                                kll.Points = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).Points
-                                fw.Stations.Add(kll)
+                                Dim newStation As New Station
+                                newStation.Depth = depth
+                                newStation.PointOfRef = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).PointOfRef
+                                newStation.width = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).width
+                                newStation.Length = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).Length
+                                newStation.Points = project.StationSettings.StationOptions(f2(CInt(j2))).Segments(0).Points
+                                fw.Stations.Add(newStation)
 
                             Next
 

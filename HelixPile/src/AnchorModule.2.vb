@@ -109,13 +109,13 @@ Partial Module AnchorModule
         End Sub
 
 
-        Public Shared Sub WriteXMLLIST(ByRef w As System.Xml.XmlWriter, ByRef TBC As List(Of SoilReinforcement), ByRef ID As String, Optional ByVal GENNAME As String = "SOILREINFORCEMENTLIST")
+        Public Shared Sub WriteXMLLIST(ByRef w As System.Xml.XmlWriter, ByRef reinforcements As List(Of SoilReinforcement), ByRef ID As String, Optional ByVal GENNAME As String = "SOILREINFORCEMENTLIST")
             w.WriteStartElement(GENNAME)
             w.WriteStartAttribute("ID", ID)
             Dim Index As Integer
-            If Not TBC Is Nothing Then
+            If Not reinforcements Is Nothing Then
                 Index = -1
-                For Each reinforcement As AnchorModule.SoilReinforcement In TBC
+                For Each reinforcement As AnchorModule.SoilReinforcement In reinforcements
                     Index += 1
                     reinforcement.WriteToXML(w, Index, "SOILREINFORCEMENT")
                 Next
@@ -123,14 +123,14 @@ Partial Module AnchorModule
             w.WriteEndElement()
         End Sub
 
-        Public Shared Sub ReadXMLLIST(ByRef NN As Xml.XmlNodeList, ByRef TBC As List(Of SoilReinforcement))
-            TBC = New List(Of SoilReinforcement)
+        Public Shared Sub ReadXMLLIST(ByRef NN As Xml.XmlNodeList, ByRef reinforcements As List(Of SoilReinforcement))
+            reinforcements = New List(Of SoilReinforcement)
             For Each N As Xml.XmlNode In NN
                 Select Case N.LocalName
                     Case "SOILREINFORCEMENT"
                         Dim B As New SoilReinforcement()
                         B.ReadXML(N.ChildNodes)
-                        TBC.Add(B)
+                        reinforcements.Add(B)
                 End Select
             Next
         End Sub

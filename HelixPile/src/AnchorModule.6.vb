@@ -122,12 +122,12 @@ Partial Module AnchorModule
             Dim PHI As Double = Return_PHI_STR(section, codes, stage, project)
             Dim ResSTR As Double
 
-            Dim Rf_CCC As Double
-            If reinf.ReinforcementForceC(stage) <= BinaryResources.GetDouble(8) Then Rf_CCC = BinaryResources.GetDouble(9) Else Rf_CCC = reinf.ReinforcementForceC(stage)
-            Dim Rf_DDD As Double
-            If reinf.ReinforcementForceD(stage) <= BinaryResources.GetDouble(8) Then Rf_DDD = BinaryResources.GetDouble(9) Else Rf_DDD = reinf.ReinforcementForceD(stage)
-            Dim Rf_JJJ As Double
-            If reinf.ReinforcementForceI(stage) <= BinaryResources.GetDouble(8) Then Rf_JJJ = BinaryResources.GetDouble(9) Else Rf_JJJ = reinf.ReinforcementForceI(stage)
+            Dim Rf_C As Double
+            If reinf.ReinforcementForceC(stage) <= BinaryResources.GetDouble(8) Then Rf_C = BinaryResources.GetDouble(9) Else Rf_C = reinf.ReinforcementForceC(stage)
+            Dim Rf_D As Double
+            If reinf.ReinforcementForceD(stage) <= BinaryResources.GetDouble(8) Then Rf_D = BinaryResources.GetDouble(9) Else Rf_D = reinf.ReinforcementForceD(stage)
+            Dim Rf_I As Double
+            If reinf.ReinforcementForceI(stage) <= BinaryResources.GetDouble(8) Then Rf_I = BinaryResources.GetDouble(9) Else Rf_I = reinf.ReinforcementForceI(stage)
             Dim CAP_LOSS As Double
             If reinf.CapLoss(stage) <= BinaryResources.GetDouble(8) Then CAP_LOSS = BinaryResources.GetDouble(9) Else CAP_LOSS = reinf.CapLoss(stage) / BinaryResources.GetDouble(88)
 
@@ -147,9 +147,9 @@ Partial Module AnchorModule
                         ResSTR = PHI * project.SteelStrips(reinf.Index).Fy * project.SteelStrips(reinf.Index).GetArea * section.ProjectInfo.s * section.ProjectInfo.t
                     End If
                 Case 1
-                    ResSTR = PHI * project.Connections(reinf.Index).ULS * b_Geo / (Rf_CCC * Rf_DDD * Rf_JJJ)
+                    ResSTR = PHI * project.Connections(reinf.Index).ULS * b_Geo / (Rf_C * Rf_D * Rf_I)
                 Case 2
-                    ResSTR = PHI * project.GeoTextiles(reinf.Index).LTS * b_Geo / (Rf_CCC * Rf_DDD * Rf_JJJ)
+                    ResSTR = PHI * project.GeoTextiles(reinf.Index).LTS * b_Geo / (Rf_C * Rf_D * Rf_I)
             End Select
 
             If (reinf.UseCapacityLoss(stage) = True) Then ResSTR = ResSTR * CAP_LOSS

@@ -71,8 +71,8 @@ Partial Module BasalFootingCalculator
         fex &= TextDecoder.Decode("", 63698)
         Wall.dc = cPF
 
-        Dim uqu As Integer = Wall.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
-        Dim ymax As Double = Math.Max(Wall.LeftSurface(uqu).Y, Wall.RightSurface(BinaryResources.GetInt(1)).Y), ymin As Double = Math.Min(Wall.LeftSurface(uqu).Y, Wall.RightSurface(BinaryResources.GetInt(1)).Y)
+        Dim lastIndex As Integer = Wall.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+        Dim ymax As Double = Math.Max(Wall.LeftSurface(lastIndex).Y, Wall.RightSurface(BinaryResources.GetInt(1)).Y), ymin As Double = Math.Min(Wall.LeftSurface(lastIndex).Y, Wall.RightSurface(BinaryResources.GetInt(1)).Y)
         Displh = ymax - ymin
         Try
             u = CloughEQ(Fcap, cPF, Create_LoadDisp, fem_loaddisp)

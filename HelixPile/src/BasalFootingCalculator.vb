@@ -13,7 +13,7 @@ Partial Module BasalFootingCalculator
         Dim Node_Count As Integer = i_Housing_Nodes.LeftSurface.GetUpperBound(0)
         Dim WallIndex As Integer
         Dim TabCounter As Integer
-        Dim ABAD As Integer
+        Dim nextIndex As Integer
         Dim Z As Double = i_Housing_Nodes.LeftSurface(Node_Count).Y
         Z = Math.Min(Z, i_Housing_Nodes.RightSurface(0).Y)
 
@@ -36,11 +36,11 @@ Partial Module BasalFootingCalculator
 
             If TabCounter >= 1 Then
                 For Count = 0 To TabCounter - 1
-                    For ABAD = Count + 1 To TabCounter - 1
-                        If Layer_Contacts(ABAD) > Layer_Contacts(Count) Then
-                            GeometryHelpers.SwapValues(Layer_Contacts(ABAD), Layer_Contacts(Count))
+                    For nextIndex = Count + 1 To TabCounter - 1
+                        If Layer_Contacts(nextIndex) > Layer_Contacts(Count) Then
+                            GeometryHelpers.SwapValues(Layer_Contacts(nextIndex), Layer_Contacts(Count))
                         End If
-                    Next ABAD
+                    Next nextIndex
                 Next Count
             End If
         End If

@@ -7,11 +7,11 @@ Partial Module BeamDesignHelpers
         Public Sub OptimizeWalerSupport(ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef ActiveDS As Integer, ByRef SupportID As Integer, ByRef Project As CountryLookup.ProjectModel)
         End Sub
 
-        Public Function ReturnEquivalentLateralSpringStiffness(ByRef dc As ProjectInfoHelper.ProjectInfo2, ByRef dmws As List(Of WaleSectionModule.WaleSection), ByRef Hyd_Sections As List(Of BeamJackModule.JackBeam), ByRef outstr As String, ByRef MatProp As CountryLookup.ProjectModel) As Double
+        Public Function ReturnEquivalentLateralSpringStiffness(ByRef dc As ProjectInfoHelper.ProjectInfo2, ByRef waleSections As List(Of WaleSectionModule.WaleSection), ByRef Hyd_Sections As List(Of BeamJackModule.JackBeam), ByRef outstr As String, ByRef MatProp As CountryLookup.ProjectModel) As Double
             If UseHydraulicWalers = True Then
                 Return ReturnEquivalentLateralSpringStiffness_HYD(dc, Hyd_Sections(SectionIndex), outstr)
             Else
-                Return ReturnEquivalentLateralSpringStiffness_WaleSec(dc, dmws(SectionIndex), outstr, MatProp)
+                Return ReturnEquivalentLateralSpringStiffness_WaleSec(dc, waleSections(SectionIndex), outstr, MatProp)
             End If
         End Function
 

@@ -326,8 +326,8 @@ Partial Module BeamDrawing
             For ElmIndx = 0 To UBnd
                 If WallElementsList(ElmIndx).IsUsed(StageIndex) Then
                     If WallElementsList(ElmIndx).Top < EL(0) Then
-                        Dim Najd_UBnd As Integer = EL.GetUpperBound(0)
-                        For iEL = 1 To Najd_UBnd
+                        Dim elUpperBound As Integer = EL.GetUpperBound(0)
+                        For iEL = 1 To elUpperBound
                             If WallElementsList(ElmIndx).Top = EL(iEL) Then
                                 Exit For
                             ElseIf WallElementsList(ElmIndx).Top < EL(iEL - 1) And WallElementsList(ElmIndx).Top > EL(iEL) Then
@@ -342,8 +342,8 @@ Partial Module BeamDrawing
 
 
             If SpringTopEl < EL(0) Then
-                Dim Najd_UBnd As Integer = EL.GetUpperBound(0)
-                For iEL = 1 To Najd_UBnd
+                Dim elUpperBound As Integer = EL.GetUpperBound(0)
+                For iEL = 1 To elUpperBound
                     If SpringTopEl = EL(iEL) Then
                         Exit For
                     ElseIf SpringTopEl < EL(iEL - 1) And SpringTopEl > EL(iEL) Then

@@ -3,7 +3,7 @@ Partial Friend Module BeamDrawing
 
 #Region "Main Methods"
 
-        Public Sub WallElementUnbracedLengths(ByVal Stage As Integer, ByRef SLG As WallElement, ByRef WP As StageListHelpers.StageSettings, ByRef pl As List(Of SoilReinforcement.Support), ByRef Li() As Double, ByRef Lti() As Double,
+        Public Sub WallElementUnbracedLengths(ByVal Stage As Integer, ByRef thisElement As WallElement, ByRef WP As StageListHelpers.StageSettings, ByRef pl As List(Of SoilReinforcement.Support), ByRef Li() As Double, ByRef Lti() As Double,
                                               ByRef Lbi() As Double, ByRef lcep As Double, ByRef lcbp As Double, ByRef WallIndex As Integer,
                                               ByRef El() As Double, ByRef EIs() As Double, ByRef TermCode() As Integer, ByRef TermOptDes() As String,
                                               ByRef AThetaTop() As Double, ByRef AThetaMid() As Double, ByRef AThetaBot() As Double, ByRef TermCodeSub() As String, ByRef wall As WallDesign.Wall, ByRef dSettings As ProjectInfoHelper.ProjectInfo2)
@@ -35,7 +35,7 @@ Partial Friend Module BeamDrawing
             Count = -1
 
             'end of element above flaw 
-            ElStart = SLG.Elevations.GetUpperBound(0)
+            ElStart = thisElement.Elevations.GetUpperBound(0)
             'the unsupported height of the element if it is cut (removal of excavated material on driving side of wall)
             Lx = 0
             Select Case wall.WallType
@@ -65,7 +65,7 @@ Partial Friend Module BeamDrawing
                 ReDim Preserve InSertAt(Count)
                 ReDim Preserve ElevNew(Count)
                 'top of passive zone
-                ElevNew(Count) = SLG.Top
+                ElevNew(Count) = thisElement.Top
                 InSertAt(Count) = BinaryResources.GetInt(175)
                 iNewElements(Count) = 0
             Catch ex As Exception
@@ -76,12 +76,12 @@ Partial Friend Module BeamDrawing
                 If pl.Count > 0 Then
                     For i = 0 To pl.Count - 1
                         'if base end of counter wall is between tops and bottoms
-                        If pl(i).IsActive(Stage) AndAlso (pl(i).WallIndex = WallIndex Or pl(i).WallIndexEnd = WallIndex) AndAlso (pl(i).Elevation < SLG.Top And pl(i).Elevation > SLG.Bottom) Then
+                        If pl(i).IsActive(Stage) AndAlso (pl(i).WallIndex = WallIndex Or pl(i).WallIndexEnd = WallIndex) AndAlso (pl(i).Elevation < thisElement.Top And pl(i).Elevation > thisElement.Bottom) Then
                             Count = Count + 1
                             ReDim Preserve iNewElements(Count)
                             ReDim Preserve InSertAt(Count)
                             ReDim Preserve ElevNew(Count)
-                            iNewElements(Count) = SLG.Find_iAtEL(pl(i).Elevation)
+                            iNewElements(Count) = thisElement.Find_iAtEL(pl(i).Elevation)
                             InSertAt(Count) = i
                             ElevNew(Count) = pl(i).Elevation
                         End If
@@ -95,14 +95,14 @@ Partial Friend Module BeamDrawing
                 'determine the end of the steel element purposefully excludes kickers and tiebacks, used only when wishing to force an un supported length end at sheet pile tip,
                 j = WP.LeftSurface.GetUpperBound(0)
                 EndofSteel = Math.Min(WP.LeftSurface(j).Y, WP.RightSurface(0).Y)
-                If EndofSteel < SLG.Top And EndofSteel > SLG.Bottom Then
+                If EndofSteel < thisElement.Top And EndofSteel > thisElement.Bottom Then
                     Count = Count + 1
                     ReDim Preserve iNewElements(Count)
                     ReDim Preserve InSertAt(Count)
                     ReDim Preserve ElevNew(Count)
                     ElevNew(Count) = EndofSteel
                     InSertAt(Count) = -1 '-1 is an artificial EL to assign EndofSteel, should be last on list so if all is true Utility Code End case will be selected instead of End of Steel
-                    iNewElements(Count) = SLG.Find_iAtEL(EndofSteel)
+                    iNewElements(Count) = thisElement.Find_iAtEL(EndofSteel)
                 End If
             Catch ex As Exception
 
@@ -114,7 +114,7 @@ Partial Friend Module BeamDrawing
                 ReDim Preserve iNewElements(Count)
                 ReDim Preserve InSertAt(Count)
                 ReDim Preserve ElevNew(Count)
-                ElevNew(Count) = SLG.Bottom
+                ElevNew(Count) = thisElement.Bottom
                 InSertAt(Count) = BinaryResources.GetInt(176)
                 iNewElements(Count) = ElStart
 
@@ -128,24 +128,24 @@ Partial Friend Module BeamDrawing
                     ReDim Preserve InSertAt(Count)
                     ReDim Preserve ElevNew(Count)
                     Count = 0
-                    ElevNew(Count) = SLG.Top
+                    ElevNew(Count) = thisElement.Top
                     InSertAt(Count) = BinaryResources.GetInt(175)
                     iNewElements(Count) = 0
                     Count = 1
-                    ElevNew(Count) = SLG.Top - SLG.Left
+                    ElevNew(Count) = thisElement.Top - thisElement.Left
                     InSertAt(Count) = BinaryResources.GetInt(176)
                     iNewElements(Count) = ElStart
                 End If
                 If Count = 0 Then
 
 
-                    If ElevNew(0) > SLG.Top - SLG.Left Then
+                    If ElevNew(0) > thisElement.Top - thisElement.Left Then
                         Count = 1
                         ReDim Preserve iNewElements(Count)
                         ReDim Preserve InSertAt(Count)
                         ReDim Preserve ElevNew(Count)
                         'bottom zone
-                        ElevNew(Count) = SLG.Top - SLG.Left
+                        ElevNew(Count) = thisElement.Top - thisElement.Left
                         InSertAt(Count) = BinaryResources.GetInt(176)
                         iNewElements(Count) = ElStart
                     End If
@@ -216,7 +216,7 @@ restart:
             'load the unsupported length array elevation and boundary code array
             For i = 0 To Count
                 El(i) = ElevNew(i)
-                EIs(i) = SLG.Top - ElevNew(i)
+                EIs(i) = thisElement.Top - ElevNew(i)
                 TermCode(i) = InSertAt(i)
             Next i
 
@@ -271,7 +271,7 @@ restart:
                 'set bottom of element code
                 i = Count
                 TermOptDes(i) = Resources.UnbracedLengths_Msg1g ' "Wall - Competent Material"
-                Li(i) = ElevNew(Count) - (SLG.Top - SLG.Left)
+                Li(i) = ElevNew(Count) - (thisElement.Top - thisElement.Left)
                 If ElevNew(i) > EndofSteel Then
                     'competent soil
                     Lbi(i) = lcep

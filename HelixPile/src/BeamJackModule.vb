@@ -469,9 +469,9 @@ Module BeamJackModule
     Public Sub DrawBasicSectionPlan(ByRef g As Graphics, ByRef sh As SteelBeamXml.SteelBeamSection, ByRef FM As Double, ByRef CL As Double, ByRef FE As Double, ByRef alfa As Double, ByRef dis As GraphDrawing2.GraphSettings, ByRef x0 As Integer, ByRef y0 As Integer, ByRef linea As Pen, ByRef Fondo As Brush, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef GP As System.Drawing.Drawing2D.GraphicsPath)
       Dim L As New Drawing2D.GraphicsPath
       Dim YP(3), XP(3) As Double
-      Dim hff As Double = sh.D
-      XP(1) = FM : YP(1) = CL + hff * 0.5 * units.Span
-      XP(0) = FM : YP(0) = CL - hff * 0.5 * units.Span
+      Dim sectionDepth As Double = sh.D
+      XP(1) = FM : YP(1) = CL + sectionDepth * 0.5 * units.Span
+      XP(0) = FM : YP(0) = CL - sectionDepth * 0.5 * units.Span
 
       XP(3) = FM + Dir() * FE : YP(3) = YP(0)
       XP(2) = XP(3) : YP(2) = YP(1)
@@ -498,8 +498,8 @@ Module BeamJackModule
 
       If sh.Type = 3 Then tp = sh.tf
       If sh.Type = 0 Then tp = sh.tP
-      XP(1) = FM : YP(1) = CL + (hff * 0.5 - tp) * units.Span
-      XP(0) = FM : YP(0) = CL - (hff * 0.5 - tp) * units.Span
+      XP(1) = FM : YP(1) = CL + (sectionDepth * 0.5 - tp) * units.Span
+      XP(0) = FM : YP(0) = CL - (sectionDepth * 0.5 - tp) * units.Span
 
       XP(3) = FM + Dir() * FE : YP(3) = YP(0)
       XP(2) = XP(3) : YP(2) = YP(1)
@@ -521,25 +521,25 @@ Module BeamJackModule
       PlJ.PlateWidth = sh.D
       PlJ.Tplate = sh.tf
 
-      Call DrawPlateConnector(g, FM, CL, PlJ, dis, x0, y0, units, blak, Dir(), alfa, GP, linea, Fondo, hff, 5000)
+      Call DrawPlateConnector(g, FM, CL, PlJ, dis, x0, y0, units, blak, Dir(), alfa, GP, linea, Fondo, sectionDepth, 5000)
 
       Dim FPX, FPY As Double
       FPX = 0.5 * (XP(3) + XP(2))
       FPY = 0.5 * (YP(3) + YP(2))
 
-      Call DrawPlateConnector(g, FPX, FPY, PlJ, dis, x0, y0, units, blak, Dir(), alfa + 180000.0, GP, linea, Fondo, hff, 5000)
+      Call DrawPlateConnector(g, FPX, FPY, PlJ, dis, x0, y0, units, blak, Dir(), alfa + 180000.0, GP, linea, Fondo, sectionDepth, 5000)
 
     End Sub
     Public Sub DrawPlateConnector(ByRef g As Graphics, ByRef FM As Double, ByRef CL As Double, ByRef sh As StrutModel.StrutPlate, ByRef dis As GraphDrawing2.GraphSettings, ByRef x0 As Integer, ByRef y0 As Integer, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef Blak As Boolean, ByRef F_Height As Double, ByRef alfa As Double, ByRef GP As System.Drawing.Drawing2D.GraphicsPath, ByRef linea As Pen, ByRef Fondo As Brush, ByRef dra As Double, ByVal asft As Double)
       Dim XP(3), YP(3) As Double
       Dim pf(3) As PointF
-      Dim hff As Double = sh.PlateDepth
+      Dim sectionDepth As Double = sh.PlateDepth
       If sh.ShapeType = 3 Then
-        If Blak Then hff = sh.PlateWidth
+        If Blak Then sectionDepth = sh.PlateWidth
       End If
 
-      XP(1) = FM : YP(1) = CL + hff * 0.5 * units.Span
-      XP(0) = FM : YP(0) = CL - hff * 0.5 * units.Span
+      XP(1) = FM : YP(1) = CL + sectionDepth * 0.5 * units.Span
+      XP(0) = FM : YP(0) = CL - sectionDepth * 0.5 * units.Span
       XP(3) = FM + F_Height * sh.Tplate * units.Span : YP(3) = YP(0)
       XP(2) = XP(3) : YP(2) = YP(1)
 
@@ -550,13 +550,13 @@ Module BeamJackModule
       Call SummaryTableBuilder.GenPointsF(pf, XP, YP, x0, y0, dis)
 
 
-      Dim pjj As New Drawing2D.GraphicsPath
+      Dim platePath As New Drawing2D.GraphicsPath
 
-      pjj.AddPolygon(pf)
+      platePath.AddPolygon(pf)
 
-      g.FillPath(Fondo, pjj)
-      g.DrawPath(linea, pjj)
-      GP.AddPath(pjj, 0)
+      g.FillPath(Fondo, platePath)
+      g.DrawPath(linea, platePath)
+      GP.AddPath(platePath, 0)
     End Sub
 
     Public Function ReturnEI(ByRef units As ProjectInfoHelper.ProjectInfo2) As Double
@@ -760,17 +760,17 @@ Module BeamJackModule
         End Select
       Next
     End Sub
-    Public Shared Sub WriteJointDimensionsToXML(ByRef lbl As String, ByRef jd As JointDimensions, ByRef wnr As System.Xml.XmlWriter, ByRef V As String)
-      wnr.WriteStartElement(lbl)
-      wnr.WriteAttributeString("Version", V)
-      wnr.WriteElementString("Type", jd.Type)
-      wnr.WriteElementString("Width", jd.Width)
-      wnr.WriteElementString("Louter", jd.Louter)
-      wnr.WriteElementString("LbaseFlange", jd.LbaseFlange)
-      wnr.WriteElementString("Linner", jd.Linner)
-      wnr.WriteElementString("Dpin", jd.Dpin)
-      wnr.WriteElementString("PinOffset", jd.PinOffset)
-      wnr.WriteEndElement()
+    Public Shared Sub WriteJointDimensionsToXML(ByRef lbl As String, ByRef jd As JointDimensions, ByRef writer As System.Xml.XmlWriter, ByRef V As String)
+      writer.WriteStartElement(lbl)
+      writer.WriteAttributeString("Version", V)
+      writer.WriteElementString("Type", jd.Type)
+      writer.WriteElementString("Width", jd.Width)
+      writer.WriteElementString("Louter", jd.Louter)
+      writer.WriteElementString("LbaseFlange", jd.LbaseFlange)
+      writer.WriteElementString("Linner", jd.Linner)
+      writer.WriteElementString("Dpin", jd.Dpin)
+      writer.WriteElementString("PinOffset", jd.PinOffset)
+      writer.WriteEndElement()
     End Sub
     Public Shared Sub ReadJointDimensionsXML(ByRef jd As JointDimensions, ByRef nods As System.Xml.XmlNodeList)
       For Each dato As System.Xml.XmlNode In nods

@@ -42,12 +42,12 @@ Partial Module BoreholeChartHelpers
                     Case "WaterTablePos"
                         WaterTablePos = t.InnerText
                     Case "SubItemType"
-                        Dim tbty As Integer = t.InnerText
-                        SubItemType.Add(tbty)
+                        Dim itemValue As Integer = t.InnerText
+                        SubItemType.Add(itemValue)
                     Case "AxisSetting"
-                        Dim tbty As New BoreholeColumnAxisSetting
-                        tbty.ReadFromXml(t.ChildNodes)
-                        AxisSettings.Add(tbty)
+                        Dim axisSetting As New BoreholeColumnAxisSetting
+                        axisSetting.ReadFromXml(t.ChildNodes)
+                        AxisSettings.Add(axisSetting)
                 End Select
             Next
         End Sub
@@ -180,8 +180,8 @@ Partial Module BoreholeChartHelpers
             For Each t As Integer In SubItemType
                 Fas.SubItemType.Add(t)
             Next
-            For Each trff As BoreholeColumnAxisSetting In AxisSettings
-                Fas.AxisSettings.Add(trff.Clone)
+            For Each axisSetting As BoreholeColumnAxisSetting In AxisSettings
+                Fas.AxisSettings.Add(axisSetting.Clone)
             Next
             Return Fas
         End Function

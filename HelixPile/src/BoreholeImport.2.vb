@@ -444,11 +444,11 @@ Partial Module BoreholeImport
                 End If
             End If
             If noNonHelicalSections Then
-                Dim tts As New CircularConcreteSection("here" & CountryLookup.NonHelicalSections.Count)
-                tts.WizardInput(290, 21, CountryLookup.Rebars(2).SteelArea, 19, CountryLookup.Rebars(2).Name, 0, 0)
-                tts.ParametrizationConcreteSection()
-                tts.Name = GeometryHelpers.ConfigTextTwo & "_DEFAULT"
-                ee.NonHelicalSections.Add(tts)
+                Dim defaultSection As New CircularConcreteSection("here" & CountryLookup.NonHelicalSections.Count)
+                defaultSection.WizardInput(290, 21, CountryLookup.Rebars(2).SteelArea, 19, CountryLookup.Rebars(2).Name, 0, 0)
+                defaultSection.ParametrizationConcreteSection()
+                defaultSection.Name = GeometryHelpers.ConfigTextTwo & "_DEFAULT"
+                ee.NonHelicalSections.Add(defaultSection)
             End If
 
 

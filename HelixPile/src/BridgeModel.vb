@@ -475,10 +475,10 @@ Friend Class BridgeModel
             Piers(C).importFragility(source, index, kind)
         Next
     End Sub
-    Public Sub design(ByRef FormModel As SummaryTableBuilder.DesignSection, ByRef HazUse As PileAnalysisModule4.PileAnalyzer)
+    Public Sub design(ByRef FormModel As SummaryTableBuilder.DesignSection, ByRef analyzer As PileAnalysisModule4.PileAnalyzer)
         'modify the section properties based on the assumptions of each subsection in the cycle (structure)
         For C = 0 To PierComponents.Count - 1
-            PierComponents(C).Design(FormModel, HazUse, False, CountryLookup.Project3D)
+            PierComponents(C).Design(FormModel, analyzer, False, CountryLookup.Project3D)
         Next
     End Sub
 #Region "3D GRAPHICS"

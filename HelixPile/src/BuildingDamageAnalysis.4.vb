@@ -78,11 +78,11 @@ Partial Module BuildingDamageAnalysis
             Next
         End Sub
 
-        Public Sub DrawTriangleLatitude(ByRef GMAP As GMapControl, ByRef pp As Pen, ByRef g As Graphics, Optional ByRef tbb As Brush = Nothing, Optional LATITUDE_TYPE As Integer = -1)
+        Public Sub DrawTriangleLatitude(ByRef GMAP As GMapControl, ByRef pp As Pen, ByRef g As Graphics, Optional ByRef fillBrush As Brush = Nothing, Optional LATITUDE_TYPE As Integer = -1)
             Dim TITLE As String
             If LATITUDE_TYPE = -1 Then
                 For Each tt As Triangle In Me.Triangles
-                    DrawTriangleLatitude(GMAP, tt, pp, g, Me.Drawing.Path, tbb)
+                    DrawTriangleLatitude(GMAP, tt, pp, g, Me.Drawing.Path, fillBrush)
                 Next
             Else
                 Dim MAI As Integer = -1
@@ -90,14 +90,14 @@ Partial Module BuildingDamageAnalysis
                     MAI = MAI + BinaryResources.GetInt(0)
                     TITLE = TextDecoder.Decode("", 58626) & MAI
                     If tt.TYPE = LATITUDE_TYPE Then
-                        DrawTriangleLatitude(GMAP, tt, pp, g, Me.Drawing.Path, tbb, TITLE)
+                        DrawTriangleLatitude(GMAP, tt, pp, g, Me.Drawing.Path, fillBrush, TITLE)
                     End If
                 Next
             End If
 
 
         End Sub
-        Public Sub DrawTriangleLatitude(ByRef GMAP As GMapControl, ByRef tt As Triangle, ByRef pp As Pen, ByRef g As Graphics, ByRef gpat As GraphicsPath, Optional ByRef tbb As Brush = Nothing, Optional TITLE As String = "")
+        Public Sub DrawTriangleLatitude(ByRef GMAP As GMapControl, ByRef tt As Triangle, ByRef pp As Pen, ByRef g As Graphics, ByRef gpat As GraphicsPath, Optional ByRef fillBrush As Brush = Nothing, Optional TITLE As String = "")
             Try
                 Dim gp As New System.Drawing.Drawing2D.GraphicsPath
                 Dim pts(BinaryResources.GetInt(2) - 1) As PointF
@@ -112,7 +112,7 @@ Partial Module BuildingDamageAnalysis
                 pts(BinaryResources.GetInt(3)).Y = tt3.Y
                 gp.AddLines(pts)
                 gp.CloseFigure()
-                If tbb IsNot Nothing Then g.FillPath(tbb, gp)
+                If fillBrush IsNot Nothing Then g.FillPath(fillBrush, gp)
                 g.DrawPath(pp, gp)
                 gpat.AddPath(gp, BinaryResources.GetInt(1) <> 0)
 

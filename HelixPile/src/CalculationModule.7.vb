@@ -148,18 +148,18 @@ again:
             End Select
             Return res
         End Function
-        Public Function EstimatePermeability(ByRef sll As VoiceCommands.ReasonData, ByRef n As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Function EstimatePermeability(ByRef reason As VoiceCommands.ReasonData, ByRef n As ProjectInfoHelper.ProjectInfo2) As Double
             Dim res As Double = BinaryResources.GetDouble(241)
             Dim value As Double = BinaryResources.GetDouble(16)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3341)) Then value = BinaryResources.GetDouble(455)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(2255)) Then value = BinaryResources.GetDouble(241)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3342)) Then value = BinaryResources.GetDouble(480)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3335)) Then value = BinaryResources.GetDouble(426)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3343)) Then value = BinaryResources.GetDouble(16)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3332)) Then value = BinaryResources.GetDouble(241)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3344)) Then value = BinaryResources.GetDouble(480)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3345)) Then value = BinaryResources.GetDouble(480)
-            If sll.SupportCodes.Contains(BinaryResources.GetInt(3336)) Then value = BinaryResources.GetDouble(241)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3341)) Then value = BinaryResources.GetDouble(455)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(2255)) Then value = BinaryResources.GetDouble(241)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3342)) Then value = BinaryResources.GetDouble(480)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3335)) Then value = BinaryResources.GetDouble(426)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3343)) Then value = BinaryResources.GetDouble(16)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3332)) Then value = BinaryResources.GetDouble(241)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3344)) Then value = BinaryResources.GetDouble(480)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3345)) Then value = BinaryResources.GetDouble(480)
+            If reason.SupportCodes.Contains(BinaryResources.GetInt(3336)) Then value = BinaryResources.GetDouble(241)
             value = value * res
             If n.UnitSystem <> BinaryResources.GetInt(3) Then value = value * (UnitConversions.MaterialTable(BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(n.UnitSystem - BinaryResources.GetInt(0)).L)
             value = Math.Round(value, BinaryResources.GetInt(23))
@@ -465,9 +465,9 @@ apply_water_unW:
                     p_spa.Resist_KpDIV = BinaryResources.GetDouble(83)
             End Select
         End Sub
-        Public Sub ApplyWaterAnalysisMethod(ByRef fng As SummaryTableBuilder.DesignSection, ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer)
-            For i = BinaryResources.GetInt(1) To fng.GetNumberOfWalls()
-                ApplyWaterAnalysisMethod(fng.Walls(i).Stages, method_id, stage_min, stage_max)
+        Public Sub ApplyWaterAnalysisMethod(ByRef section As SummaryTableBuilder.DesignSection, ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer)
+            For i = BinaryResources.GetInt(1) To section.GetNumberOfWalls()
+                ApplyWaterAnalysisMethod(section.Walls(i).Stages, method_id, stage_min, stage_max)
             Next i
         End Sub
         Public Sub ApplyWaterAnalysisMethod(ByRef str As List(Of StageListHelpers.StageSettings), ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer)

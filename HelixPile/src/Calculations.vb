@@ -396,7 +396,7 @@ Partial Friend Module Calculations
         End Function
 
         Public Shared Sub DrawPlan_Tieback(ByRef g As Graphics, ByRef support As SoilReinforcement.Support, ByRef mybk As Tieback, ByRef IndexInTieback As Integer,
-                                            ByRef Tosyeh As Integer, ByRef Ordinate As Integer, ByRef AxisElev As Double,
+                                            ByRef Abscissa As Integer, ByRef Ordinate As Integer, ByRef AxisElev As Double,
                                            ByRef az As GraphDrawing2.GraphSettings, ByVal SiteInfo As ProjectInfoHelper.ProjectInfo2, ByRef AxisPosition As Double, ByRef RefDirection As Double)
             Dim midx1, midy1, midx2, midy2, endx2, endy2 As Integer
             Dim Pen As New Pen(Color.DimGray)
@@ -423,13 +423,13 @@ Partial Friend Module Calculations
                 inverty1 = -1
                 inverty2 = az.Ymax
             End If
-            midx1 = Tosyeh + (AxisPosition - invertx2) * invertx1 * Declinsc
+            midx1 = Abscissa + (AxisPosition - invertx2) * invertx1 * Declinsc
             midy1 = Ordinate + (AxisElev - inverty2) * inverty1 * iscaley
 
-            midx2 = Tosyeh + (AxisPosition + support.Lfree * Math.Cos(support.Angle * BinaryResources.GetDouble(Tieback.Code10) / BinaryResources.GetDouble(90)) * Math.Cos(RefDirection) - invertx2) * invertx1 * Declinsc
+            midx2 = Abscissa + (AxisPosition + support.Lfree * Math.Cos(support.Angle * BinaryResources.GetDouble(Tieback.Code10) / BinaryResources.GetDouble(90)) * Math.Cos(RefDirection) - invertx2) * invertx1 * Declinsc
             midy2 = Ordinate + (AxisElev + support.Lfree * Math.Cos(support.Angle * BinaryResources.GetDouble(Tieback.Code10) / BinaryResources.GetDouble(90)) * Math.Sin(RefDirection) - inverty2) * inverty1 * iscaley
 
-            endx2 = Tosyeh + (AxisPosition + (support.Lfree + support.Lfix) * Math.Cos(support.Angle * BinaryResources.GetDouble(Tieback.Code10) / BinaryResources.GetDouble(90)) * Math.Cos(RefDirection) - invertx2) * invertx1 * Declinsc
+            endx2 = Abscissa + (AxisPosition + (support.Lfree + support.Lfix) * Math.Cos(support.Angle * BinaryResources.GetDouble(Tieback.Code10) / BinaryResources.GetDouble(90)) * Math.Cos(RefDirection) - invertx2) * invertx1 * Declinsc
             endy2 = Ordinate + (AxisElev + (support.Lfix + support.Lfree) * Math.Cos(support.Angle * BinaryResources.GetDouble(Tieback.Code10) / BinaryResources.GetDouble(90)) * Math.Sin(RefDirection) - inverty2) * inverty1 * iscaley
             Pen.Color = Color.DimGray
             Pen.DashStyle = CType(BinaryResources.GetInt(0), Drawing2D.DashStyle)

@@ -261,12 +261,12 @@ Module CapacityModule
         End Function
 
 
-        Public Shared Function GenerateFromWallPerimeter(ByRef p As WallModel.WallPerimeter, ByRef npv As Integer,
+        Public Shared Function GenerateFromWallPerimeter(ByRef p As WallModel.WallPerimeter, ByRef perimeterIndex As Integer,
                                                        ByRef PROJ As CountryLookup.ProjectModel, ByVal Use_WallGeometry As Boolean) As WallResult
 
             Dim RES As New WallResult
             RES.WallTag = p.Tag
-            RES.WallIndex = npv
+            RES.WallIndex = perimeterIndex
 
             For useg As Integer = 0 To p.SEGS.Count - 1
 
@@ -280,7 +280,7 @@ Module CapacityModule
 
                     Dim ELs As NodeTools.Node = d.GetStartVertexDX(PROJ.Nodes, PROJ.Connectors, True, PROJ)
                     Dim EL2 As NodeTools.Node = d.GetEndVertexDX(PROJ.Nodes, PROJ.Connectors, True)
-                    Dim ng As Integer = d.GetDSindex(PROJ.WallPerimeters(npv))
+                    Dim ng As Integer = d.GetDSindex(PROJ.WallPerimeters(perimeterIndex))
 
                     Dim use_single_w_sec As Boolean = d.Items.useSingleSection
                     Dim AP_WS As WallSegmentDx = d.GetSegmentDx(CountryLookup.Project3D)
@@ -294,8 +294,8 @@ Module CapacityModule
 
                         Dim wsectionind As Integer = d.WallIndex
 
-                        Dim Lm As Double = d.ReturnBaseWallLength(PROJ.WallPerimeters(npv), CountryLookup.Project3D.DesignSections)
-                        Dim LMEND As Double = d.ReturnBaseWallLengthEND(PROJ.WallPerimeters(npv), CountryLookup.Project3D.DesignSections)
+                        Dim Lm As Double = d.ReturnBaseWallLength(PROJ.WallPerimeters(perimeterIndex), CountryLookup.Project3D.DesignSections)
+                        Dim LMEND As Double = d.ReturnBaseWallLengthEND(PROJ.WallPerimeters(perimeterIndex), CountryLookup.Project3D.DesignSections)
 
                         Dim WallSectionIndex As Integer = d.ReturnWallSegmentWallSectionIndex(p, PROJ.DesignSections)
 
@@ -467,9 +467,9 @@ Module CapacityModule
         End Sub
 
 
-        Public Shared Sub CalculateCapacitiesForWallSegmentResults(ByRef RES As SegmentResult, ByRef proj As CountryLookup.ProjectModel, ByRef npv As Integer, ByRef npg As Integer)
+        Public Shared Sub CalculateCapacitiesForWallSegmentResults(ByRef RES As SegmentResult, ByRef proj As CountryLookup.ProjectModel, ByRef perimeterIndex As Integer, ByRef npg As Integer)
 
-            Dim p As WallModel.WallPerimeter = proj.WallPerimeters(npv)
+            Dim p As WallModel.WallPerimeter = proj.WallPerimeters(perimeterIndex)
             Dim d As WallModel.WallSegment = p.SEGS(RES.SegmentIndex)
 
             Dim niGEO0 As Integer = d.GetDSindex(p)
@@ -484,9 +484,9 @@ Module CapacityModule
 
             Dim l1 As Integer = 0
 
-            Dim npgg As Integer = npv
+            Dim perimeterIndexCopy As Integer = perimeterIndex
 
-            Dim WPMzero As SurfaceModel.Surface3D = SurfaceModel.Surface3D.returnFromPerimeterIndex(npgg, proj.TopoSurfaces, 1)
+            Dim WPMzero As SurfaceModel.Surface3D = SurfaceModel.Surface3D.returnFromPerimeterIndex(perimeterIndexCopy, proj.TopoSurfaces, 1)
             Dim WPM As SurfaceModel.Surface3D = proj.TopoSurfaces(0)
             Dim zInt As Double
             Dim bFS As Boolean
@@ -540,16 +540,16 @@ Module CapacityModule
 
                             End If
 
-                            Dim bKNMS As New WallAnalysis.RetainingWall
+                            Dim wallCopy As New WallAnalysis.RetainingWall
 
-                            e2.Walls(l1).MyWall.Copy(bKNMS, False)
+                            e2.Walls(l1).MyWall.Copy(wallCopy, False)
 
 
-                            bKNMS.Top = r.Top
-                            bKNMS.L = r.L
-                            bKNMS.UseRT_Wall = False
+                            wallCopy.Top = r.Top
+                            wallCopy.L = r.L
+                            wallCopy.UseRT_Wall = False
 
-                            bKNMS.MyWallIndex = r.WallSectionIndex
+                            wallCopy.MyWallIndex = r.WallSectionIndex
 
                             Dim MYws As New WallDesign.Wall
 
@@ -558,9 +558,9 @@ Module CapacityModule
                             Dim myDesignData3D As New WallDesign.PlateSupportData
 
 
-                            myDesignData3D.SetFromWallSegment3D(r, bArray, iAP1, d, npv, RES.SegmentIndex, proj, MYws)
+                            myDesignData3D.SetFromWallSegment3D(r, bArray, iAP1, d, perimeterIndex, RES.SegmentIndex, proj, MYws)
 
-                            Update_WallCapacity_M(r, Nothing, iAP1, proj.GeneralInfo, bKNMS, bArray, e2, proj.Concrete, proj.RebarSteel, bFS, zInt, MYws, False, proj, myDesignData3D, 0)
+                            Update_WallCapacity_M(r, Nothing, iAP1, proj.GeneralInfo, wallCopy, bArray, e2, proj.Concrete, proj.RebarSteel, bFS, zInt, MYws, False, proj, myDesignData3D, 0)
 
                             Update_WallCapacity_V(MYws, Nothing, iAP1, e2, l1, bFS, zInt, e2.ConcCodeIndex, r, False, proj, Nothing)
 

@@ -257,26 +257,26 @@ Partial Public Class TriaxialTest
         Height *= nt.D
 
         SpecimenInitialStress *= nt.CohesionCoefficient
-        For Each ioio As TriaxialInstrumentReading In Readings
+        For Each reading As TriaxialInstrumentReading In Readings
 
-            ioio.Area *= nt.CrossSectionArea
-            ioio.DCDT *= nt.D
+            reading.Area *= nt.CrossSectionArea
+            reading.DCDT *= nt.D
 
-            ioio.LOAD *= nt.PoissonRatio
-            ioio.MeanStress *= nt.CohesionCoefficient
+            reading.LOAD *= nt.PoissonRatio
+            reading.MeanStress *= nt.CohesionCoefficient
 
-            ioio.PLATEN *= nt.D
+            reading.PLATEN *= nt.D
 
-            ioio.TotalMeanStress *= nt.CohesionCoefficient
+            reading.TotalMeanStress *= nt.CohesionCoefficient
 
-            ioio.DeviatorStress *= nt.CohesionCoefficient
+            reading.DeviatorStress *= nt.CohesionCoefficient
 
-            ioio.EffectiveStress1 *= nt.CohesionCoefficient
-            ioio.Sigma1Total *= nt.CohesionCoefficient
-            ioio.EffectiveStress3 *= nt.CohesionCoefficient
-            ioio.Sigma3Total *= nt.CohesionCoefficient
-            ioio.PorePressure *= nt.CohesionCoefficient
-            ioio.uExcess *= nt.CohesionCoefficient
+            reading.EffectiveStress1 *= nt.CohesionCoefficient
+            reading.Sigma1Total *= nt.CohesionCoefficient
+            reading.EffectiveStress3 *= nt.CohesionCoefficient
+            reading.Sigma3Total *= nt.CohesionCoefficient
+            reading.PorePressure *= nt.CohesionCoefficient
+            reading.uExcess *= nt.CohesionCoefficient
         Next
 
         Constants *= nt.CohesionCoefficient
@@ -292,25 +292,25 @@ Partial Public Class TriaxialTest
     Public Sub Convert_TestUnitsStress(ByRef nt As UnitConversions.UnitConversion)
         SpecimenInitialStress *= nt.CohesionCoefficient
 
-        For Each ioio As TriaxialInstrumentReading In Readings
+        For Each reading As TriaxialInstrumentReading In Readings
 
-            ioio.Area *= nt.CrossSectionArea
-            ioio.DCDT *= nt.D
+            reading.Area *= nt.CrossSectionArea
+            reading.DCDT *= nt.D
 
-            ioio.MeanStress *= nt.CohesionCoefficient
+            reading.MeanStress *= nt.CohesionCoefficient
 
-            ioio.PLATEN *= nt.D
+            reading.PLATEN *= nt.D
 
-            ioio.TotalMeanStress *= nt.CohesionCoefficient
+            reading.TotalMeanStress *= nt.CohesionCoefficient
 
-            ioio.DeviatorStress *= nt.CohesionCoefficient
+            reading.DeviatorStress *= nt.CohesionCoefficient
 
-            ioio.EffectiveStress1 *= nt.CohesionCoefficient
-            ioio.Sigma1Total *= nt.CohesionCoefficient
-            ioio.EffectiveStress3 *= nt.CohesionCoefficient
-            ioio.Sigma3Total *= nt.CohesionCoefficient
-            ioio.PorePressure *= nt.CohesionCoefficient
-            ioio.uExcess *= nt.CohesionCoefficient
+            reading.EffectiveStress1 *= nt.CohesionCoefficient
+            reading.Sigma1Total *= nt.CohesionCoefficient
+            reading.EffectiveStress3 *= nt.CohesionCoefficient
+            reading.Sigma3Total *= nt.CohesionCoefficient
+            reading.PorePressure *= nt.CohesionCoefficient
+            reading.uExcess *= nt.CohesionCoefficient
         Next
 
         Constants *= nt.CohesionCoefficient

@@ -23,7 +23,7 @@ Public Class text3D
     Public Sub drawGraphics(xo, yo, lettersize, color)
         Dim carattere As Integer
         Dim w As Double, h As Double
-        Dim yetch As Integer
+        Dim yShift As Integer
         xo += x3d 'sposta l'origine al punto di applicazione 3D del testo
         yo += y3d
 
@@ -35,18 +35,18 @@ Public Class text3D
             carattere = caratteri(i)
             w = font.Cwidth(carattere) * lettersize
             h = font.Cheight(carattere) * lettersize
-            yetch = NumericConstants.GetInt(1)
+            yShift = NumericConstants.GetInt(1)
             If carattere = NumericConstants.GetInt(24) Then
-                yetch = font.Cheight(NumericConstants.GetInt(27)) / NumericConstants.GetDouble(11) - NumericConstants.GetDouble(11)
+                yShift = font.Cheight(NumericConstants.GetInt(27)) / NumericConstants.GetDouble(11) - NumericConstants.GetDouble(11)
             End If
             GL.TexCoord2(font.xi(carattere), font.yi(carattere) + font.Cheight(carattere) / NumericConstants.GetDouble(2848))
-            GL.Vertex3(xo, yo + yetch, NumericConstants.GetInt(1))
+            GL.Vertex3(xo, yo + yShift, NumericConstants.GetInt(1))
             GL.TexCoord2(font.xi(carattere) + font.Cwidth(carattere) / NumericConstants.GetDouble(2848), font.yi(carattere) + font.Cheight(carattere) / NumericConstants.GetDouble(2848))
-            GL.Vertex3(xo + w, yo + yetch, NumericConstants.GetInt(1))
+            GL.Vertex3(xo + w, yo + yShift, NumericConstants.GetInt(1))
             GL.TexCoord2(font.xi(carattere) + font.Cwidth(carattere) / NumericConstants.GetDouble(2848), font.yi(carattere))
-            GL.Vertex3(xo + w, yo + h + yetch, NumericConstants.GetInt(0))
+            GL.Vertex3(xo + w, yo + h + yShift, NumericConstants.GetInt(0))
             GL.TexCoord2(font.xi(carattere), font.yi(carattere))
-            GL.Vertex3(xo, yo + h + yetch, NumericConstants.GetInt(0))
+            GL.Vertex3(xo, yo + h + yShift, NumericConstants.GetInt(0))
             xo += w
         Next
         GL.End()

@@ -167,20 +167,20 @@ Partial Friend Module CalculationModule
                         SENew.Spacing = BinaryResources.GetDouble(93)
                         If gp.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then SENew.Spacing = BinaryResources.GetDouble(11)
                     Case BinaryResources.GetInt(34)
-                        Dim xmc As SupportElements.SupportElement = gp.CalculationOptions.ReturnSupportElementFromTag(gp, selectiontagarray(BinaryResources.GetInt(1)))
-                        If xmc Is Nothing Then Exit Sub
+                        Dim selectedSupport As SupportElements.SupportElement = gp.CalculationOptions.ReturnSupportElementFromTag(gp, selectiontagarray(BinaryResources.GetInt(1)))
+                        If selectedSupport Is Nothing Then Exit Sub
                         SENew = New SupportElements.SupportElement
                         If Double.IsNaN(Z(BinaryResources.GetInt(1))) Then
                             Z(BinaryResources.GetInt(1)) = Z(BinaryResources.GetInt(0))
                         End If
                         Dim newx As Double, newz As Double
-                        GeometryHelpers.LineSegmentsIntesect(X(BinaryResources.GetInt(1)), Z(BinaryResources.GetInt(1)), X(BinaryResources.GetInt(0)), Z(BinaryResources.GetInt(0)), xmc.StartX(), xmc.StartZ(), xmc.EndX(), xmc.EndZ(), newx, newz)
+                        GeometryHelpers.LineSegmentsIntesect(X(BinaryResources.GetInt(1)), Z(BinaryResources.GetInt(1)), X(BinaryResources.GetInt(0)), Z(BinaryResources.GetInt(0)), selectedSupport.StartX(), selectedSupport.StartZ(), selectedSupport.EndX(), selectedSupport.EndZ(), newx, newz)
                         SENew.ConnectionTypeStart = BinaryResources.GetInt(34)
                         SENew.ConnectStartItemTag = selectiontagarray(BinaryResources.GetInt(1))
                         SENew.Type = BinaryResources.GetInt(3)
                         SENew.StartNode.X = newx
                         SENew.StartNode.Z = newz
-                        SENew.LOff1 = Math.Sqrt((xmc.StartX() - newx) ^ BinaryResources.GetDouble(11) + (xmc.StartZ() - newz) ^ BinaryResources.GetDouble(11))
+                        SENew.LOff1 = Math.Sqrt((selectedSupport.StartX() - newx) ^ BinaryResources.GetDouble(11) + (selectedSupport.StartZ() - newz) ^ BinaryResources.GetDouble(11))
                         SENew.SetStages(gp.GetNumberOfStages())
                         SENew.SetActive(SEcounter, gp.GetNumberOfStages(), BinaryResources.GetInt(0) <> 0)
                         SENew.Spacing = BinaryResources.GetDouble(93)
@@ -241,13 +241,13 @@ Partial Friend Module CalculationModule
                             End If
                         End If
                     Case BinaryResources.GetInt(34)
-                        Dim xmc As SupportElements.SupportElement = gp.CalculationOptions.ReturnSupportElementFromTag(gp, selectiontagarray(BinaryResources.GetInt(0)))
-                        If xmc IsNot Nothing Then
+                        Dim selectedSupport As SupportElements.SupportElement = gp.CalculationOptions.ReturnSupportElementFromTag(gp, selectiontagarray(BinaryResources.GetInt(0)))
+                        If selectedSupport IsNot Nothing Then
                             Dim newx As Double, newz As Double
-                            GeometryHelpers.LineSegmentsIntesect(X(BinaryResources.GetInt(1)), Z(BinaryResources.GetInt(1)), X(BinaryResources.GetInt(0)), Z(BinaryResources.GetInt(0)), xmc.StartX(), xmc.StartZ(), xmc.EndX(), xmc.EndZ(), newx, newz)
+                            GeometryHelpers.LineSegmentsIntesect(X(BinaryResources.GetInt(1)), Z(BinaryResources.GetInt(1)), X(BinaryResources.GetInt(0)), Z(BinaryResources.GetInt(0)), selectedSupport.StartX(), selectedSupport.StartZ(), selectedSupport.EndX(), selectedSupport.EndZ(), newx, newz)
                             SENew.EndNode.X = newx
                             SENew.EndNode.Z = newz
-                            SENew.LOff2 = Math.Sqrt((xmc.StartX() - newx) ^ BinaryResources.GetDouble(11) + (xmc.StartZ() - newz) ^ BinaryResources.GetDouble(11))
+                            SENew.LOff2 = Math.Sqrt((selectedSupport.StartX() - newx) ^ BinaryResources.GetDouble(11) + (selectedSupport.StartZ() - newz) ^ BinaryResources.GetDouble(11))
                             SENew.Type = BinaryResources.GetInt(3)
                             SENew.Lfree = Math.Sqrt((SENew.StartX() - SENew.EndX()) ^ BinaryResources.GetDouble(11) + (SENew.StartZ() - SENew.EndZ()) ^ BinaryResources.GetDouble(11))
                             SENew.ConnectionTypeEnd = BinaryResources.GetInt(34)

@@ -1044,12 +1044,12 @@ Friend Class ConcreteRecSec
                 End If
             Next
         End If
-        Dim aaa As Single = Math.Max(Me.H, Me.W) * mmCon
-        Dim bbb As Single = Math.Min(Me.H, Me.W) * mmCon
+        Dim longSide As Single = Math.Max(Me.H, Me.W) * mmCon
+        Dim shortSide As Single = Math.Min(Me.H, Me.W) * mmCon
         ' a is the long side and b the short side, so the ratio b/a stays at or below 1. This is
         ' the usual series for a solid rectangle's torsion constant, a*b^3*(1/3 - 0.21*(b/a)*(1 -
         ' b^4/(12*a^4))). For a square, a = b = 1 gives 0.3333 - 0.21*(11/12) = 0.1408.
-        Dim D = ModMain.Concrete(ConcreteId).E * s / 1.4 * ((aaa) * (bbb) ^ 3) * (1 / 3 - (0.21 * bbb / (aaa)) * (1 - (bbb ^ 4 / (12 * (aaa) ^ 4))))
+        Dim D = ModMain.Concrete(ConcreteId).E * s / 1.4 * ((longSide) * (shortSide) ^ 3) * (1 / 3 - (0.21 * shortSide / (longSide)) * (1 - (shortSide ^ 4 / (12 * (longSide) ^ 4))))
         Secti.PrintSection(sectionId, D)
         Me.OpenseesSectionid = sectionId
         sectionId = sectionId + 1

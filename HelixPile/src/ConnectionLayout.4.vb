@@ -1,12 +1,12 @@
 Partial Module ConnectionLayout
     Partial Class SteelConnection
 
-        Public Shared Function PrepareSummaryTableReport(ByRef UN As ProjectInfoHelper.ProjectInfo2, ByRef SCS As List(Of SteelConnection), ByRef ShowResults As Boolean, ByRef wrw As Double, ByRef GI As CountryLookup.ProjectModel) As String(,)
+        Public Shared Function PrepareSummaryTableReport(ByRef UN As ProjectInfoHelper.ProjectInfo2, ByRef SCS As List(Of SteelConnection), ByRef ShowResults As Boolean, ByRef targetModulus As Double, ByRef GI As CountryLookup.ProjectModel) As String(,)
             Dim count As Integer = SCS.Count
             If Not ShowResults Then
                 count = BinaryResources.GetInt(1)
                 For Each V In SCS
-                    If GeometryHelpers.VAL_IsWithinTolerance(V.SectionModulus, wrw, BinaryResources.GetDouble(17)) Then count = count + BinaryResources.GetInt(0)
+                    If GeometryHelpers.VAL_IsWithinTolerance(V.SectionModulus, targetModulus, BinaryResources.GetDouble(17)) Then count = count + BinaryResources.GetInt(0)
                 Next
             End If
             Dim S(BinaryResources.GetInt(22) - 1, count + BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1) As String
@@ -59,7 +59,7 @@ Partial Module ConnectionLayout
                 Next
             Else
                 For Each j In SCS
-                    If GeometryHelpers.VAL_IsWithinTolerance(j.SectionModulus, wrw, BinaryResources.GetDouble(17)) Then
+                    If GeometryHelpers.VAL_IsWithinTolerance(j.SectionModulus, targetModulus, BinaryResources.GetDouble(17)) Then
                         CI = CI + BinaryResources.GetInt(0)
                         S(BinaryResources.GetInt(1), CI) = j.NAME
                         S(BinaryResources.GetInt(0), CI) = WalerAnalysis.Waler.ReturnFromTag(GI.Walers, j.WALER_TAG).Name
@@ -226,10 +226,10 @@ Partial Module ConnectionLayout
                 W.SideIndex = SideIndex
                 BasePlateWelds.Add(W)
             Else
-                Dim Szw As Global.HelixPile.SteelConnection.Weld = ReturnMatchingBasePlateWeld(SideIndex)
-                Szw.Use = 1
-                Szw.L = Length
-                Szw.SideIndex = SideIndex
+                Dim matchingWeld As Global.HelixPile.SteelConnection.Weld = ReturnMatchingBasePlateWeld(SideIndex)
+                matchingWeld.Use = 1
+                matchingWeld.L = Length
+                matchingWeld.SideIndex = SideIndex
             End If
 
         End Sub

@@ -143,21 +143,21 @@ Partial Module ConnectionLayout
                                             End If
                                     End Select
                                     If TheConnectionIsMade Then
-                                        Dim WWC As SteelConnection = SteelConnection.ReturnAnyMatch(Conns, Waler.Tag, StartWaler.Tag)
+                                        Dim waleConnection As SteelConnection = SteelConnection.ReturnAnyMatch(Conns, Waler.Tag, StartWaler.Tag)
                                         Dim XSh As Double = XShift
                                         Dim Tw As Double = BinaryResources.GetDouble(17)
                                         Dim IsNewConnection As Boolean = False
-                                        If WWC Is Nothing Then
-                                            WWC = New SteelConnection(RobotProject.GeneralInfo, True)
+                                        If waleConnection Is Nothing Then
+                                            waleConnection = New SteelConnection(RobotProject.GeneralInfo, True)
                                             IsNewConnection = True
-                                            WWC.NAME = TheAlignedWale.Name & "/" & TheWaleToFollow.Name
+                                            waleConnection.NAME = TheAlignedWale.Name & "/" & TheWaleToFollow.Name
                                         Else
-                                            Tw = WWC.BaseWeld
-                                            If WWC.Stiffeners.Count > 0 Then XSh = WWC.Stiffeners(0).T
+                                            Tw = waleConnection.BaseWeld
+                                            If waleConnection.Stiffeners.Count > 0 Then XSh = waleConnection.Stiffeners(0).T
                                         End If
-                                        WWC.SectionModulus = TheWaleToFollow.Elevation
-                                        Call ConnectionRegenerator.SetWalerToWalerConnection(TheWaleToFollow, TheAlignedWale, WWC, Walls, Plans, Perimeter, WaleSections, WallScale, True, XSh, Tw, True, RobotProject)
-                                        If IsNewConnection Then Conns.Add(WWC)
+                                        waleConnection.SectionModulus = TheWaleToFollow.Elevation
+                                        Call ConnectionRegenerator.SetWalerToWalerConnection(TheWaleToFollow, TheAlignedWale, waleConnection, Walls, Plans, Perimeter, WaleSections, WallScale, True, XSh, Tw, True, RobotProject)
+                                        If IsNewConnection Then Conns.Add(waleConnection)
 
                                     End If
                                 End If
@@ -197,21 +197,21 @@ Partial Module ConnectionLayout
                                     End Select
 
                                     If TheConnectionIsMade Then
-                                        Dim WWC As SteelConnection = SteelConnection.ReturnAnyMatch(Conns, Waler.Tag, EndWaler.Tag)
+                                        Dim waleConnection As SteelConnection = SteelConnection.ReturnAnyMatch(Conns, Waler.Tag, EndWaler.Tag)
                                         Dim XSh As Double = XShift
                                         Dim Tw As Double = BinaryResources.GetDouble(17)
                                         Dim IsNewEndConnection As Boolean = False
-                                        If WWC Is Nothing Then
-                                            WWC = New SteelConnection(RobotProject.GeneralInfo, True)
+                                        If waleConnection Is Nothing Then
+                                            waleConnection = New SteelConnection(RobotProject.GeneralInfo, True)
                                             IsNewEndConnection = True
-                                            WWC.NAME = TheEndAlignedWale.Name & "/" & TheEndWaleToFollow.Name
+                                            waleConnection.NAME = TheEndAlignedWale.Name & "/" & TheEndWaleToFollow.Name
                                         Else
-                                            Tw = WWC.BaseWeld
-                                            If WWC.Stiffeners.Count > 0 Then XSh = WWC.Stiffeners(0).T
+                                            Tw = waleConnection.BaseWeld
+                                            If waleConnection.Stiffeners.Count > 0 Then XSh = waleConnection.Stiffeners(0).T
                                         End If
-                                        WWC.SectionModulus = TheEndWaleToFollow.Elevation
-                                        Call ConnectionRegenerator.SetWalerToWalerConnection(TheEndWaleToFollow, TheEndAlignedWale, WWC, Walls, Plans, Perimeter, WaleSections, WallScale, True, XSh, Tw, True, RobotProject)
-                                        If IsNewEndConnection Then Conns.Add(WWC)
+                                        waleConnection.SectionModulus = TheEndWaleToFollow.Elevation
+                                        Call ConnectionRegenerator.SetWalerToWalerConnection(TheEndWaleToFollow, TheEndAlignedWale, waleConnection, Walls, Plans, Perimeter, WaleSections, WallScale, True, XSh, Tw, True, RobotProject)
+                                        If IsNewEndConnection Then Conns.Add(waleConnection)
 
                                     End If
                                 End If

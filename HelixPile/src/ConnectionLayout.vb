@@ -76,9 +76,9 @@ Partial Module ConnectionLayout
 
         End Sub
 
-        Public Sub New(ByRef Sdb As ProjectInfoHelper.ProjectInfo2, Optional CreateTag As Boolean = False)
-            If Sdb.UnitSystem > 1 Then
-                Dim WeldSize As Double = Sdb.Scale * BinaryResources.GetDouble(241)
+        Public Sub New(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, Optional CreateTag As Boolean = False)
+            If projectInfo.UnitSystem > 1 Then
+                Dim WeldSize As Double = projectInfo.Scale * BinaryResources.GetDouble(241)
                 StiffenerCheckMax = WeldSize
                 BaseWeld = WeldSize
                 ConnectorWeld = WeldSize
@@ -300,12 +300,12 @@ Partial Module ConnectionLayout
             Return True
         End Function
 
-        Public Function ReturnStubConnectorDescription(ByRef Sdb As ProjectInfoHelper.ProjectInfo2) As String
+        Public Function ReturnStubConnectorDescription(ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As String
             Select Case ConnectionBeamType
                 Case 0
                     Return ""
                 Case 1
-                    Return "" & Math.Round(Beam.D, Sdb.Alignment) & "" & Math.Round(Beam.tw, Sdb.Alignment) & "" & Sdb.Finish & ""
+                    Return "" & Math.Round(Beam.D, projectInfo.Alignment) & "" & Math.Round(Beam.tw, projectInfo.Alignment) & "" & projectInfo.Finish & ""
                 Case 2, 3
                     Return Beam.DES
                 Case Else

@@ -1,6 +1,6 @@
 Partial Module CostReports
 
-    Public Sub Default_GeneralCost_To_StringNew(ByRef MDST As CostInputs, ByRef GeneralCost_Array As String, ByRef MS_Array As String, ByRef Version As Integer, ByRef DL As String, ByRef FileVersion As Double)
+    Public Sub Default_GeneralCost_To_StringNew(ByRef inputs As CostInputs, ByRef GeneralCost_Array As String, ByRef MS_Array As String, ByRef Version As Integer, ByRef DL As String, ByRef FileVersion As Double)
 
         Dim TEMP_STR As String
         TEMP_STR = vbNullString
@@ -67,8 +67,8 @@ Partial Module CostReports
         ind1 = ind1 + H.length + 2
 
 
-        DISP = MDST.CUR.DES
-        VER = MDST.CUR.CurveValue
+        DISP = inputs.CUR.DES
+        VER = inputs.CUR.CurveValue
         LOAD = Version
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
@@ -92,8 +92,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SP_INST(0)
-        LOAD = MDST.C_WALL.SP_ST_D
+        UNIT = inputs.C_WALL.SP_INST(0)
+        LOAD = inputs.C_WALL.SP_ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -116,8 +116,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SP_INST(1)
-        LOAD = MDST.C_WALL.SP_ST_D
+        UNIT = inputs.C_WALL.SP_INST(1)
+        LOAD = inputs.C_WALL.SP_ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -140,9 +140,9 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_WALL.SHP_MAT(0)
-        UNIT = MDST.C_WALL.SHP_INST(0)
-        LOAD = MDST.C_WALL.SHP_ST_D
+        VER = inputs.C_WALL.SHP_MAT(0)
+        UNIT = inputs.C_WALL.SHP_INST(0)
+        LOAD = inputs.C_WALL.SHP_ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -165,8 +165,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_WALL.SHP_MAT(1)
-        UNIT = MDST.C_WALL.SHP_INST(1)
+        VER = inputs.C_WALL.SHP_MAT(1)
+        UNIT = inputs.C_WALL.SHP_INST(1)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -189,8 +189,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SCP_INST(0)
-        LOAD = MDST.C_WALL.SCP_ST_D
+        UNIT = inputs.C_WALL.SCP_INST(0)
+        LOAD = inputs.C_WALL.SCP_ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -213,7 +213,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SCP_INST(1)
+        UNIT = inputs.C_WALL.SCP_INST(1)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -236,8 +236,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SW_Trench_SOIL
-        LOAD = MDST.C_WALL.SW_ST_D
+        UNIT = inputs.C_WALL.SW_Trench_SOIL
+        LOAD = inputs.C_WALL.SW_ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -260,7 +260,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SW_Trench_ROCK
+        UNIT = inputs.C_WALL.SW_Trench_ROCK
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         '----------------------TB-------------------------
@@ -283,8 +283,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_TB.grout_MAT
-        UNIT = MDST.C_TB.grout_INST
+        VER = inputs.C_TB.grout_MAT
+        UNIT = inputs.C_TB.grout_INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -307,8 +307,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.RC(1)
-        LOAD = MDST.C_TB.ST_D
+        UNIT = inputs.C_TB.RC(1)
+        LOAD = inputs.C_TB.ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -331,7 +331,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.RC(0)
+        UNIT = inputs.C_TB.RC(0)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -354,7 +354,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.RC(2)
+        UNIT = inputs.C_TB.RC(2)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -377,8 +377,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.SC(0)
-        LOAD = MDST.C_TB.ST_D
+        UNIT = inputs.C_TB.SC(0)
+        LOAD = inputs.C_TB.ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -401,7 +401,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.SC(1)
+        UNIT = inputs.C_TB.SC(1)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -424,7 +424,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.SC(2)
+        UNIT = inputs.C_TB.SC(2)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -447,7 +447,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_TB.Strand_MAT(0)
+        VER = inputs.C_TB.Strand_MAT(0)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -470,7 +470,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_TB.Strand_MAT(1)
+        VER = inputs.C_TB.Strand_MAT(1)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -493,7 +493,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_TB.Strand_MAT(2)
+        VER = inputs.C_TB.Strand_MAT(2)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -516,7 +516,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_TB.Strand_MAT(3)
+        VER = inputs.C_TB.Strand_MAT(3)
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -539,8 +539,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_STR.StrutRateA
-        UNIT = MDST.C_STR.INST
+        VER = inputs.C_STR.StrutRateA
+        UNIT = inputs.C_STR.INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -563,8 +563,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_STR.StrutRateB
-        UNIT = MDST.C_STR.INST
+        VER = inputs.C_STR.StrutRateB
+        UNIT = inputs.C_STR.INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -587,8 +587,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_SLB.C_MAT
-        UNIT = MDST.C_SLB.C_INST
+        VER = inputs.C_SLB.C_MAT
+        UNIT = inputs.C_SLB.C_INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -611,8 +611,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_SLB.R_MAT
-        UNIT = MDST.C_SLB.R_INST
+        VER = inputs.C_SLB.R_MAT
+        UNIT = inputs.C_SLB.R_INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -657,8 +657,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_WALE.WaleRateA
-        UNIT = MDST.C_WALE.INST
+        VER = inputs.C_WALE.WaleRateA
+        UNIT = inputs.C_WALE.INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -681,7 +681,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_WALE.WaleRateB
+        VER = inputs.C_WALE.WaleRateB
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -704,8 +704,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_EXC.B_M
-        UNIT = MDST.C_EXC.B_L
+        VER = inputs.C_EXC.B_M
+        UNIT = inputs.C_EXC.B_L
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -728,8 +728,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_EXC.C_M
-        UNIT = MDST.C_EXC.C_L
+        VER = inputs.C_EXC.C_M
+        UNIT = inputs.C_EXC.C_L
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -752,8 +752,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_EXC.S_L
-        LOAD = MDST.C_EXC.ST_D
+        UNIT = inputs.C_EXC.S_L
+        LOAD = inputs.C_EXC.ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -776,8 +776,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_EXC.R_L
-        LOAD = MDST.C_EXC.ST_D
+        UNIT = inputs.C_EXC.R_L
+        LOAD = inputs.C_EXC.ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -800,8 +800,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_EXC.H_E
-        LOAD = MDST.C_EXC.ST_D
+        UNIT = inputs.C_EXC.H_E
+        LOAD = inputs.C_EXC.ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -824,9 +824,9 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_WTR.Wells_MAT
-        UNIT = MDST.C_WTR.Wells_INST
-        LOAD = MDST.C_WTR.Wells_ST_D
+        VER = inputs.C_WTR.Wells_MAT
+        UNIT = inputs.C_WTR.Wells_INST
+        LOAD = inputs.C_WTR.Wells_ST_D
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -849,7 +849,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WTR.Pumps_INST
+        UNIT = inputs.C_WTR.Pumps_INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -872,7 +872,7 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_WALL.SP_Lagging_I
+        UNIT = inputs.C_WALL.SP_Lagging_I
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -895,8 +895,8 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        VER = MDST.C_WALL.SW_Tremie_MAT
-        UNIT = MDST.C_WALL.SW_Tremie_INST
+        VER = inputs.C_WALL.SW_Tremie_MAT
+        UNIT = inputs.C_WALL.SW_Tremie_INST
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
 
         ' '-------------------------------------------------------------
@@ -919,14 +919,14 @@ Partial Module CostReports
         H = TEMP_STR.Substring(ind1, ind2 - ind1)
         ind1 = ind1 + H.length + 2
 
-        UNIT = MDST.C_TB.Header
+        UNIT = inputs.C_TB.Header
         MS_Array = MS_Array & DISP & DL & VER & DL & UNIT & DL & LOAD & DL & VAL & DL & H & vbNewLine
         '----------------------------------------------------
         If FileVersion >= 642 Then
-            MS_Array = MS_Array & MDST.UnitSystem & vbNewLine
+            MS_Array = MS_Array & inputs.UnitSystem & vbNewLine
         End If
         If FileVersion >= 644 Then
-            MS_Array = MS_Array & MDST.C_EXC.F_Struts & DL & MDST.C_EXC.F_TopDown & vbNewLine
+            MS_Array = MS_Array & inputs.C_EXC.F_Struts & DL & inputs.C_EXC.F_TopDown & vbNewLine
         End If
         Try
             FileClose(Fileindex)

@@ -213,20 +213,20 @@ Partial Module CostReports
     ''' Only elements active at iStage and belonging to iWall are priced. Results are added into
     ''' C_walls, so C_walls accumulates across calls.
     ''' </summary>
-    Public Sub StageCost_WallElement(ByVal AreaConffordam As Double, ByVal AreaWork As Double, ByRef uii As BeamDrawing.WallElement, ByRef Inputs As CostInputs, ByRef C_walls As CostResult, ByRef Walls As List(Of StageListHelpers.StageSettings),
+    Public Sub StageCost_WallElement(ByVal AreaConffordam As Double, ByVal AreaWork As Double, ByRef wallItem As BeamDrawing.WallElement, ByRef Inputs As CostInputs, ByRef C_walls As CostResult, ByRef Walls As List(Of StageListHelpers.StageSettings),
                                      ByRef iStage As Integer, ByRef Excavation As BoringHelpers.Boring, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef iWall As Integer, ByRef uis As SummaryTableBuilder.DesignSection, ByRef bPrimary As Boolean, ByRef depth As Double, ByRef Project As CountryLookup.ProjectModel)
 
         Dim stageCosts As CostResult
 
-        If uii.IsActive(iStage) = True Then
-            If uii.WallIndex = iWall Then
-                Dim b As Boolean = uii.IsSecondaryElement(uis, Project.Walls)
+        If wallItem.IsActive(iStage) = True Then
+            If wallItem.WallIndex = iWall Then
+                Dim b As Boolean = wallItem.IsSecondaryElement(uis, Project.Walls)
 
-                ' The element height uii.Top - uii.Bottom serves as depth, and the wall property
+                ' The element height wallItem.Top - wallItem.Bottom serves as depth, and the wall property
                 ' is chosen per stage.
-                Calculate_Wall_Quantities(Project.Walls(uii.WallProperty(iStage)), stageCosts, Inputs, Excavation, Inputs.Use_Length, units, 0.0, Project.WallDataItems(0), uii.Top - uii.Bottom, b, bPrimary, depth, uis.Walls(iWall).MyWall, Project)
+                Calculate_Wall_Quantities(Project.Walls(wallItem.WallProperty(iStage)), stageCosts, Inputs, Excavation, Inputs.Use_Length, units, 0.0, Project.WallDataItems(0), wallItem.Top - wallItem.Bottom, b, bPrimary, depth, uis.Walls(iWall).MyWall, Project)
 
-                CalculateIndividualWallCosts(AreaConffordam, AreaWork, Project.Walls(uii.WallProperty(iStage)), Inputs, stageCosts, units, Project.WallDataItems(0), b, uii.Top - uii.Bottom)
+                CalculateIndividualWallCosts(AreaConffordam, AreaWork, Project.Walls(wallItem.WallProperty(iStage)), Inputs, stageCosts, units, Project.WallDataItems(0), b, wallItem.Top - wallItem.Bottom)
                 AddStageCostsForWallToOverAllCosts(C_walls, stageCosts)
             End If
 

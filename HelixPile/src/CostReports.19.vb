@@ -2,7 +2,7 @@ Imports System.Math
 
 Partial Module CostReports
 
-    Public Sub Draw_TotalCostGraph_vs_Time(ByRef g As Object, ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef Boundaries As ConstructionTeamXml.DateBoundaries, ByRef mgrph As CostInputs, ByVal UseUPB As Boolean, ByRef MainFrmMain1 As CountryLookup.ProjectModel)
+    Public Sub Draw_TotalCostGraph_vs_Time(ByRef g As Object, ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef Boundaries As ConstructionTeamXml.DateBoundaries, ByRef inputs As CostInputs, ByVal UseUPB As Boolean, ByRef MainFrmMain1 As CountryLookup.ProjectModel)
 
         ' Minor ticks per labelled step of the cost axis, as the cost-by-stage graph divides it
         Const Axis_Tick_Count As Integer = 10
@@ -233,7 +233,7 @@ Partial Module CostReports
 
             Try
 
-                TmpGraphChart.YLabel = mgrph.CUR.DES.ToString
+                TmpGraphChart.YLabel = inputs.CUR.DES.ToString
 
             Catch ex As Exception
                 TmpGraphChart.YLabel = "Tiempo (Días)"
@@ -326,12 +326,12 @@ Partial Module CostReports
             Dim AxisTxtOffset_Int As Integer = XOff + YAxisWidth + (TmpGraphChart.Xmax - TmpGraphChart.Xmin) * TmpGraphChart.XScale + 20
 
             DataSize = Yd.GetUpperBound(1)
-            Dim YGphd(DataSize) As Double
+            Dim seriesY(DataSize) As Double
             For j = 0 To 15
                 For i = 0 To DataSize
-                    YGphd(i) = Yd(j, i)
+                    seriesY(i) = Yd(j, i)
                 Next
-                GraphDrawing2.DrawDataSeries(gz, XOff + YAxisWidth + XShift_Int, YOff, Lines(j), TmpGraphChart, Xd, YGphd, DataSize, UnitConversions.LabelFont)
+                GraphDrawing2.DrawDataSeries(gz, XOff + YAxisWidth + XShift_Int, YOff, Lines(j), TmpGraphChart, Xd, seriesY, DataSize, UnitConversions.LabelFont)
             Next
 
             If UseUPB Then
@@ -366,12 +366,12 @@ Partial Module CostReports
     End Sub
 
 
-    Public Sub Draw_ExcavationCostTable(ByRef g As Object, ByRef mSTG As Integer, ByRef vvd As CostResult, ByRef mgrph As CostInputs, ByVal XScrn As Integer, ByVal YScrn As Integer,
+    Public Sub Draw_ExcavationCostTable(ByRef g As Object, ByRef mSTG As Integer, ByRef result As CostResult, ByRef inputs As CostInputs, ByVal XScrn As Integer, ByVal YScrn As Integer,
                                         ByRef cs As ProjectInfoHelper.ProjectInfo2)
 
         Dim CaptionStr As String = "Tabla.2: Costo y cantidad para etapa No. " & mSTG
         Dim Tbl(,) As String = Nothing
-        Cost_PrepareExcavationCostTable(Tbl, mSTG, vvd, mgrph, cs)
+        Cost_PrepareExcavationCostTable(Tbl, mSTG, result, inputs, cs)
         GraphDrawing2.DrawTable(g, XScrn, YScrn, Tbl, True, CaptionStr, 21)
 
     End Sub

@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Math
 
 Partial Friend Module CostReports
-    Public Sub Open_Default_GeneralCost(ByRef SWSO As CostInputs, _
+    Public Sub Open_Default_GeneralCost(ByRef inputs As CostInputs, _
                                        ByVal FileName As String, _
                                         ByRef Gnc As Currency, _
                                         ByRef iniFLD As Integer)
@@ -95,66 +95,19 @@ Partial Friend Module CostReports
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
         d1 = d1 + TEXT_LINE.Length + 1
-        SWSO.C_WALL.SP_INST = New Double(1) {}
+        inputs.C_WALL.SP_INST = New Double(1) {}
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SP_INST(0) = TEXT_LINE
+        inputs.C_WALL.SP_INST(0) = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SP_ST_D = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SP_INST(1) = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        SWSO.C_WALL.SHP_MAT = New Double(1) {}
-        SWSO.C_WALL.SHP_INST = New Double(1) {}
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SHP_MAT(0) = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SHP_INST(0) = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SHP_ST_D = TEXT_LINE
+        inputs.C_WALL.SP_ST_D = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
@@ -168,98 +121,10 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SHP_MAT(1) = TEXT_LINE
-
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SHP_INST(1) = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SCP_INST = New Double(1) {}
-        SWSO.C_WALL.SCP_INST(0) = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SCP_ST_D = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SCP_INST(1) = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SW_Trench_SOIL = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SW_ST_D = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SW_Trench_ROCK = TEXT_LINE
+        inputs.C_WALL.SP_INST(1) = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
@@ -275,14 +140,40 @@ Partial Friend Module CostReports
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
         d1 = d1 + TEXT_LINE.Length + 1
+        inputs.C_WALL.SHP_MAT = New Double(1) {}
+        inputs.C_WALL.SHP_INST = New Double(1) {}
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.grout_MAT = TEXT_LINE
+        inputs.C_WALL.SHP_MAT(0) = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.grout_INST = TEXT_LINE
+        inputs.C_WALL.SHP_INST(0) = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALL.SHP_ST_D = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALL.SHP_MAT(1) = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALL.SHP_INST(1) = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
@@ -299,18 +190,15 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.RC = New Double(2) {}
-        SWSO.C_TB.RC(1) = TEXT_LINE
-
+        inputs.C_WALL.SCP_INST = New Double(1) {}
+        inputs.C_WALL.SCP_INST(0) = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.ST_D = TEXT_LINE
-
+        inputs.C_WALL.SCP_ST_D = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -323,32 +211,10 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.RC(0) = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.RC(2) = TEXT_LINE
+        inputs.C_WALL.SCP_INST(1) = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -369,13 +235,13 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.SC = New Double(2) {}
+        inputs.C_WALL.SW_Trench_SOIL = TEXT_LINE
 
-        SWSO.C_TB.SC(0) = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.ST_D = TEXT_LINE
+        inputs.C_WALL.SW_ST_D = TEXT_LINE
+
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -389,31 +255,11 @@ Partial Friend Module CostReports
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.SC(1) = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.SC(2) = TEXT_LINE
+        inputs.C_WALL.SW_Trench_ROCK = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
@@ -431,12 +277,13 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.Strand_MAT = New Double(15) {}
-        SWSO.C_TB.Strand_MAT(0) = TEXT_LINE
+        inputs.C_TB.grout_MAT = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.grout_INST = TEXT_LINE
+
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -449,18 +296,21 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.Strand_MAT(1) = TEXT_LINE
+        inputs.C_TB.RC = New Double(2) {}
+        inputs.C_TB.RC(1) = TEXT_LINE
 
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.ST_D = TEXT_LINE
+
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -470,44 +320,6 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.Strand_MAT(2) = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_TB.Strand_MAT(3) = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -515,13 +327,8 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.RC(0) = TEXT_LINE
 
-        SWSO.C_STR.StrutRateA = TEXT_LINE
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_STR.INST = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -538,203 +345,10 @@ Partial Friend Module CostReports
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
-        SWSO.C_STR.StrutRateB = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_STR.INST = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_SLB.C_MAT = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_SLB.C_INST = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_SLB.R_MAT = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_SLB.R_INST = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_WALE.WaleRateA = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_WALE.INST = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        SWSO.C_WALE.WaleRateB = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_EXC.B_M = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_EXC.B_L = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_EXC.C_M = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_EXC.C_L = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-        SWSO.C_EXC.S_L = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_EXC.ST_D = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
-        SWSO.C_EXC.R_L = TEXT_LINE
+        inputs.C_TB.RC(2) = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -755,8 +369,243 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.SC = New Double(2) {}
 
-        SWSO.C_EXC.H_E = TEXT_LINE
+        inputs.C_TB.SC(0) = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.ST_D = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.SC(1) = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.SC(2) = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.Strand_MAT = New Double(15) {}
+        inputs.C_TB.Strand_MAT(0) = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.Strand_MAT(1) = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.Strand_MAT(2) = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_TB.Strand_MAT(3) = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_STR.StrutRateA = TEXT_LINE
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_STR.INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_STR.StrutRateB = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_STR.INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_SLB.C_MAT = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_SLB.C_INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_SLB.R_MAT = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_SLB.R_INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -775,33 +624,12 @@ Partial Friend Module CostReports
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
-        SWSO.C_WTR.Wells_MAT = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WTR.Wells_INST = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WTR.Wells_ST_D = TEXT_LINE
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALE.WaleRateA = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
-
-        d1 = d1 + TEXT_LINE.Length + 1
-        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
-        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WTR.Pumps_INST = TEXT_LINE
+        inputs.C_WALE.INST = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -818,11 +646,11 @@ Partial Friend Module CostReports
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
-        SWSO.C_WALL.SP_Lagging_M = TEXT_LINE
+
+        inputs.C_WALE.WaleRateB = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SP_Lagging_I = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -835,16 +663,78 @@ Partial Friend Module CostReports
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-
-
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SW_Tremie_MAT = TEXT_LINE
+
+        inputs.C_EXC.B_M = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
-        SWSO.C_WALL.SW_Tremie_INST = TEXT_LINE
+        inputs.C_EXC.B_L = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_EXC.C_M = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_EXC.C_L = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_EXC.S_L = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_EXC.ST_D = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
+        inputs.C_EXC.R_L = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -866,7 +756,117 @@ Partial Friend Module CostReports
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
 
-        SWSO.C_TB.Header = TEXT_LINE
+        inputs.C_EXC.H_E = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_WTR.Wells_MAT = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WTR.Wells_INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WTR.Wells_ST_D = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WTR.Pumps_INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_WALL.SP_Lagging_M = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALL.SP_Lagging_I = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALL.SW_Tremie_MAT = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        inputs.C_WALL.SW_Tremie_INST = TEXT_LINE
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(vbCrLf, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+
+        d1 = d1 + TEXT_LINE.Length + 1
+        d2 = TEXT_LINES.IndexOf(TextBreak, d1)
+        TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
+
+        inputs.C_TB.Header = TEXT_LINE
         d1 = d1 + TEXT_LINE.Length + 1
         d2 = TEXT_LINES.IndexOf(TextBreak, d1)
         TEXT_LINE = TEXT_LINES.Substring(d1, d2 - d1)
@@ -880,12 +880,12 @@ Partial Friend Module CostReports
         Try
 
             TEXT_LINE = UnitConversions.GetTextToCharNew(TEXT_LINES, d1, ChrW(BinaryResources.GetInt(24)))
-            SWSO.UnitSystem = TEXT_LINE
+            inputs.UnitSystem = TEXT_LINE
         Catch ex As Exception
 
         End Try
 
-        SWSO.UnitSystem = Max(SWSO.UnitSystem, 1)
+        inputs.UnitSystem = Max(inputs.UnitSystem, 1)
 
 PROC_EXITXX:
         Try

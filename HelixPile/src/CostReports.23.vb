@@ -122,18 +122,18 @@ Partial Module CostReports
         ReDim Preserve tbl(5, j)
     End Sub
 
-    Public Sub Draw_DewateringCostTable(ByRef gfx As Object, ByRef DwrgPt_Name As Integer, ByRef Dwtrng As CostReports.CostResult, ByRef btm As StageListHelpers.StageSettings, ByRef unt As CostReports.CostInputs, ByVal X As Integer, ByVal Y As Integer, ByRef dw As ProjectInfoHelper.ProjectInfo2)
+    Public Sub Draw_DewateringCostTable(ByRef gfx As Object, ByRef DwrgPt_Name As Integer, ByRef result As CostReports.CostResult, ByRef btm As StageListHelpers.StageSettings, ByRef unt As CostReports.CostInputs, ByVal X As Integer, ByVal Y As Integer, ByRef dw As ProjectInfoHelper.ProjectInfo2)
 
         Dim tbl_name(4) As String
         tbl_name(0) = "dewater_cost_"
         tbl_name(1) = DwrgPt_Name
         tbl_name(2) = "_table.png"
-        tbl_name(3) = Dwtrng.Factor107
+        tbl_name(3) = result.Factor107
         tbl_name(4) = ".dxf"
         Dim tbl(,) As String
         Dim tbl_file As String
         tbl_file = String.Concat(tbl_name)
-        CostReports.Cost_PrepareDewaterCostTable(tbl, DwrgPt_Name, Dwtrng, unt, dw)
+        CostReports.Cost_PrepareDewaterCostTable(tbl, DwrgPt_Name, result, unt, dw)
         GraphDrawing2.DrawTable(gfx, X, Y, tbl, True, tbl_file, BinaryResources.GetInt(21))
     End Sub
     Public Sub Cost_PrepareDewaterCostTable(ByRef tbl(,) As String, ByRef tbl_items As Integer, ByRef dwtCst As CostReports.CostResult, ByRef td As CostReports.CostInputs, ByRef dw As ProjectInfoHelper.ProjectInfo2)
@@ -206,9 +206,9 @@ Partial Module CostReports
 
         'find slopes for each stage and starting, ending dates
         For i = 0 To n
-            tmp_dates(i * 2) = CType(stgs.Item(i).Stage_StartDate.ToOADate - start_date.ToOADate, Double)
+            tmp_dates(i * 2) = stgs.Item(i).Stage_StartDate.ToOADate - start_date.ToOADate
             sd(i) = tmp_dates(i * 2)
-            tmp_dates(i * 2 + 1) = CType(stgs.Item(i).Stage_EndDate.ToOADate - start_date.ToOADate, Double)
+            tmp_dates(i * 2 + 1) = stgs.Item(i).Stage_EndDate.ToOADate - start_date.ToOADate
             ed(i) = tmp_dates(i * 2 + 1)
             stg_cost(i) = gph_y0_ary(i + 1) - gph_y0_ary(i)
 

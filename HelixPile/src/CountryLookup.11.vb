@@ -315,9 +315,9 @@ Partial Friend Module CountryLookup
                 Dim Water_Depth = DesignSections(0).Water().Height
                 Dim AddNewBoreValues As Boolean = False
                 If ASKIM Then
-                    Dim RESDB = MsgBox(MSG, CType(BinaryResources.GetInt(15), MsgBoxStyle), "IMPORT CPT DATA TO MATERIAL")
+                    Dim answer = MsgBox(MSG, CType(BinaryResources.GetInt(15), MsgBoxStyle), "IMPORT CPT DATA TO MATERIAL")
 
-                    If RESDB = BinaryResources.GetInt(ConfirmReplaceOption) Then
+                    If answer = BinaryResources.GetInt(ConfirmReplaceOption) Then
                         AddNewBoreValues = True
                     End If
                 Else

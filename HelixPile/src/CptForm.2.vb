@@ -35,9 +35,9 @@ Partial Public Class CptForm
                 End If
 
                 Dim I As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex
-                Dim MWA As New SoilProfiling.SoilProfile
+                Dim profile As New SoilProfiling.SoilProfile
 
-                MWA.SplitFactorA = Me.FirstTextBox.Text
+                profile.SplitFactorA = Me.FirstTextBox.Text
                 Dim tmOutputMsg2 = "要不要也把土層參數寫入BoringData之中? "
 
                 Dim NewBoring As New BoringHelpers.Boring(False, False)
@@ -50,7 +50,7 @@ Partial Public Class CptForm
                     CountryLookup.Project3D.Borings.Add(OriginBoring)
                 End If
                 CountryLookup.Project3D.Borings(I).CopyTo(NewBoring, False, True)
-                MWA.SetSoilTypesAndBoring(LimitValue, CountryLookup.Project3D.Sleeves, _cptRecords(Me.BoringList.SelectedIndex), NewBoring, WL, CountryLookup.Project3D.GeneralInfo, Me.AutoSaveCheck.Checked, consolidated)
+                profile.SetSoilTypesAndBoring(LimitValue, CountryLookup.Project3D.Sleeves, _cptRecords(Me.BoringList.SelectedIndex), NewBoring, WL, CountryLookup.Project3D.GeneralInfo, Me.AutoSaveCheck.Checked, consolidated)
 
                 If MsgBox(tmOutputMsg2, MsgBoxStyle.YesNo, "BoringData") = MsgBoxResult.Yes Then
                     CountryLookup.Project3D.Borings.Add(NewBoring)

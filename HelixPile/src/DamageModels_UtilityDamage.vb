@@ -169,12 +169,12 @@ Partial Module DamageModels
             P3.MyColor = System.Drawing.Color.Red
 
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         Public Sub SetDefaultWSP(ByRef U As ProjectInfoHelper.ProjectInfo2)
@@ -200,12 +200,12 @@ Partial Module DamageModels
             P3.Category = 3
             P3.MyColor = System.Drawing.Color.Red
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         Public Sub SetDefaultCIP(ByRef U As ProjectInfoHelper.ProjectInfo2)
@@ -231,12 +231,12 @@ Partial Module DamageModels
             P3.Category = 3
             P3.MyColor = System.Drawing.Color.Red
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         Public Sub SetDefaultRCP(ByRef U As ProjectInfoHelper.ProjectInfo2)
@@ -270,12 +270,12 @@ Partial Module DamageModels
             P3.Category = 3
             P3.MyColor = System.Drawing.Color.Red
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         Public Sub SetDefaultTCP(ByRef U As ProjectInfoHelper.ProjectInfo2)
@@ -309,12 +309,12 @@ Partial Module DamageModels
             P3.Category = 3
             P3.MyColor = System.Drawing.Color.Red
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         Public Sub SetDefaultVCP(ByRef U As ProjectInfoHelper.ProjectInfo2)
@@ -348,12 +348,12 @@ Partial Module DamageModels
             P3.Category = 3
             P3.MyColor = System.Drawing.Color.Red
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         Public Sub SetDefaultDIP(ByRef U As ProjectInfoHelper.ProjectInfo2)
@@ -387,12 +387,12 @@ Partial Module DamageModels
             P3.Category = 3
             P3.MyColor = System.Drawing.Color.Red
 
-            Dim PRG As New DamageProfile
-            PRG.Categories.Add(P1)
-            PRG.Categories.Add(P2)
-            PRG.Categories.Add(P3)
+            Dim profile As New DamageProfile
+            profile.Categories.Add(P1)
+            profile.Categories.Add(P2)
+            profile.Categories.Add(P3)
 
-            Profiles.Add(PRG)
+            Profiles.Add(profile)
 
         End Sub
         ''' <summary>
@@ -463,9 +463,9 @@ Partial Module DamageModels
 
             Dim I As Integer = 0
             If Not L Is Nothing Then
-                For Each grr As DamageClassification In L
+                For Each item As DamageClassification In L
                     I += 1
-                    grr.WriteToXML(w, I)
+                    item.WriteToXML(w, I)
                 Next
             End If
             w.WriteEndElement()
@@ -497,9 +497,9 @@ Partial Module DamageModels
 
 
             Dim I As Integer = -1
-            For Each grr As DamageProfile In Profiles
+            For Each item As DamageProfile In Profiles
                 I += 1
-                grr.WriteToXML(w, I)
+                item.WriteToXML(w, I)
             Next
             w.WriteEndElement()
 
@@ -570,9 +570,9 @@ Partial Module DamageModels
             w.WriteElementString("TAG", TAG)
             w.WriteElementString("BelowDepth", Value)
             Dim I As Integer = -1
-            For Each grr As DamageProfileSet In Categories
+            For Each item As DamageProfileSet In Categories
                 I += 1
-                grr.WriteToXML(w, I)
+                item.WriteToXML(w, I)
             Next
             w.WriteEndElement()
 

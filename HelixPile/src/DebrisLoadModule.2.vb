@@ -29,7 +29,7 @@ Partial Module DebrisLoadModule
             Dim VwpC As String
             Dim cDCs As Double
             Dim Cwp() As Double
-            Dim nts As Double
+            Dim wallFactor As Double
             Dim nx0 As Double
             Dim xRnd() As Double
             Dim ccx As Double
@@ -41,10 +41,10 @@ Partial Module DebrisLoadModule
             isPoint = -1
             'Results for Water (flood) - not for buoncy or tension or soil strains
             stg_i_Water_Settings_As_Coastal = stage.FloodSettings.IsCoastal()
-            nts = scc.ReturnFloodWallFactor(stg_i_Water_Settings_As_Coastal, True)
-            If IsStructuralElement Then nts *= BinaryResources.GetDouble(9) / Lattice_Area
+            wallFactor = scc.ReturnFloodWallFactor(stg_i_Water_Settings_As_Coastal, True)
+            If IsStructuralElement Then wallFactor *= BinaryResources.GetDouble(9) / Lattice_Area
             'Lattice************************************************************************
-            If ForBuoncyCalculations Then nts = BinaryResources.GetDouble(9)
+            If ForBuoncyCalculations Then wallFactor = BinaryResources.GetDouble(9)
             Select Case stage.FloodSettings.WallSideMode
                 Case 0
                     If stage.DR_Side <> 0 Then isPoint = stage.DR_Side
@@ -127,7 +127,7 @@ Partial Module DebrisLoadModule
             End If
             zn = Vwp2
             ReDim xRnd(VelocityD)
-            nx0 = nts
+            nx0 = wallFactor
             Select Case zn
                 Case Is > BinaryResources.GetDouble(8)
                     rep.Add_SimpleEqual("H2", "", Math.Round(zn, BinaryResources.GetInt(2)), i_St.ProjectInfo.pan & TextDecoder.Decode("", 58604))
@@ -160,24 +160,24 @@ Partial Module DebrisLoadModule
                 Else
                     rep.Add_SimpleText(TextDecoder.Decode("", 62035))
                     rep.Add_TwoParameterAdd(TextDecoder.Decode("", 62545), TextDecoder.Decode("", 58032), TextDecoder.Decode("", 60897), TextDecoder.Decode("", 58580), TextDecoder.Decode("", 62513), TextDecoder.Decode("", 59123), TextDecoder.Decode("", 59254), "")
-                    rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(nts, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
+                    rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(wallFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
                     rep.Add_SimpleEqual(TextDecoder.Decode("", 62750), TextDecoder.Decode("", 59123), Math.Round(nx0, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62446))
                     rep.Add_SimpleText(TextDecoder.Decode("", 57383))
                     For xy As Integer = 0 To CInt(VelocityD)
                         If rc.RES.EL(xy) <= rc_rn And rc.RES.EL(xy) >= hw2 Then
-                            rc.WaveLoad(xy, stg_i) += (wpRasized2(xy) * nts) + (xRnd(xy) * nx0)
+                            rc.WaveLoad(xy, stg_i) += (wpRasized2(xy) * wallFactor) + (xRnd(xy) * nx0)
                         End If
                     Next
                     Exit Sub
                 End If
                 rep.Add_SimpleText(TextDecoder.Decode("", 59975))
                 rep.Add_TwoParameterAdd(TextDecoder.Decode("", 62545), TextDecoder.Decode("", 59038), TextDecoder.Decode("", 60897), TextDecoder.Decode("", 58580), TextDecoder.Decode("", 62513), TextDecoder.Decode("", 59123), TextDecoder.Decode("", 59254), "")
-                rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(nts, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
+                rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(wallFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
                 rep.Add_SimpleEqual(TextDecoder.Decode("", 62750), TextDecoder.Decode("", 59123), Math.Round(nx0, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62446))
                 rep.Add_SimpleText(TextDecoder.Decode("", 57383))
                 For pp As Integer = 0 To CInt(VelocityD)
                     If rc.RES.EL(pp) <= rc_rn And rc.RES.EL(pp) >= hw2 Then
-                        rc.LoadZ(pp, stg_i) += (wpRasized2(pp) * nts) + (xRnd(pp) * nx0)
+                        rc.LoadZ(pp, stg_i) += (wpRasized2(pp) * wallFactor) + (xRnd(pp) * nx0)
                     End If
                 Next
                 Exit Sub
@@ -189,25 +189,25 @@ Partial Module DebrisLoadModule
             Else
                 rep.Add_SimpleText(TextDecoder.Decode("", 59505))
                 rep.Add_TwoParameterAdd(TextDecoder.Decode("", 62545), TextDecoder.Decode("", 58774), TextDecoder.Decode("", 58297), TextDecoder.Decode("", 58580), TextDecoder.Decode("", 62513), TextDecoder.Decode("", 59123), TextDecoder.Decode("", 59254), "")
-                rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(nts, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
+                rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(wallFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
                 rep.Add_SimpleEqual(TextDecoder.Decode("", 62750), TextDecoder.Decode("", 59123), Math.Round(nx0, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62446))
                 rep.Add_SimpleText(TextDecoder.Decode("", 57383))
                 For bh As Integer = 0 To CInt(VelocityD)
                     If rc.RES.EL(bh) <= rc_rn And rc.RES.EL(bh) >= hw2 Then
-                        rc.WaveAa(bh, stg_i) = (wpRasized2(bh) * nts) + (xRnd(bh) * nx0)
+                        rc.WaveAa(bh, stg_i) = (wpRasized2(bh) * wallFactor) + (xRnd(bh) * nx0)
                     End If
                 Next
                 Exit Sub
             End If
             rep.Add_SimpleText(TextDecoder.Decode("", 59041))
             rep.Add_TwoParameterAdd(TextDecoder.Decode("", 62545), TextDecoder.Decode("", 59663), TextDecoder.Decode("", 58297), TextDecoder.Decode("", 58580), TextDecoder.Decode("", 62513), TextDecoder.Decode("", 59123), TextDecoder.Decode("", 59254), "")
-            rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(nts, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
-            rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(nts, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58636))
+            rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(wallFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62484))
+            rep.Add_SimpleEqual(TextDecoder.Decode("", 61554), "", Math.Round(wallFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58636))
             rep.Add_SimpleEqual(TextDecoder.Decode("", 62750), TextDecoder.Decode("", 59123), Math.Round(nx0, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62446))
             rep.Add_SimpleText(TextDecoder.Decode("", 57383))
             For px As Integer = 0 To CInt(VelocityD)
                 If rc.RES.EL(px) <= rc_rn And rc.RES.EL(px) >= hw2 Then
-                    rc.SeismicAb(px, stg_i) = (wpRasized2(px) * nts) + (xRnd(px) * nx0)
+                    rc.SeismicAb(px, stg_i) = (wpRasized2(px) * wallFactor) + (xRnd(px) * nx0)
                 End If
             Next
 

@@ -69,40 +69,40 @@ Partial Friend Module DebrisLoadModule
         Public Shared Function CMRI(ByRef Riskcategory As Integer, ByVal LocationTyppe As Integer) As Double
             If Riskcategory = 0 Then Return 0.9
 
-            Dim Lmtlp As New List(Of Double)
+            Dim multipliers As New List(Of Double)
 
             Select Case LocationTyppe
                 Case 0  'Open Coast
-                    Lmtlp.Add(0.9)
-                    Lmtlp.Add(1.34)
-                    Lmtlp.Add(3.44)
-                    Lmtlp.Add(2.52)
+                    multipliers.Add(0.9)
+                    multipliers.Add(1.34)
+                    multipliers.Add(3.44)
+                    multipliers.Add(2.52)
 
                 Case 1  'Open Coast Barred
 
-                    Lmtlp.Add(0.9)
-                    Lmtlp.Add(0.74)
-                    Lmtlp.Add(1.34)
-                    Lmtlp.Add(0.85)
+                    multipliers.Add(0.9)
+                    multipliers.Add(0.74)
+                    multipliers.Add(1.34)
+                    multipliers.Add(0.85)
 
                 Case 2 'Columbia River barred
 
-                    Lmtlp.Add(0.9)
-                    Lmtlp.Add(1.65)
-                    Lmtlp.Add(0.84)
-                    Lmtlp.Add(0.74)
+                    multipliers.Add(0.9)
+                    multipliers.Add(1.65)
+                    multipliers.Add(0.84)
+                    multipliers.Add(0.74)
 
                 Case 3 'Missisipi
 
-                    Lmtlp.Add(0.9)
-                    Lmtlp.Add(1.34)
-                    Lmtlp.Add(3.44)
-                    Lmtlp.Add(2.52)
+                    multipliers.Add(0.9)
+                    multipliers.Add(1.34)
+                    multipliers.Add(3.44)
+                    multipliers.Add(2.52)
 
                 Case Else
                     Return 0.9
             End Select
-            Return Lmtlp(Riskcategory)
+            Return multipliers(Riskcategory)
         End Function
 
         Public Shared Function DesignStillwaterFloodDepth(ByRef SWEL_mri As Double, ByRef Zdatum As Double, ByRef DSLR As Double) As Double

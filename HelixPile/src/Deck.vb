@@ -111,9 +111,9 @@ Public Class Deck
             currentSpanLength = spans(ispan).EndPosition - spans(ispan).StartPosition
             If currentSpanLength > 0.0 Then
                 For incell = 0 To 21
-                    Dim GPP As pointLornetia
-                    GPP = getxyFromLi(spans(ispan).StartPosition + currentSpanLength * incell / 21)
-                    spans(ispan).DefineDrawPoint(GPP.X, GPP.Y, GPP.Z, GPP.Length, GPP.RotationZ)
+                    Dim drawPoint As pointLornetia
+                    drawPoint = getxyFromLi(spans(ispan).StartPosition + currentSpanLength * incell / 21)
+                    spans(ispan).DefineDrawPoint(drawPoint.X, drawPoint.Y, drawPoint.Z, drawPoint.Length, drawPoint.RotationZ)
                 Next
             End If
         Next
@@ -156,9 +156,9 @@ Public Class Deck
             currentSpanLength = spans(ispan).EndPosition - spans(ispan).StartPosition
             'Node data coming from new sections
             For Incell = 0 To meshCount
-                Dim GPP As pointLornetia
-                GPP = getxyFromLi(spans(ispan).StartPosition + currentSpanLength * Incell / meshCount)
-                spans(ispan).addNodeStick(nodeid, GPP.X, GPP.Y, GPP.Z, GPP.Length, GPP.RotationZ)
+                Dim drawPoint As pointLornetia
+                drawPoint = getxyFromLi(spans(ispan).StartPosition + currentSpanLength * Incell / meshCount)
+                spans(ispan).addNodeStick(nodeid, drawPoint.X, drawPoint.Y, drawPoint.Z, drawPoint.Length, drawPoint.RotationZ)
             Next
         Next
 

@@ -473,10 +473,10 @@ Module PathDetection
         Else
             Dim minX As Integer = -1
             For i = BinaryResources.GetInt(1) To fom.Count - BinaryResources.GetInt(0)
-                Dim ysf As Integer = -1
-                ysf = DetectFootingPilePixel(fom(i).Piles, PX, PY, ch)
-                If ysf >= BinaryResources.GetInt(1) Then
-                    indexPile = ysf
+                Dim detectedPile As Integer = -1
+                detectedPile = DetectFootingPilePixel(fom(i).Piles, PX, PY, ch)
+                If detectedPile >= BinaryResources.GetInt(1) Then
+                    indexPile = detectedPile
                     minX = i
                     Return minX
                 End If

@@ -633,10 +633,10 @@ Partial Public Class DxLinkWrapperClass
                 rev = Not rev
             Next
             If fl_renderFrames Then
-                Dim crct As New ObbeNia.sCircleType(New ObbeNia.sVertexType(insPt.x + wt.ReferencePoint.x, insPt.y + wt.ReferencePoint.y, 0), wt.Dimension.y / 170) With {
+                Dim circle As New ObbeNia.sCircleType(New ObbeNia.sVertexType(insPt.x + wt.ReferencePoint.x, insPt.y + wt.ReferencePoint.y, 0), wt.Dimension.y / 170) With {
                     .color = ObbeNia.sColors.White
                 }
-                sb.addEntity(crct, False)
+                sb.addEntity(circle, False)
             End If
         End Function
 
@@ -653,13 +653,13 @@ Partial Public Class DxLinkWrapperClass
             Return sbReturn
         End Function
 
-        Public Shared Function RenderWallSection(ByRef ws As WallSectionDx, ByRef insPttt As ObbeNia.sVertexType, isAlternate As Boolean, fl_renderFrames As Boolean) As ObbeNia.sSimpleBlock
+        Public Shared Function RenderWallSection(ByRef ws As WallSectionDx, ByRef insPt As ObbeNia.sVertexType, isAlternate As Boolean, fl_renderFrames As Boolean) As ObbeNia.sSimpleBlock
             Dim hSimpleBlock As New ObbeNia.sSimpleBlock("WALL_SECTION", "TEXT")
             If Not ws Is Nothing Then
                 For counter As Integer = 0 To ws.WallItems.Count - 1
                     Dim wi As DeepExLink.WallSectionItemDx = ws.WallItems(counter)
                     Dim wt As DeepExLink.WallTemplateDx = wi.GetTemplate
-                    Dim insP As New ObbeNia.sVertexType(insPttt.x + wi.Transform.Position.x, insPttt.y + wi.Transform.Position.y, insPttt.z + wi.Transform.Position.z)
+                    Dim insP As New ObbeNia.sVertexType(insPt.x + wi.Transform.Position.x, insPt.y + wi.Transform.Position.y, insPt.z + wi.Transform.Position.z)
                     RenderWallTemplate(hSimpleBlock, wt, insP, isAlternate, fl_renderFrames)
                 Next
             End If
@@ -1081,13 +1081,13 @@ Partial Public Class DxLinkWrapperClass
             Return sbReturn
         End Function
 
-        Public Shared Function RenderWallSectionVertical(ByRef ws As WallSectionDx, ByRef insPttt As ObbeNia.sVertexType, isAlternate As Boolean, fl_renderFrames As Boolean, ByRef tempL As Double, ByRef rectCUTS As List(Of Object)) As ObbeNia.sSimpleBlock
+        Public Shared Function RenderWallSectionVertical(ByRef ws As WallSectionDx, ByRef insPt As ObbeNia.sVertexType, isAlternate As Boolean, fl_renderFrames As Boolean, ByRef tempL As Double, ByRef rectCUTS As List(Of Object)) As ObbeNia.sSimpleBlock
             Dim hSimpleBlock As New ObbeNia.sSimpleBlock("WALL_SECTION_VERTICAL", "WALL_TEMPLATE")
             If Not ws Is Nothing Then
                 For counter As Integer = 0 To ws.WallItems.Count - 1
                     Dim wi As DeepExLink.WallSectionItemDx = ws.WallItems(counter)
                     Dim wt As DeepExLink.WallTemplateDx = wi.GetTemplate
-                    Dim insP As New ObbeNia.sVertexType(insPttt.x + wi.Transform.Position.x, insPttt.y + wi.Transform.Position.y, insPttt.z + wi.Transform.Position.z)
+                    Dim insP As New ObbeNia.sVertexType(insPt.x + wi.Transform.Position.x, insPt.y + wi.Transform.Position.y, insPt.z + wi.Transform.Position.z)
                     RenderWallTemplateVertical(hSimpleBlock, wt, insP, isAlternate, fl_renderFrames, tempL, rectCUTS)
                 Next
             End If

@@ -75,10 +75,10 @@ Partial Module EarthPressure
         'Define Name for the Table
         Call GraphDrawing2.DrawTableGR(G_Point, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1), jj, BinaryResources.GetInt(0), X, Y, Aa_Tab_STR, BinaryResources.GetInt(0) <> 0, LineName, BinaryResources.GetInt(DefaultUnitWeight), BinaryResources.GetInt(316), Font1, Font2, BinaryResources.GetInt(1) <> 0)
 
-        Dim AAAA As New SolidBrush(Color.Black)
-        Dim BBBB As New Font("Consolas", BinaryResources.GetFloat(StepFourteen), CType(BinaryResources.GetInt(1), FontStyle))
+        Dim blackBrush As New SolidBrush(Color.Black)
+        Dim noteFont As New Font("Consolas", BinaryResources.GetFloat(StepFourteen), CType(BinaryResources.GetInt(1), FontStyle))
         LineName = "Each table with statistical values is from the same column"
-        G_Point.DrawString(LineName, BBBB, AAAA, X, Y + (Dimmax + BinaryResources.GetInt(2)) * BinaryResources.GetInt(42))
+        G_Point.DrawString(LineName, noteFont, blackBrush, X, Y + (Dimmax + BinaryResources.GetInt(2)) * BinaryResources.GetInt(42))
 
     End Sub
     Public Sub ModifyUnits_Soil(ByRef Soil As SoilLayer2, ByVal Me_CurrentUnitSystem As UnitConversions.UnitConversion, ByVal DoRounding As Boolean)

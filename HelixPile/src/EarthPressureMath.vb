@@ -1,7 +1,7 @@
 Module EarthPressureMath
     Public Class EarthPressureCoefficients
 
-        Public Shared Function ComputePullout(ByRef frictionAngle As Double, ByRef width As Double, ByRef stage As StageListHelpers.StageSettings, ByRef frictionPercent As Double, ByRef inRadians As Boolean, ByRef surcharge As Double, ByRef cohesion As Double, ByRef method As Integer, Optional angle As Double = 1.5707963267948966) As Double
+        Public Shared Function ComputePullout(ByRef frictionAngle As Double, ByRef width As Double, ByRef stage As StageListHelpers.StageSettings, ByRef frictionPercent As Double, ByRef inRadians As Boolean, ByRef surcharge As Double, ByRef cohesion As Double, ByRef method As Integer, Optional angle As Double = Math.PI / 2) As Double
             Dim phiRad As Double = frictionAngle
             If inRadians = False Then
                 phiRad = GeometryHelpers.ToRadians(phiRad)

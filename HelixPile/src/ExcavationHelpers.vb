@@ -967,12 +967,12 @@ Module ExcavationHelpers
 
             For Each conn In ST1.MyConnect
                 If conn.TargetType = 34 Then
-                    Dim ScceS As SupportElements.SupportElement = SupportGroupUtils.SupportGroup.ReturnSupportElementFromTag(FT.Excavations, conn.TargetTag)
-                    If ScceS IsNot Nothing Then
-                        If ScceS.Type = 15 Then
-                            If ScceS.IsActive(istage) = True Then
+                    Dim targetElement As SupportElements.SupportElement = SupportGroupUtils.SupportGroup.ReturnSupportElementFromTag(FT.Excavations, conn.TargetTag)
+                    If targetElement IsNot Nothing Then
+                        If targetElement.Type = 15 Then
+                            If targetElement.IsActive(istage) = True Then
                                 Dim Node1d As NodeTools.Node = New NodeTools.Node(True)
-                                If GeometryHelpers.FindProjectionPointToLine(sNodeA, eNodeA, ScceS.StartNode, Node1d) = True Then
+                                If GeometryHelpers.FindProjectionPointToLine(sNodeA, eNodeA, targetElement.StartNode, Node1d) = True Then
                                     Dim ln1 As Double = GeometryHelpers.Node_DistancePlan(sNodeA, eNodeA)
                                     Dim DisplacKs As Double = GeometryHelpers.Node_DistancePlan(sNodeA, Node1d) * StrutLength / ln1
                                     RightSide.Add(DisplacKs)
@@ -1029,10 +1029,10 @@ Module ExcavationHelpers
                 W2.WaleIndex = WaleIndex
             End Sub
             Public Sub SwitchValuesWith(ByRef other As WaleLoadEntry)
-                Dim nsss As New WaleLoadEntry
-                Me.CopyTo(nsss)
+                Dim savedEntry As New WaleLoadEntry
+                Me.CopyTo(savedEntry)
                 other.CopyTo(Me)
-                nsss.CopyTo(other)
+                savedEntry.CopyTo(other)
             End Sub
         End Class
 

@@ -46,38 +46,38 @@ Public Class FElinearloadSoil3D
         Dim y As Double
         Dim z As Double
 
-        Dim LNL As New List(Of FEnode3D)
+        Dim nodeCopies As New List(Of FEnode3D)
         For i = 0 To nodelist.Count - 1
-            LNL.Add(New FEnode3D(nodelist(i).id, nodelist(i).x, nodelist(i).y, nodelist(i).z, nodelist(i).Ndof))
+            nodeCopies.Add(New FEnode3D(nodelist(i).id, nodelist(i).x, nodelist(i).y, nodelist(i).z, nodelist(i).Ndof))
         Next
-        For p = 1 To LNL.Count - 1
-            d = Math.Sqrt((LNL(p).y - yo) ^ 2 + (LNL(p).x - xo) ^ 2 + (LNL(p).z - zo) ^ 2)
+        For p = 1 To nodeCopies.Count - 1
+            d = Math.Sqrt((nodeCopies(p).y - yo) ^ 2 + (nodeCopies(p).x - xo) ^ 2 + (nodeCopies(p).z - zo) ^ 2)
             If Not keepIds Then
-                id = LNL(p).id
+                id = nodeCopies(p).id
             End If
-            x = LNL(p).x
-            y = LNL(p).y
-            z = LNL(p).z
+            x = nodeCopies(p).x
+            y = nodeCopies(p).y
+            z = nodeCopies(p).z
             For k = p - 1 To 0 Step -1
-                If Math.Sqrt((LNL(k).y - yo) ^ 2 + (LNL(k).x - xo) ^ 2 + (LNL(k).z - zo) ^ 2) > d Then
-                    LNL(k + 1).y = LNL(k).y
+                If Math.Sqrt((nodeCopies(k).y - yo) ^ 2 + (nodeCopies(k).x - xo) ^ 2 + (nodeCopies(k).z - zo) ^ 2) > d Then
+                    nodeCopies(k + 1).y = nodeCopies(k).y
                     If Not keepIds Then
-                        LNL(k + 1).id = LNL(k).id
+                        nodeCopies(k + 1).id = nodeCopies(k).id
                     End If
-                    LNL(k + 1).x = LNL(k).x
-                    LNL(k + 1).z = LNL(k).z
+                    nodeCopies(k + 1).x = nodeCopies(k).x
+                    nodeCopies(k + 1).z = nodeCopies(k).z
                 Else
                     Exit For
                 End If
             Next
-            LNL(k + 1).y = y
-            LNL(k + 1).x = x
-            LNL(k + 1).z = z
+            nodeCopies(k + 1).y = y
+            nodeCopies(k + 1).x = x
+            nodeCopies(k + 1).z = z
             If Not keepIds Then
-                LNL(k + 1).id = id
+                nodeCopies(k + 1).id = id
             End If
         Next
-        nodelist = LNL
+        nodelist = nodeCopies
     End Sub
    Sub adjustLeq()
         If LoadNodes.Count >= 2 Then

@@ -76,8 +76,8 @@ Public Class FEtrack3D
 
 
     Public Sub calcLocalCoordinates(ByRef xlocal() As Double, ByRef ylocal() As Double, ByRef zlocal() As Double, x1 As Double, y1 As Double, z1 As Double, x2 As Double, y2 As Double, z2 As Double)
-        Dim lulu As Double = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2 + (z2 - z1) ^ 2)
-        xlocal = {(x2 - x1) / lulu, (y2 - y1) / lulu, (z2 - z1) / lulu}
+        Dim elementLength As Double = Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2 + (z2 - z1) ^ 2)
+        xlocal = {(x2 - x1) / elementLength, (y2 - y1) / elementLength, (z2 - z1) / elementLength}
         'z-axis as global Z with the condition Y is vertical and down.. X horizontal
 
         Dim zseed(2) As Double
@@ -89,15 +89,15 @@ Public Class FEtrack3D
     End Sub
 
     Public Function calculateTop() As Double
-        Dim lulu As Double
+        Dim strataDepth As Double
         For i = 0 To BallastStrata.Count - 1
-            lulu += BallastStrata(i).H
+            strataDepth += BallastStrata(i).H
         Next
 
         Dim zout As Integer = BinaryResources.GetInt(4534)
         For i = 0 To z.Count - 1
 
-            zout = CInt(Math.Max(zout, z(i) + lulu))
+            zout = CInt(Math.Max(zout, z(i) + strataDepth))
         Next
 
         Return zout
