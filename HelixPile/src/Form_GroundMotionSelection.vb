@@ -67,10 +67,10 @@ Public Class Form_GroundMotionSelection
 
     Private Sub Combo_PgaInterval_SelectedIndexChanged(sender As Object, e As EventArgs) Handles IntervalCombo.SelectedIndexChanged
         If myGMselectionLocal.SelectionCompleted Then
-            Dim ura = myGMselectionLocal.PgaIntervals(Me.IntervalCombo.SelectedIndex)
+            Dim pgaInterval = myGMselectionLocal.PgaIntervals(Me.IntervalCombo.SelectedIndex)
             Me.MotionChart.Series.Clear()
-            myGMselectionLocal.responseSpectrum.chartPlot(Me.MotionChart, ura, "Response Spectrum", False, Color.Black)
-            myGMselectionLocal.PgaIntervals(Me.IntervalCombo.SelectedIndex) = ura
+            myGMselectionLocal.responseSpectrum.chartPlot(Me.MotionChart, pgaInterval, "Response Spectrum", False, Color.Black)
+            myGMselectionLocal.PgaIntervals(Me.IntervalCombo.SelectedIndex) = pgaInterval
             myGMselectionLocal.GMbuckets(Me.IntervalCombo.SelectedIndex).PlotInChart(Me.MotionChart)
         End If
 

@@ -3,7 +3,7 @@ Imports System.Reflection
 Module FoundationModels
     Public Function ShallowFoundationModel(ByVal Z, ByVal Y, ByVal X1, ByVal X2, ByVal X3, ByVal Modules, ByRef coreAtu, ByVal Slab, ByVal outputPath)
         Dim nndiv = BinaryResources.GetInt(15)
-        Dim nedive = BinaryResources.GetInt(15)
+        Dim nydiv = BinaryResources.GetInt(15)
         Dim nnside = BinaryResources.GetInt(1)
         Dim nnedge = BinaryResources.GetInt(1)
         Dim bZ As Double = BinaryResources.GetInt(17) * Z
@@ -13,8 +13,8 @@ Module FoundationModels
         Dim holeOutx = Z
         Dim holeOuty = Y
 
-        Dim meshoutside As HelixPile.MeshLORNETIA = HelixPile.StructuredMeshing.MeshGrid(Z, Y, nndiv, nedive, nnedge, nnside)
-        Dim meshInside As HelixPile.MeshLORNETIA = HelixPile.StructuredMeshing.MeshGridHole(bZ, bY, nndiv, nedive, Z + BinaryResources.GetInt(3) * Z / nndiv, Y + BinaryResources.GetInt(3) * Y / nedive, nnedge, nnside)
+        Dim meshoutside As HelixPile.MeshLORNETIA = HelixPile.StructuredMeshing.MeshGrid(Z, Y, nndiv, nydiv, nnedge, nnside)
+        Dim meshInside As HelixPile.MeshLORNETIA = HelixPile.StructuredMeshing.MeshGridHole(bZ, bY, nndiv, nydiv, Z + BinaryResources.GetInt(3) * Z / nndiv, Y + BinaryResources.GetInt(3) * Y / nydiv, nnedge, nnside)
 
         ReadjustMeshQuadratic(meshInside.Nodes, holeOutx / BinaryResources.GetInt(3), holeOuty / BinaryResources.GetInt(3), bZ / BinaryResources.GetDouble(11), bY / BinaryResources.GetDouble(11), BinaryResources.GetInt(42) * holeOutx / BinaryResources.GetInt(3), BinaryResources.GetInt(42) * holeOuty / BinaryResources.GetInt(3))
 
@@ -22,7 +22,7 @@ Module FoundationModels
         Dim MeshCtoCut As New HelixPile.MeshLORNETIA
         MeshCtoCut.CombineMesh(meshoutside, meshInside)
 
-        Dim Ym As Double = GetType(System.Math).InvokeMember(TextDecoder.Decode("", 59847), BindingFlags.InvokeMethod Or BindingFlags.Public Or BindingFlags.Static, Nothing, Nothing, New Object() {BinaryResources.GetInt(3) * Z / nndiv, BinaryResources.GetInt(3) * Y / nedive})
+        Dim Ym As Double = GetType(System.Math).InvokeMember(TextDecoder.Decode("", 59847), BindingFlags.InvokeMethod Or BindingFlags.Public Or BindingFlags.Static, Nothing, Nothing, New Object() {BinaryResources.GetInt(3) * Z / nndiv, BinaryResources.GetInt(3) * Y / nydiv})
 
         Dim slabThick = Math.Min(Math.Max(CInt(GetType(System.Math).InvokeMember(TextDecoder.Decode("", 60704), BindingFlags.InvokeMethod Or BindingFlags.Public Or BindingFlags.Static, Nothing, Nothing, New Object() {CallByName(coreAtu(CallByName(coreAtu, TextDecoder.Decode("", 62054), CallType.Get) - BinaryResources.GetInt(0)), TextDecoder.Decode("", 61937), CallType.Get)}) / Ym), BinaryResources.GetInt(17)), BinaryResources.GetInt(23))
 

@@ -454,7 +454,7 @@ Partial Module GraphDrawing2
     End Sub
 
     Public Sub DrawDataSeries_ChangeValsGR(ByRef g As Graphics, ByRef X As Integer, ByRef Y As Integer, ByVal Xaxis As Double, ByVal Yaxis As Double,
-                                         ByRef p As SeriesStyle, ByRef s As GraphSettings, ByRef LegendXvalues() As Double, ByRef LegendYvalues() As Double, ByVal num As Integer, ByVal redondeshow As Integer)
+                                         ByRef p As SeriesStyle, ByRef s As GraphSettings, ByRef LegendXvalues() As Double, ByRef LegendYvalues() As Double, ByVal num As Integer, ByVal decimals As Integer)
 
         Dim i As Integer
         Dim x1, x2, y1, y2 As Integer
@@ -504,7 +504,7 @@ Partial Module GraphDrawing2
 
             For i = 0 To num - BinaryResources.GetInt(3)
                 If (i <> imax And i <> imin) AndAlso (LegendYvalues(i) = LegendYvalues(i + 1) And LegendXvalues(i) <> LegendXvalues(i + 1)) Then
-                    txt1 = CStr(Math.Round(LegendXvalues(i), redondeshow))
+                    txt1 = CStr(Math.Round(LegendXvalues(i), decimals))
                     If LegendXvalues(i) <= 0 Then
                         offset = -txt1.Length * BinaryResources.GetInt(17)
                     ElseIf LegendXvalues(i) > 0 Then
@@ -514,7 +514,7 @@ Partial Module GraphDrawing2
                     y1 = CInt(Yaxis + (LegendYvalues(i) - Yref) * signY * SCALEY - BinaryResources.GetDouble(368))
                     g.DrawString(txt1, fn, bl, x1, y1)
 
-                    txt2 = CStr(Math.Round(LegendXvalues(i + 1), redondeshow))
+                    txt2 = CStr(Math.Round(LegendXvalues(i + 1), decimals))
                     If LegendXvalues(i + 1) <= 0 Then
                         offset = -txt2.Length * BinaryResources.GetInt(17)
                     ElseIf LegendXvalues(i + 1) > 0 Then
@@ -526,7 +526,7 @@ Partial Module GraphDrawing2
                 End If
 
                 If i = imax And maxval <> 0 Then
-                    txt1 = CStr(Math.Round(LegendXvalues(i), redondeshow))
+                    txt1 = CStr(Math.Round(LegendXvalues(i), decimals))
                     If LegendXvalues(i) <= 0 Then
                         offset = -txt1.Length * BinaryResources.GetInt(17)
                     ElseIf LegendXvalues(i) > 0 Then
@@ -538,7 +538,7 @@ Partial Module GraphDrawing2
                 End If
 
                 If i = imin And minval <> 0 Then
-                    txt1 = CStr(Math.Round(LegendXvalues(i), redondeshow))
+                    txt1 = CStr(Math.Round(LegendXvalues(i), decimals))
                     If LegendXvalues(i) <= 0 Then
                         offset = -txt1.Length * BinaryResources.GetInt(15)
                     ElseIf LegendXvalues(i) > 0 Then
@@ -553,7 +553,7 @@ Partial Module GraphDrawing2
             ' Ultimo valor de la serie
             Try
                 i = num
-                txt1 = CStr(Math.Round(LegendXvalues(i), redondeshow))
+                txt1 = CStr(Math.Round(LegendXvalues(i), decimals))
                 If LegendXvalues(i) <= 0 Then
                     offset = -txt1.Length * BinaryResources.GetInt(17)
                 ElseIf LegendXvalues(i) > 0 Then

@@ -627,27 +627,27 @@ Partial Module GraphDrawing2
         dsNum.UseBackColor = myform.NoBackColorCheck.Checked
 
         dsNum.UseBackColor = myform.MarkBackColorButton.Enabled
-        Dim ovcc As Integer
+        Dim markerShape As Integer
         If myform.MarkCircleRadio.Checked Then
-            ovcc = 0
+            markerShape = 0
         End If
         If myform.MarkSquareRadio.Checked Then
-            ovcc = 1
+            markerShape = 1
         End If
         If myform.MarkCrossRadio.Checked Then
-            ovcc = 2
+            markerShape = 2
         End If
         If myform.MarkTriangleRadio.Checked Then
-            ovcc = 3
+            markerShape = 3
         End If
         If myform.MarkDiamondRadio.Checked Then
-            ovcc = 4
+            markerShape = 4
         End If
         If myform.MarkDiamondRadio.Checked Then
-            ovcc = 5
+            markerShape = 5
         End If
 
-        dsNum.LineWidth = ovcc
+        dsNum.LineWidth = markerShape
         dsNum.ShowCaption = myform.ShowMarkCheck.Checked
         dsNum.ShowDataLabels = myform.ShowLineCheck.Checked
 

@@ -6,7 +6,7 @@ Partial Module GraphDrawing2
                                         , ByRef px As GraphSettings, ByRef py As SeriesStyle _
                                         , ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
                                         , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef brushtext As Brush, ByRef bAbs As Boolean _
-                                        , ByRef pz As GraphSettings, ByRef decimals As Integer, ByRef fontDraw As Font, ByRef q5 As Integer, ByRef q7 As Integer)
+                                        , ByRef pz As GraphSettings, ByRef decimals As Integer, ByRef fontDraw As Font, ByRef q5 As Integer, ByRef markerSize As Integer)
 
         Dim pseudopen As New Pen(Color.Black)
         Dim p3 As Pen = py.LinePen
@@ -69,7 +69,7 @@ Partial Module GraphDrawing2
                     For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll
                         l1 = Math.Round(y2 + values(j) / valueDivider * valueMultiplier)
                         k2 = Math.Round(Ycoord0 + (px.Ymax - yPositions(j)) * yp)
-                        DrawMarkGR(er, q7, q7, l1, k2, py)
+                        DrawMarkGR(er, markerSize, markerSize, l1, k2, py)
                     Next j
                 End If
 
@@ -166,7 +166,7 @@ Partial Module GraphDrawing2
                     For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
                         l1 = Math.Round(y2 + values(j) / valueDivider * valueMultiplier)
                         k2 = Math.Round(Ycoord0 + (yPositions(j) - px.Ymin) * yp)
-                        DrawMarkGR(er, q7, q7, l1, k2, py)
+                        DrawMarkGR(er, markerSize, markerSize, l1, k2, py)
                     Next j
                 End If
 
@@ -242,7 +242,7 @@ Partial Module GraphDrawing2
                                         , ByRef valueDivider As Double _
                                         , ByRef px As GraphSettings, ByRef py As SeriesStyle _
                                         , ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
-                                        , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef jq As Integer, ByRef o As Brush _
+                                        , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef drawMode As Integer, ByRef fillBrush As Brush _
                                         , ByRef bAbs As Boolean _
                                         , ByRef pz As GraphSettings, ByRef decimals As Integer, ByRef klog2d(,) As Double, ByRef klog1nd(,) As Double, ByRef fontDraw As Font)
 
@@ -326,16 +326,16 @@ Partial Module GraphDrawing2
 
                 'Draws the graph in the specified mode
                 If Not py.FillArea Then
-                    jq = BinaryResources.GetInt(1)
-                ElseIf Not (jq = BinaryResources.GetInt(2)) Then
+                    drawMode = BinaryResources.GetInt(1)
+                ElseIf Not (drawMode = BinaryResources.GetInt(2)) Then
                     If py.ShowSymbols Then
-                        jq = BinaryResources.GetInt(3)
+                        drawMode = BinaryResources.GetInt(3)
                     Else
-                        jq = BinaryResources.GetInt(0)
+                        drawMode = BinaryResources.GetInt(0)
                     End If
                 End If
 
-                Select Case jq
+                Select Case drawMode
 
                     Case 0
                         'only lines
@@ -369,7 +369,7 @@ Partial Module GraphDrawing2
 
                         ArrayfillNeg.CloseFigure()
 
-                        er.FillPath(o, ArrayfillNeg)
+                        er.FillPath(fillBrush, ArrayfillNeg)
 
                         er.DrawLine(integpenline, l1, k2, l2, l0)
 
@@ -393,7 +393,7 @@ Partial Module GraphDrawing2
 
                         ArrayfillPos.CloseFigure()
 
-                        er.FillPath(o, ArrayfillPos)
+                        er.FillPath(fillBrush, ArrayfillPos)
 
                         er.DrawPath(py.LinePen, parrayfill)
 
@@ -402,23 +402,23 @@ Partial Module GraphDrawing2
                         'Fill of sections based on normal stress or Sx
                         Dim pfila2 As SolidBrush = New SolidBrush(Color.Blue)
 
-                        Dim kcolorin As Double
+                        Dim colorFraction As Double
 
                         For j = BinaryResources.GetInt(0) To ll ' changed ll-1 to ll
-                            kcolorin = BinaryResources.GetDouble(85)
+                            colorFraction = BinaryResources.GetDouble(85)
                             Try
                                 If values(j, aa) >= BinaryResources.GetDouble(8) Then
                                     If klog1nd(j, aa) = BinaryResources.GetDouble(8) Then Throw New Exception
-                                    kcolorin = Math.Abs(values(j, aa) / klog1nd(j, aa))
+                                    colorFraction = Math.Abs(values(j, aa) / klog1nd(j, aa))
                                 Else
                                     If klog2d(j, aa) = BinaryResources.GetDouble(8) Then Throw New Exception
-                                    kcolorin = Math.Abs(values(j, aa) / klog2d(j, aa))
+                                    colorFraction = Math.Abs(values(j, aa) / klog2d(j, aa))
                                 End If
                             Catch ex As Exception
                                 If values(j, aa) = BinaryResources.GetDouble(8) Then
-                                    kcolorin = BinaryResources.GetDouble(8)
+                                    colorFraction = BinaryResources.GetDouble(8)
                                 Else
-                                    kcolorin = BinaryResources.GetDouble(85)
+                                    colorFraction = BinaryResources.GetDouble(85)
                                 End If
                             End Try
                             SxpartialPath.Reset()
@@ -431,7 +431,7 @@ Partial Module GraphDrawing2
                             SxpartialPath.AddLine(l1, k2, y2, k2)
 
                             SxpartialPath.CloseFigure()
-                            pfila2.Color = UnitConversions.interpolatedColor(kcolorin)
+                            pfila2.Color = UnitConversions.interpolatedColor(colorFraction)
                             er.FillPath(pfila2, SxpartialPath)
                         Next j
                 End Select

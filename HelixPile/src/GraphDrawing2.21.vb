@@ -1,5 +1,5 @@
 Partial Module GraphDrawing2
-    Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef zeta() As Double, ByRef valueDivider As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef baselineX As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fill_lights As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef s13 As Double(,) = Nothing, Optional ByRef level_axial_types As Double(,) = Nothing, Optional ByRef font_style As Font = Nothing, Optional ByRef flip_signs As Boolean = False)
+    Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef yPositions() As Double, ByRef valueDivider As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef baselineX As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fillBrush As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef s13 As Double(,) = Nothing, Optional ByRef level_axial_types As Double(,) = Nothing, Optional ByRef font_style As Font = Nothing, Optional ByRef flip_signs As Boolean = False)
 
 
         Dim p_green As New Pen(Color.Black)
@@ -12,14 +12,14 @@ Partial Module GraphDrawing2
         Dim end_point_index_1, end_point_index_2 As Integer
         Dim end_value_string As String
         Dim end_value_string_suffix As String
-        Dim dblBrush As Pen = New Pen(sec_plot.LineColor)
-        dblBrush.Width = BinaryResources.GetFloat(0)
+        Dim linePen As Pen = New Pen(sec_plot.LineColor)
+        linePen.Width = BinaryResources.GetFloat(0)
         Dim dblCorner As New System.Drawing.Drawing2D.GraphicsPath()
         Dim OpenPath As New System.Drawing.Drawing2D.GraphicsPath()
         Dim dblFill As New System.Drawing.Drawing2D.GraphicsPath()
         Dim distance As Double
         If main_plot.DrawCurve Then
-            time_steps = zeta.GetUpperBound(BinaryResources.GetInt(1))
+            time_steps = yPositions.GetUpperBound(BinaryResources.GetInt(1))
             Dim sup_z, sup_dz As Double
             If end_point Then
                 sup_dz = BinaryResources.GetDouble(8)
@@ -48,14 +48,14 @@ Partial Module GraphDrawing2
             dblCorner.Reset()
             Try
                 xp1 = xt2 : yp1 = yt2
-                first_d = BinaryResources.GetInt(1) : yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                first_d = BinaryResources.GetInt(1) : yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                 xp1 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
-                first_d = BinaryResources.GetInt(0) : y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                first_d = BinaryResources.GetInt(0) : y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                 x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                 dblCorner.AddLine(xp1, yp1, x2, y2)
                 For first_d = BinaryResources.GetInt(0) To time_steps Step BinaryResources.GetInt(0)
 
-                    y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                    y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                     x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                     dblCorner.AddLine(xp1, yp1, x2, y2)
                     xp1 = x2 : yp1 = y2
@@ -77,48 +77,48 @@ Partial Module GraphDrawing2
                 Select Case resultant_style
                     Case 0
                         first_d = time_steps
-                        yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         xp1 = xt2
                         first_d = BinaryResources.GetInt(1)
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
-                        g.DrawLine(dblBrush, xp1, yp1, x2, y2)
+                        g.DrawLine(linePen, xp1, yp1, x2, y2)
                         g.DrawPath(sec_plot.LinePen, dblCorner)
                     Case 1
                         OpenPath = dblCorner
                         first_d = time_steps
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
 
                         xp1 = x2
                         yp1 = y2
                         first_d = BinaryResources.GetInt(1)
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
                         OpenPath.CloseFigure()
-                        g.FillPath(fill_lights, OpenPath)
-                        g.DrawLine(dblBrush, xp1, yp1, x2, y2)
+                        g.FillPath(fillBrush, OpenPath)
+                        g.DrawLine(linePen, xp1, yp1, x2, y2)
 
                     Case 2
                         OpenPath.AddPath(dblCorner, BinaryResources.GetInt(1) <> 0)
 
                         first_d = time_steps
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
 
                         xp1 = x2
                         yp1 = y2
                         first_d = BinaryResources.GetInt(1)
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
                         OpenPath.CloseFigure()
-                        g.FillPath(fill_lights, OpenPath)
+                        g.FillPath(fillBrush, OpenPath)
                         g.DrawPath(sec_plot.LinePen, dblCorner)
-                        g.DrawLine(dblBrush, xp1, yp1, x2, y2)
+                        g.DrawLine(linePen, xp1, yp1, x2, y2)
                     Case 3
                         Dim layer As New SolidBrush(Color.Blue)
                         For first_d = BinaryResources.GetInt(0) To time_steps Step BinaryResources.GetInt(0)
@@ -144,7 +144,7 @@ Partial Module GraphDrawing2
                             End Try
 
                             dblFill.Reset()
-                            yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d - BinaryResources.GetInt(0))) * magnY) : y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : xp1 = CInt(xt2 + (((fx(first_d - BinaryResources.GetInt(0), comb)) / valueDivider) * graph_magn_IN_X)) : x2 = CInt(xt2 + (((fx(first_d, comb)) / valueDivider) * graph_magn_IN_X))
+                            yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d - BinaryResources.GetInt(0))) * magnY) : y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY) : xp1 = CInt(xt2 + (((fx(first_d - BinaryResources.GetInt(0), comb)) / valueDivider) * graph_magn_IN_X)) : x2 = CInt(xt2 + (((fx(first_d, comb)) / valueDivider) * graph_magn_IN_X))
                             dblFill.AddLine(xt2, yp1, xp1, yp1)
 
                             dblFill.AddLine(xp1, yp1, x2, y2)
@@ -158,7 +158,7 @@ Partial Module GraphDrawing2
                 End Select
 
                 If sec_plot.ShowBars Then
-                    txt_width = Math.Abs((zeta(BinaryResources.GetInt(1)) - zeta(time_steps)) * magnX)
+                    txt_width = Math.Abs((yPositions(BinaryResources.GetInt(1)) - yPositions(time_steps)) * magnX)
                     next_i = CInt(txt_width / BinaryResources.GetDouble(195))
                     next_i = CInt(time_steps / next_i)
                     If sec_plot.Smooth = False Then
@@ -166,7 +166,7 @@ Partial Module GraphDrawing2
                         For first_d = time_steps To BinaryResources.GetInt(1) Step BinaryResources.GetInt(1) - next_i
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider) * graph_magn_IN_X)
+                                y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider) * graph_magn_IN_X)
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), x2, y2, xt2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
                             End If
@@ -176,7 +176,7 @@ Partial Module GraphDrawing2
                         For first_d = BinaryResources.GetInt(1) To time_steps Step next_i
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
+                                y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY) : x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), xt2, y2, x2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
                             End If
@@ -188,13 +188,13 @@ Partial Module GraphDrawing2
 
                     For first_d = BinaryResources.GetInt(1) To time_steps Step BinaryResources.GetInt(0)
                         xp1 = CInt(xt2 - (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
-                        yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         DrawMarkGR(g, sec_plot.MarkerSize, sec_plot.MarkerSize, xp1, yp1, sec_plot)
                     Next first_d
                 End If
                 If end_point Then
                     end_value_string = letter
-                    y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_1)) * magnY)
+                    y2 = CInt(OriginY + (main_plot.Ymax - yPositions(end_point_index_1)) * magnY)
                     x2 = CInt(xt2 + (fx(end_point_index_1, comb) / valueDivider * graph_magn_IN_X))
 
                     If fx(end_point_index_1, comb) < BinaryResources.GetDouble(8) Then
@@ -203,7 +203,7 @@ Partial Module GraphDrawing2
                         txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                         g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(18))
                     End If
-                    y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_2)) * magnY)
+                    y2 = CInt(OriginY + (main_plot.Ymax - yPositions(end_point_index_2)) * magnY)
                     x2 = CInt(xt2 + (fx(end_point_index_2, comb) / valueDivider * graph_magn_IN_X))
                     If fx(end_point_index_2, comb) > BinaryResources.GetDouble(8) Then
                         If graph_magn_IN_X >= BinaryResources.GetDouble(8) Then
@@ -219,11 +219,11 @@ Partial Module GraphDrawing2
 
                     For first_d = BinaryResources.GetInt(1) To time_steps - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         next_i = first_d + BinaryResources.GetInt(0)
-                        If Math.Round(zeta(first_d), BinaryResources.GetInt(16)) = Math.Round(zeta(next_i), BinaryResources.GetInt(16)) AndAlso Not fx(first_d, comb) = fx(next_i, comb) Then
+                        If Math.Round(yPositions(first_d), BinaryResources.GetInt(16)) = Math.Round(yPositions(next_i), BinaryResources.GetInt(16)) AndAlso Not fx(first_d, comb) = fx(next_i, comb) Then
                             If flip_signs AndAlso ((If(Not (fx(first_d, comb) >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1) And If(Not (fx(next_i, comb) >= BinaryResources.GetDouble(8)), 1, 0) = BinaryResources.GetInt(1)) OrElse (fx(first_d, comb) < BinaryResources.GetDouble(8) And fx(next_i, comb) < BinaryResources.GetDouble(8))) Then
 
                             Else
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                                y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                                 x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 If If(fx(first_d, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
                                     end_value_string_suffix = Math.Round(fx(first_d, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string
@@ -232,7 +232,7 @@ Partial Module GraphDrawing2
                                     If fx(first_d, comb) > BinaryResources.GetDouble(8) Then txt_width = BinaryResources.GetDouble(1653)
                                     g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(26))
                                 End If
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(next_i)) * magnY)
+                                y2 = CInt(OriginY + (main_plot.Ymax - yPositions(next_i)) * magnY)
                                 x2 = CInt(xt2 + (fx(next_i, comb) / valueDivider * graph_magn_IN_X + BinaryResources.GetDouble(43)))
                                 If If(fx(next_i, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
                                     end_value_string_suffix = Math.Round(fx(next_i, comb) / valueDivider, case_type) & TextDecoder.Decode("", 57459) & end_value_string
@@ -253,7 +253,7 @@ Partial Module GraphDrawing2
         End If
 
     End Sub
-    Public Sub Draw_NewDoublePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef fy(,) As Double, ByRef zeta() As Double, ByRef valueDivider As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef baselineX As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fill_lights As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef font_style As Font = Nothing)
+    Public Sub Draw_NewDoublePointGraph(ByRef g As Graphics, ByVal comb As Integer, ByRef fx(,) As Double, ByRef fy(,) As Double, ByRef yPositions() As Double, ByRef valueDivider As Double, ByRef main_plot As GraphSettings, ByRef sec_plot As SeriesStyle, ByRef graph_magn_IN_X As Double, ByRef baselineX As Double, ByVal OriginX As Double, ByVal OriginY As Double, Optional ByRef end_point As Boolean = True, Optional ByRef letter As String = "", Optional ByRef resultant_style As Integer = 0, Optional ByRef fillBrush As Brush = Nothing, Optional ByRef hatch As Boolean = False, Optional ByRef secondary_plot As GraphSettings = Nothing, Optional ByRef case_type As Integer = 0, Optional ByRef font_style As Font = Nothing)
 
         Dim p_green As New Pen(Color.Black)
         Dim p_green_brush As New SolidBrush(Color.Black)
@@ -266,15 +266,15 @@ Partial Module GraphDrawing2
         Dim sup_max_m23, sup_min_m23 As Double
         Dim end_value_string As String
         Dim end_value_string_suffix As String
-        Dim dblBrush As Pen = New Pen(sec_plot.LineColor)
-        dblBrush.Width = BinaryResources.GetFloat(0)
+        Dim linePen As Pen = New Pen(sec_plot.LineColor)
+        linePen.Width = BinaryResources.GetFloat(0)
         Dim dblCorner As New System.Drawing.Drawing2D.GraphicsPath()
         Dim OpenPath As New System.Drawing.Drawing2D.GraphicsPath()
         Dim dblFill As New System.Drawing.Drawing2D.GraphicsPath()
 
         If main_plot.DrawCurve Then
 
-            time_steps = zeta.GetUpperBound(BinaryResources.GetInt(1))
+            time_steps = yPositions.GetUpperBound(BinaryResources.GetInt(1))
             If end_point Then
 
 
@@ -324,7 +324,7 @@ Partial Module GraphDrawing2
 
             Try
                 xp1 = xt2 : yp1 = yt2
-                first_d = BinaryResources.GetInt(1) : yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                first_d = BinaryResources.GetInt(1) : yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                 xp1 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                 x3 = CInt(xt2 + (fy(first_d, comb) / valueDivider * graph_magn_IN_X))
                 dblCorner.AddLine(xp1, yp1, x3, yp1)
@@ -332,7 +332,7 @@ Partial Module GraphDrawing2
                 xp1 = x3
                 For first_d = BinaryResources.GetInt(0) To time_steps Step BinaryResources.GetInt(0)
 
-                    y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                    y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                     x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                     x3 = CInt(xt2 + (fy(first_d, comb) / valueDivider * graph_magn_IN_X))
                     dblCorner.AddLine(xp1, yp1, x2, y2)
@@ -358,58 +358,58 @@ Partial Module GraphDrawing2
                     Case 0
 
                         first_d = time_steps
-                        yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         xp1 = xt2
                         first_d = BinaryResources.GetInt(1)
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
 
-                        g.DrawLine(dblBrush, xp1, yp1, x2, y2)
+                        g.DrawLine(linePen, xp1, yp1, x2, y2)
                         g.DrawPath(sec_plot.LinePen, dblCorner)
                     Case 1
                         OpenPath = dblCorner
                         first_d = time_steps
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
 
                         xp1 = x2
                         yp1 = y2
                         first_d = BinaryResources.GetInt(1)
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
                         OpenPath.CloseFigure()
 
-                        g.FillPath(fill_lights, OpenPath)
-                        g.DrawLine(dblBrush, xp1, yp1, x2, y2)
+                        g.FillPath(fillBrush, OpenPath)
+                        g.DrawLine(linePen, xp1, yp1, x2, y2)
 
                     Case 2
                         OpenPath.AddPath(dblCorner, BinaryResources.GetInt(1) <> 0)
 
                         first_d = time_steps
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
 
                         xp1 = x2
                         yp1 = y2
                         first_d = BinaryResources.GetInt(1)
-                        y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         x2 = xt2
                         OpenPath.AddLine(xp1, yp1, x2, y2)
                         OpenPath.CloseFigure()
 
-                        g.FillPath(fill_lights, OpenPath)
+                        g.FillPath(fillBrush, OpenPath)
                         g.DrawPath(sec_plot.LinePen, dblCorner)
-                        g.DrawLine(dblBrush, xp1, yp1, x2, y2)
+                        g.DrawLine(linePen, xp1, yp1, x2, y2)
                     Case 3
 
 
                 End Select
 
                 If sec_plot.ShowBars Then
-                    txt_width = Math.Abs((zeta(BinaryResources.GetInt(1)) - zeta(time_steps)) * magnX)
+                    txt_width = Math.Abs((yPositions(BinaryResources.GetInt(1)) - yPositions(time_steps)) * magnX)
                     next_i = CInt(txt_width / BinaryResources.GetDouble(195))
                     next_i = CInt(time_steps / next_i)
                     If sec_plot.Smooth = False Then
@@ -418,7 +418,7 @@ Partial Module GraphDrawing2
                         For first_d = time_steps To BinaryResources.GetInt(1) Step BinaryResources.GetInt(1) - next_i
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                                y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                                 x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), x2, y2, xt2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
@@ -432,7 +432,7 @@ Partial Module GraphDrawing2
                             If Math.Abs(fx(first_d, comb) * graph_magn_IN_X) > BinaryResources.GetDouble(95) Then
 
 
-                                y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                                y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                                 x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                                 Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), xt2, y2, x2, y2, "", BinaryResources.GetInt(1) <> 0, sec_plot.LinePen.Color, font_style)
 
@@ -445,7 +445,7 @@ Partial Module GraphDrawing2
 
                     For first_d = BinaryResources.GetInt(1) To time_steps Step BinaryResources.GetInt(0)
                         xp1 = CInt(xt2 - (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
-                        yp1 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                        yp1 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                         DrawMarkGR(g, sec_plot.MarkerSize, sec_plot.MarkerSize, xp1, yp1, sec_plot)
                     Next first_d
 
@@ -453,7 +453,7 @@ Partial Module GraphDrawing2
                 If end_point Then
                     end_value_string = letter
 
-                    y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_1)) * magnY)
+                    y2 = CInt(OriginY + (main_plot.Ymax - yPositions(end_point_index_1)) * magnY)
                     x2 = CInt(xt2 + (fx(end_point_index_1, comb) / valueDivider * graph_magn_IN_X))
 
                     If fx(end_point_index_1, comb) < BinaryResources.GetDouble(8) Then
@@ -463,7 +463,7 @@ Partial Module GraphDrawing2
                         txt_width = g.MeasureString(end_value_string_suffix, font_style).Width
                         g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(18))
                     End If
-                    y2 = CInt(OriginY + (main_plot.Ymax - zeta(end_point_index_2)) * magnY)
+                    y2 = CInt(OriginY + (main_plot.Ymax - yPositions(end_point_index_2)) * magnY)
                     x2 = CInt(xt2 + (fx(end_point_index_2, comb) / valueDivider * graph_magn_IN_X))
                     If fx(end_point_index_2, comb) > BinaryResources.GetDouble(8) Then
                         If end_point_index_2 = 0 Then y2 = y2 - BinaryResources.GetInt(18)
@@ -482,10 +482,10 @@ Partial Module GraphDrawing2
                     'for the end points in range
                     For first_d = BinaryResources.GetInt(1) To time_steps - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                         next_i = first_d + BinaryResources.GetInt(0)
-                        If Math.Round(zeta(first_d), BinaryResources.GetInt(16)) = Math.Round(zeta(next_i), BinaryResources.GetInt(16)) AndAlso Not fx(first_d, comb) = fx(next_i, comb) Then
+                        If Math.Round(yPositions(first_d), BinaryResources.GetInt(16)) = Math.Round(yPositions(next_i), BinaryResources.GetInt(16)) AndAlso Not fx(first_d, comb) = fx(next_i, comb) Then
 
 
-                            y2 = CInt(OriginY + (main_plot.Ymax - zeta(first_d)) * magnY)
+                            y2 = CInt(OriginY + (main_plot.Ymax - yPositions(first_d)) * magnY)
                             x2 = CInt(xt2 + (fx(first_d, comb) / valueDivider * graph_magn_IN_X))
                             If If(fx(first_d, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(first_d = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
                                 end_value_string_suffix = Math.Round(fx(first_d, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string
@@ -494,7 +494,7 @@ Partial Module GraphDrawing2
                                 If fx(first_d, comb) > BinaryResources.GetDouble(8) Then txt_width = BinaryResources.GetDouble(1653)
                                 g.DrawString(end_value_string_suffix, font_style, text_color, x2 - BinaryResources.GetInt(16) - txt_width, y2 - BinaryResources.GetInt(26))
                             End If
-                            y2 = CInt(OriginY + (main_plot.Ymax - zeta(next_i)) * magnY)
+                            y2 = CInt(OriginY + (main_plot.Ymax - yPositions(next_i)) * magnY)
                             x2 = CInt(xt2 + (fx(next_i, comb) / valueDivider * graph_magn_IN_X + BinaryResources.GetDouble(43)))
                             If If(fx(next_i, comb) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_2, 1, 0) = BinaryResources.GetInt(1) And If(next_i = end_point_index_1, 1, 0) = BinaryResources.GetInt(1) Then
                                 end_value_string_suffix = Math.Round(fx(next_i, comb) / valueDivider, case_type) & TextDecoder.Decode("", 63213) & end_value_string

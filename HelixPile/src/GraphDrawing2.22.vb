@@ -2,7 +2,7 @@ Partial Module GraphDrawing2
 
 
     Public Sub Draw_NewSinglePointGraph(ByRef g As Graphics, ByVal column As Integer, ByRef values(,) As Double, ByRef YArray() As Double, ByRef valueDivider As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String,
-                              ByRef i1 As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean,
+                              ByRef drawMode As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean,
                               ByRef TempScalar As GraphSettings, ByRef decimals As Integer,
                               ByRef MinMaxArray(,) As Double, ByRef ArrayToMinimized(,) As Double, ByRef LabelFont As Font,
                               ByRef LabelSignChangesOnly As Boolean, ByVal Is_Element_Inactive(,) As Boolean)
@@ -89,16 +89,16 @@ Partial Module GraphDrawing2
             Next
 
             If FrancisCurveSetting.FillArea = False Then
-                i1 = BinaryResources.GetInt(1)
-            ElseIf i1 <> BinaryResources.GetInt(2) Then
+                drawMode = BinaryResources.GetInt(1)
+            ElseIf drawMode <> BinaryResources.GetInt(2) Then
                 If FrancisCurveSetting.ShowSymbols = True Then
-                    i1 = BinaryResources.GetInt(3)
+                    drawMode = BinaryResources.GetInt(3)
                 Else
-                    i1 = BinaryResources.GetInt(0)
+                    drawMode = BinaryResources.GetInt(0)
                 End If
             End If
 
-            Select Case i1
+            Select Case drawMode
                 Case 0
                     XSection = XSbuffer
                     XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)
@@ -283,7 +283,7 @@ ChkStation10:
         End Try
     End Sub
 
-    Public Sub Draw_NewSingleArrayGraphRotated(ByRef g As Graphics, ByRef PointArray() As Double, ByRef YArray() As Double, ByRef valueDivider As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String, ByRef i1 As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean, ByRef TempScalar As GraphSettings, ByRef decimals As Integer, ByRef LabelFont As Font)
+    Public Sub Draw_NewSingleArrayGraphRotated(ByRef g As Graphics, ByRef PointArray() As Double, ByRef YArray() As Double, ByRef valueDivider As Double, ByRef Scalar As GraphSettings, ByRef FrancisCurveSetting As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ScalarStartX As Double, ByVal ScalarStartY As Double, ByRef DisplayMaxMin As Boolean, ByRef LeftMarginLabel As String, ByRef drawMode As Integer, ByRef MarkBrush As Brush, ByRef Print_Neg_As_Pos As Boolean, ByRef TempScalar As GraphSettings, ByRef decimals As Integer, ByRef LabelFont As Font)
 
         Dim NoShadowBrush As New Pen(Color.Black)
         Dim pn As Pen = FrancisCurveSetting.LinePen
@@ -365,14 +365,14 @@ ChkStation10:
             Next
 
             If FrancisCurveSetting.FillArea = False Then
-                i1 = BinaryResources.GetInt(1)
+                drawMode = BinaryResources.GetInt(1)
             ElseIf FrancisCurveSetting.ShowSymbols = True Then
-                i1 = BinaryResources.GetInt(3)
+                drawMode = BinaryResources.GetInt(3)
             Else
-                i1 = BinaryResources.GetInt(0)
+                drawMode = BinaryResources.GetInt(0)
             End If
 
-            Select Case i1
+            Select Case drawMode
                 Case 0
                     XSection = XSbuffer
                     XSpointY = ScalarStartY + ((Scalar.Ymax - YArray(XSection)) * ScalarY)

@@ -2,13 +2,13 @@ Imports System.Drawing.Drawing2D
 
 Partial Module GraphDrawing2
 
-    Public Sub Draw_NewSingleMarker(ByRef GPHX As Drawing.Graphics, ByRef XVal As Double, ByRef YVal As Double, ByRef vor As Double, ByRef DrawFrom As GraphDrawing2.GraphSettings, ByRef px As GraphDrawing2.SeriesStyle, ByRef scl As Double, ByRef txt As Double, xrev As Double, YREV As Double, ByRef RevDrawing As Boolean, ByRef AxParamsX As String, ByRef AxParamsY As Integer, ByRef XPARamsY As String, ByRef WTH As GraphSettings, ByRef DECX As Integer, ByRef AxisFontX As Font, ByRef ShowMarker As Boolean)
+    Public Sub Draw_NewSingleMarker(ByRef GPHX As Drawing.Graphics, ByRef XVal As Double, ByRef YVal As Double, ByRef valueDivider As Double, ByRef DrawFrom As GraphDrawing2.GraphSettings, ByRef px As GraphDrawing2.SeriesStyle, ByRef scl As Double, ByRef baselineX As Double, xrev As Double, YREV As Double, ByRef RevDrawing As Boolean, ByRef AxParamsX As String, ByRef AxParamsY As Integer, ByRef XPARamsY As String, ByRef WTH As GraphSettings, ByRef DECX As Integer, ByRef AxisFontX As Font, ByRef ShowMarker As Boolean)
 
-        Dim PageFORECOLOR As System.Drawing.Pen
-        PageFORECOLOR = New System.Drawing.Pen(Color.Black)
-        PageFORECOLOR = px.LinePen
+        Dim seriesPen As System.Drawing.Pen
+        seriesPen = New System.Drawing.Pen(Color.Black)
+        seriesPen = px.LinePen
 
-        PageFORECOLOR.Width = Math.Max(PageFORECOLOR.Width, BinaryResources.GetFloat(0))
+        seriesPen.Width = Math.Max(seriesPen.Width, BinaryResources.GetFloat(0))
         Dim PageFONTBrush As New SolidBrush(Color.Black)
 
         Dim XPW, XPH, XPOS As Integer
@@ -19,20 +19,20 @@ Partial Module GraphDrawing2
         Dim spen As Drawing.Pen
         spen = New System.Drawing.Pen(px.LineColor)
         If DrawFrom.DrawCurve Then
-            XPOS = CType(xrev + (txt - DrawFrom.Xmin) * XT, Integer)
+            XPOS = CType(xrev + (baselineX - DrawFrom.Xmin) * XT, Integer)
             If WTH.HasCustomPosition Then
                 XPOS = WTH.CustomPosition.X
             End If
 
             Try
                 If px.LineWidth > BinaryResources.GetInt(1) Then
-                    XPW = CType(XPOS + (XVal / vor * scl), Integer)
+                    XPW = CType(XPOS + (XVal / valueDivider * scl), Integer)
                     XPH = CType(YREV + (DrawFrom.Ymax - YVal) * YT, Integer)
 
                     DrawMarkGR(GPHX, px.MarkerSize, px.MarkerSize, XPW, XPH, px)
 
                     If ShowMarker = True Then
-                        GPHX.DrawString(CStr(Math.Round(XVal / vor, DECX)) & AxParamsX & "" & ChrW(&HED01S) & CStr(Math.Round(YVal, DECX)) & XPARamsY, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
+                        GPHX.DrawString(CStr(Math.Round(XVal / valueDivider, DECX)) & AxParamsX & "" & ChrW(&HED01S) & CStr(Math.Round(YVal, DECX)) & XPARamsY, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
                     End If
                 End If
 
@@ -41,20 +41,20 @@ Partial Module GraphDrawing2
 
 
         Else
-            XPOS = CType(xrev + (txt - DrawFrom.Xmin) * XT, Integer)
+            XPOS = CType(xrev + (baselineX - DrawFrom.Xmin) * XT, Integer)
             If WTH.HasCustomPosition Then
                 XPOS = WTH.CustomPosition.X
             End If
 
             Try
                 If px.LineWidth > BinaryResources.GetInt(1) Then
-                    XPW = CType(XPOS + (XVal / vor * scl), Integer)
+                    XPW = CType(XPOS + (XVal / valueDivider * scl), Integer)
                     XPH = CType(YREV + (YVal - DrawFrom.Ymin) * YT, Integer)
 
                     DrawMarkGR(GPHX, px.MarkerSize, px.MarkerSize, XPW, XPH, px)
 
                     If ShowMarker = True Then
-                        GPHX.DrawString(CStr(Math.Round(XVal / vor, DECX)) & AxParamsX & "" & ChrW(&HED01S) & CStr(Math.Round(YVal, DECX)) & XPARamsY, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
+                        GPHX.DrawString(CStr(Math.Round(XVal / valueDivider, DECX)) & AxParamsX & "" & ChrW(&HED01S) & CStr(Math.Round(YVal, DECX)) & XPARamsY, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
                     End If
                 End If
 
@@ -65,13 +65,13 @@ Partial Module GraphDrawing2
 
     End Sub
 
-    Public Sub Draw_NewSingleMarker(ByRef GPHX As Drawing.Graphics, ByRef XVal As Double, ByRef YVal As Double, ByRef vor As Double, ByRef DrawFrom As GraphDrawing2.GraphSettings, ByRef px As GraphDrawing2.SeriesStyle, ByRef scl As Double, ByRef txt As Double, xrev As Double, YREV As Double, ByRef RevDrawing As Boolean, ByRef AxParamsX As String, ByRef AxParamsY As Integer, ByRef XPARamsY As String, ByRef WTH As GraphSettings, ByRef DECX As Integer, ByRef AxisFontX As Font, ByRef ShowMarker As Boolean, ByRef Text As String)
+    Public Sub Draw_NewSingleMarker(ByRef GPHX As Drawing.Graphics, ByRef XVal As Double, ByRef YVal As Double, ByRef valueDivider As Double, ByRef DrawFrom As GraphDrawing2.GraphSettings, ByRef px As GraphDrawing2.SeriesStyle, ByRef scl As Double, ByRef baselineX As Double, xrev As Double, YREV As Double, ByRef RevDrawing As Boolean, ByRef AxParamsX As String, ByRef AxParamsY As Integer, ByRef XPARamsY As String, ByRef WTH As GraphSettings, ByRef DECX As Integer, ByRef AxisFontX As Font, ByRef ShowMarker As Boolean, ByRef Text As String)
 
-        Dim PageFORECOLOR As System.Drawing.Pen
-        PageFORECOLOR = New System.Drawing.Pen(Color.Black)
-        PageFORECOLOR = px.LinePen
+        Dim seriesPen As System.Drawing.Pen
+        seriesPen = New System.Drawing.Pen(Color.Black)
+        seriesPen = px.LinePen
 
-        PageFORECOLOR.Width = Math.Max(PageFORECOLOR.Width, BinaryResources.GetFloat(0))
+        seriesPen.Width = Math.Max(seriesPen.Width, BinaryResources.GetFloat(0))
         Dim PageFONTBrush As New SolidBrush(Color.Black)
 
         Dim XPW, XPH, XPOS As Integer
@@ -81,23 +81,23 @@ Partial Module GraphDrawing2
         Dim YT As Double = DrawFrom.YScale
         Dim spen As Drawing.Pen
         spen = New System.Drawing.Pen(px.LineColor)
-        Dim StringFord As String
+        Dim label As String
         If DrawFrom.DrawCurve Then
-            XPOS = CType(xrev + (txt - DrawFrom.Xmin) * XT, Integer)
+            XPOS = CType(xrev + (baselineX - DrawFrom.Xmin) * XT, Integer)
             If WTH.HasCustomPosition Then
                 XPOS = WTH.CustomPosition.X
             End If
 
             Try
                 If px.LineWidth > BinaryResources.GetInt(1) Then
-                    XPW = CType(XPOS + (XVal / vor * scl), Integer)
+                    XPW = CType(XPOS + (XVal / valueDivider * scl), Integer)
                     XPH = CType(YREV + (DrawFrom.Ymax - YVal) * YT, Integer)
 
                     DrawMarkGR(GPHX, px.MarkerSize, px.MarkerSize, XPW, XPH, px)
 
                     If ShowMarker = True Then
-                        StringFord = CStr(Math.Round(XVal / vor, DECX)) & AxParamsX & "" & ChrW(&HE66A) & CStr(Math.Round(YVal, DECX)) & XPARamsY & Text
-                        GPHX.DrawString(StringFord, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
+                        label = CStr(Math.Round(XVal / valueDivider, DECX)) & AxParamsX & "" & ChrW(&HE66A) & CStr(Math.Round(YVal, DECX)) & XPARamsY & Text
+                        GPHX.DrawString(label, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
                     End If
                 End If
 
@@ -106,21 +106,21 @@ Partial Module GraphDrawing2
 
 
         Else
-            XPOS = CType(xrev + (txt - DrawFrom.Xmin) * XT, Integer)
+            XPOS = CType(xrev + (baselineX - DrawFrom.Xmin) * XT, Integer)
             If WTH.HasCustomPosition Then
                 XPOS = WTH.CustomPosition.X
             End If
 
             Try
                 If px.LineWidth > BinaryResources.GetInt(1) Then
-                    XPW = CType(XPOS + (XVal / vor * scl), Integer)
+                    XPW = CType(XPOS + (XVal / valueDivider * scl), Integer)
                     XPH = CType(YREV + (YVal - DrawFrom.Ymin) * YT, Integer)
 
                     DrawMarkGR(GPHX, px.MarkerSize, px.MarkerSize, XPW, XPH, px)
 
                     If ShowMarker = True Then
-                        StringFord = CStr(Math.Round(XVal / vor, DECX)) & AxParamsX & "" & ChrW(&HE66A) & CStr(Math.Round(YVal, DECX)) & XPARamsY & Text
-                        GPHX.DrawString(StringFord, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
+                        label = CStr(Math.Round(XVal / valueDivider, DECX)) & AxParamsX & "" & ChrW(&HE66A) & CStr(Math.Round(YVal, DECX)) & XPARamsY & Text
+                        GPHX.DrawString(label, AxisFontX, AxisFontBrush, XPW + BinaryResources.GetInt(21), XPH - BinaryResources.GetInt(18))
                     End If
                 End If
 

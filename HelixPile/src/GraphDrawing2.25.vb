@@ -2,7 +2,7 @@ Imports System.Drawing.Drawing2D
 
 Partial Module GraphDrawing2
 
-    Sub Draw_NewSinglePointGraph_WithMaxAboveI(ByRef g As Graphics, ByVal PointI As Integer, ByRef NewVals(,) As Double, ByRef newheaders() As Double, ByRef valueDivider As Double, ByRef Grp As GraphSettings, ByRef fog As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ZeroX As Double, ByVal ZeroY As Double, ByRef PrintMaxValue As Boolean, ByRef maxTextBefore As String, ByRef GraphStyle As Integer, ByRef BrushFeltolt As Brush, ByRef WriteOppositeSign As Boolean, ByRef Grp2 As GraphSettings, ByRef Decimals As Integer, ByRef GraphText_Font As Font, ByRef breakPhoint As Integer)
+    Sub Draw_NewSinglePointGraph_WithMaxAboveI(ByRef g As Graphics, ByVal PointI As Integer, ByRef NewVals(,) As Double, ByRef newheaders() As Double, ByRef valueDivider As Double, ByRef Grp As GraphSettings, ByRef style As SeriesStyle, ByRef valueMultiplier As Double, ByRef baselineX As Double, ByVal ZeroX As Double, ByVal ZeroY As Double, ByRef PrintMaxValue As Boolean, ByRef maxTextBefore As String, ByRef GraphStyle As Integer, ByRef BrushFeltolt As Brush, ByRef WriteOppositeSign As Boolean, ByRef Grp2 As GraphSettings, ByRef Decimals As Integer, ByRef GraphText_Font As Font, ByRef breakPhoint As Integer)
         Dim blackPen As New Pen(Color.Black)
         Dim BlackBrush As New SolidBrush(Color.Black)
         Dim bBrush As New SolidBrush(Color.Black)
@@ -16,7 +16,7 @@ Partial Module GraphDrawing2
         Dim maxXI, maxXD As Double
         Dim minpointIndexI As Integer
         Dim maxtext, minttext As String
-        Dim MyPen As Pen = New Pen(fog.LineColor)
+        Dim MyPen As Pen = New Pen(style.LineColor)
         MyPen.Width = BinaryResources.GetFloat(0)
         Dim firstPath As New GraphicsPath
 
@@ -99,9 +99,9 @@ Partial Module GraphDrawing2
                     Pont_1_y = Pont_2_y
                 Next
 
-                If Not fog.FillArea Then
+                If Not style.FillArea Then
                     GraphStyle = BinaryResources.GetInt(1)
-                ElseIf fog.ShowSymbols Then
+                ElseIf style.ShowSymbols Then
                     GraphStyle = BinaryResources.GetInt(3)
                 Else
                     GraphStyle = BinaryResources.GetInt(0)
@@ -118,7 +118,7 @@ Partial Module GraphDrawing2
                         Pont_2_y = Zeroy + (Grp.Ymax - newheaders(i)) * y_scale
                         Pont_2_x = ZeroPointX
                         g.DrawLine(MyPen, Pont_1_x, Pont_1_y, Pont_2_x, Pont_2_y)
-                        g.DrawPath(fog.LinePen, firstPath)
+                        g.DrawPath(style.LinePen, firstPath)
                     Case 1
 
                         SecondPath = firstPath
@@ -151,7 +151,7 @@ Partial Module GraphDrawing2
                         SecondPath.AddLine(Pont_1_x, Pont_1_y, Pont_2_x, Pont_2_y)
                         SecondPath.CloseFigure()
                         g.FillPath(BrushFeltolt, SecondPath)
-                        g.DrawPath(fog.LinePen, firstPath)
+                        g.DrawPath(style.LinePen, firstPath)
                         g.DrawLine(MyPen, Pont_1_x, Pont_1_y, Pont_2_x, Pont_2_y)
                     Case 3
 
@@ -160,7 +160,7 @@ Partial Module GraphDrawing2
 
                 Dim distance As Double
                 Dim miniX As Integer
-                If fog.ShowBars Then
+                If style.ShowBars Then
                     distance = Math.Abs((newheaders(BinaryResources.GetInt(1)) - newheaders(addinc)) * x_scale)
                     miniX = distance / BinaryResources.GetDouble(195)
 
@@ -168,13 +168,13 @@ Partial Module GraphDrawing2
                     miniX = Math.Max(miniX, BinaryResources.GetInt(0))
 
                     ''Nyiakl
-                    If Not fog.Smooth Then
+                    If Not style.Smooth Then
                         For i = addinc To BinaryResources.GetInt(1) Step BinaryResources.GetInt(1) - miniX
                             'fordítva rajzolás
                             If Math.Abs(NewVals(i, PointI) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                                 Pont_2_y = Zeroy + (Grp.Ymax - newheaders(i)) * y_scale
                                 Pont_2_x = ZeroPointX + NewVals(i, PointI) / valueDivider * valueMultiplier
-                                Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), Pont_2_x, Pont_2_y, ZeroPointX, Pont_2_y, "", CBool(BinaryResources.GetInt(1)), fog.LinePen.Color, GraphText_Font)
+                                Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), Pont_2_x, Pont_2_y, ZeroPointX, Pont_2_y, "", CBool(BinaryResources.GetInt(1)), style.LinePen.Color, GraphText_Font)
 
                             End If
                         Next i
@@ -187,20 +187,20 @@ Partial Module GraphDrawing2
                             If Math.Abs(NewVals(i, PointI) * valueMultiplier) > BinaryResources.GetDouble(95) Then
                                 Pont_2_y = Zeroy + (Grp.Ymax - newheaders(i)) * y_scale
                                 Pont_2_x = ZeroPointX + NewVals(i, PointI) / valueDivider * valueMultiplier
-                                Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), ZeroPointX, Pont_2_y, Pont_2_x, Pont_2_y, "", CBool(BinaryResources.GetInt(1)), fog.LinePen.Color, GraphText_Font)
+                                Draw_Arrow_FromToGR(g, BinaryResources.GetInt(21), BinaryResources.GetInt(21), ZeroPointX, Pont_2_y, Pont_2_x, Pont_2_y, "", CBool(BinaryResources.GetInt(1)), style.LinePen.Color, GraphText_Font)
 
                             End If
                         Next i
 
                     End If
                 End If
-                If fog.LineWidth > BinaryResources.GetInt(1) Then
+                If style.LineWidth > BinaryResources.GetInt(1) Then
                     For i = BinaryResources.GetInt(1) To addinc Step BinaryResources.GetInt(0)
 
                         Pont_1_x = ZeroPointX - NewVals(i, PointI) / valueDivider * valueMultiplier
 
                         Pont_1_y = Zeroy + (Grp.Ymax - newheaders(i)) * y_scale
-                        DrawMarkGR(g, fog.MarkerSize, fog.MarkerSize, Pont_1_x, Pont_1_y, fog)
+                        DrawMarkGR(g, style.MarkerSize, style.MarkerSize, Pont_1_x, Pont_1_y, style)
 
                     Next
                 End If

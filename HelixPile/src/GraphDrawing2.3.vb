@@ -307,7 +307,7 @@ Partial Module GraphDrawing2
         Dim yUpper As Integer
         Dim xLabelRI As Integer
         Dim xMinorEnd As Integer
-        Dim logxmoberl As Double
+        Dim logXmin As Double
         Dim myFont As New Font("Times New Roman", 8, FontStyle.Bold)
         Dim mysolidb As New SolidBrush(Color.Black)
         Dim xstring As String
@@ -346,9 +346,9 @@ Partial Module GraphDrawing2
 
         If paramSet.ShowLegend Then
             If paramSet.Xmin > 0 Then
-                logxmoberl = Math.Log(paramSet.Xmin, 10.0F) 'IT BE A REAL NUMBER
+                logXmin = Math.Log(paramSet.Xmin, 10.0F) 'IT BE A REAL NUMBER
             End If
-            scalex = (ImageWidth - x1 - VerticalRightMargin) / (Math.Log(xlabel, 10.0) - logxmoberl)
+            scalex = (ImageWidth - x1 - VerticalRightMargin) / (Math.Log(xlabel, 10.0) - logXmin)
         End If
         If paramSet.ShowTicks Then
             If paramSet.DrawCurve Then
@@ -381,7 +381,7 @@ Partial Module GraphDrawing2
                 If xplot_old > paramSet.Xmax Then
                     Exit For
                 End If
-                xRight = CInt(x1 + (Math.Log(xplot_old, 10.0) - logxmoberl) * scalex)
+                xRight = CInt(x1 + (Math.Log(xplot_old, 10.0) - logXmin) * scalex)
                 Try
                     If (ShortTick < 21) And (ShortTick > 1) Then
                         If paramSet.AutoScale Then
@@ -412,7 +412,7 @@ Partial Module GraphDrawing2
                 ShortTick = ShortTick + 1
             Loop Until ShortTick > 21
             If ylabel_old > 0 Then
-                xRight = CInt(x1 + (Math.Log(ylabel_old, 10.0) - logxmoberl) * scalex)
+                xRight = CInt(x1 + (Math.Log(ylabel_old, 10.0) - logXmin) * scalex)
                 If paramSet.ShowPoints Then
                     g.DrawLine(myPen, xRight, yLeft, xRight, yUpper)
                 End If
@@ -436,7 +436,7 @@ Partial Module GraphDrawing2
             g.DrawLine(myPen, xLeft, yLeft, xRight, yUpper)
 
             'THIS IS LOG SECTION
-            xRight = CInt(x1 + (Math.Log(paramSet.Xmax, 10.0) - logxmoberl) * scalex)
+            xRight = CInt(x1 + (Math.Log(paramSet.Xmax, 10.0) - logXmin) * scalex)
             xLabelRI = xRight
             If paramSet.Enabled Then
                 g.DrawLine(myPen, xRight, yLeft, xRight, yUpper)
@@ -506,7 +506,7 @@ Partial Module GraphDrawing2
             yUpper = CInt(yLeft + System.Math.Abs(paramSet.Ymax - paramSet.Ymin) * scaley)
             g.DrawLine(myPen, xLeft, yLeft, xRight, yUpper)
             'THIS IS LOG SECTION
-            xRight = CInt(x1 + (Math.Log(paramSet.Xmax, 10.0) - logxmoberl) * scalex)
+            xRight = CInt(x1 + (Math.Log(paramSet.Xmax, 10.0) - logXmin) * scalex)
             xLabelRI = xRight
             If paramSet.Enabled Then
                 g.DrawLine(myPen, xRight, yLeft, xRight, yUpper)

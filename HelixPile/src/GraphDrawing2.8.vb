@@ -6,7 +6,7 @@ Partial Friend Module GraphDrawing2
     ''' counterclockwise as seen. Any exception ends the drawing silently, and lines already drawn
     ''' stay on the surface.
     ''' </summary>
-    Public Sub DrawLeaderTo(ByRef acadaptat As System.Drawing.Graphics,
+    Public Sub DrawLeaderTo(ByRef g As System.Drawing.Graphics,
                         ByVal X As Double, ByVal Y As Double,
                         alpha As Double, currentangle As Double,
                          linelenght As Double, scale1 As Double,
@@ -57,9 +57,9 @@ Partial Friend Module GraphDrawing2
 
             ' All three lines use blackPen as passed, so the caller's current width and color
             ' apply.
-            acadaptat.DrawLine(blackPen, p0, p2)
-            acadaptat.DrawLine(blackPen, p0, p3)
-            acadaptat.DrawLine(blackPen, p0, p1)
+            g.DrawLine(blackPen, p0, p2)
+            g.DrawLine(blackPen, p0, p3)
+            g.DrawLine(blackPen, p0, p1)
 
 
             ' The tail runs from the outer end back against currentangle by extend; extend is only
@@ -67,13 +67,13 @@ Partial Friend Module GraphDrawing2
             If extend <> BinaryResources.GetDouble(8) Then
                 p4.X = x1 - (extend * Math.Cos(currentangle))
                 p4.Y = y1 + (extend * Math.Sin(currentangle))
-                acadaptat.DrawLine(blackPen, p1, p4)
+                g.DrawLine(blackPen, p1, p4)
             End If
 
             ' The text is measured on the same Graphics that draws it, so the size follows this
             ' surface's text settings.
-            Dim leaderlenght = BinaryResources.GetDouble(17) * acadaptat.MeasureString(giatri, sysFont).Width
-            Dim Height As Double = acadaptat.MeasureString(giatri, sysFont).Height
+            Dim leaderlenght = BinaryResources.GetDouble(17) * g.MeasureString(giatri, sysFont).Width
+            Dim Height As Double = g.MeasureString(giatri, sysFont).Height
             ' The slope is only taken when the x coordinates differ exactly, so this division is
             ' never by zero.
             If x2 <> x1 Then
@@ -138,7 +138,7 @@ Partial Friend Module GraphDrawing2
             ' includes the case where no branch above set x5 to y7 and they are all still zero.
             Using linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, blackPen.Color, blackPen.Color)
 
-            acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(x5), CSng(y5), CSng(x7), CSng(y7))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
+            g.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(x5), CSng(y5), CSng(x7), CSng(y7))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
             End Using
 
         Catch
@@ -150,7 +150,7 @@ Partial Friend Module GraphDrawing2
     ''' Builds the same dimension outline as the drawing overload below into gp instead of painting
     ''' it; no text is added to the path.
     ''' </summary>
-    Public Sub DrawDimension(ByRef acadaptat As System.Drawing.Graphics,
+    Public Sub DrawDimension(ByRef g As System.Drawing.Graphics,
                        ByVal X1 As Double, ByVal Y1 As Double,
                        ByVal X2 As Double, ByVal Y2 As Double,
                         ByVal xtemp2 As Integer, ByVal Rangle As Integer, ByVal giatri As String, ByVal dimTextColor As System.Drawing.Color,
@@ -250,7 +250,7 @@ Partial Friend Module GraphDrawing2
     ''' RotateString; otherwise it is drawn in a box. The method ends by setting blackPen's width
     ''' and color, which changes the caller's pen object.
     ''' </summary>
-    Public Sub DrawDimension(ByRef acadaptat As System.Drawing.Graphics,
+    Public Sub DrawDimension(ByRef g As System.Drawing.Graphics,
                        ByVal X1 As Double, ByVal Y1 As Double,
                        ByVal X2 As Double, ByVal Y2 As Double,
                         ByVal xtemp2 As Integer, ByVal Rangle As Integer, ByVal giatri As String, ByVal dimTextColor As System.Drawing.Color,
@@ -312,21 +312,21 @@ Partial Friend Module GraphDrawing2
 
             ' p0 to p2 and p0 to p4 together form one straight stroke through the first end along
             ' the offset direction; p3 and p5 are the slanted ones.
-            acadaptat.DrawLine(blackPen, p0, p1)
-            acadaptat.DrawLine(blackPen, p0, p2)
-            acadaptat.DrawLine(blackPen, p0, p4)
-            acadaptat.DrawLine(blackPen, p0, p3)
-            acadaptat.DrawLine(blackPen, p0, p5)
-            acadaptat.DrawLine(blackPen, p1, p6)
-            acadaptat.DrawLine(blackPen, p1, p8)
-            acadaptat.DrawLine(blackPen, p1, p7)
-            acadaptat.DrawLine(blackPen, p1, p9)
+            g.DrawLine(blackPen, p0, p1)
+            g.DrawLine(blackPen, p0, p2)
+            g.DrawLine(blackPen, p0, p4)
+            g.DrawLine(blackPen, p0, p3)
+            g.DrawLine(blackPen, p0, p5)
+            g.DrawLine(blackPen, p1, p6)
+            g.DrawLine(blackPen, p1, p8)
+            g.DrawLine(blackPen, p1, p7)
+            g.DrawLine(blackPen, p1, p9)
 
             Dim start As System.Drawing.PointF = New System.Drawing.PointF()
             Dim last As System.Drawing.PointF = New System.Drawing.PointF()
 
-            Dim leaderlenght = BinaryResources.GetDouble(17) * acadaptat.MeasureString(giatri, sysFont).Width
-            Dim Height As Double = acadaptat.MeasureString(giatri, sysFont).Height
+            Dim leaderlenght = BinaryResources.GetDouble(17) * g.MeasureString(giatri, sysFont).Width
+            Dim Height As Double = g.MeasureString(giatri, sysFont).Height
 
             Dim W, H, w1, h1 As Double
 
@@ -339,7 +339,7 @@ Partial Friend Module GraphDrawing2
             ' plain text width. The sign test on Rangle then picks which side of the midpoint the
             ' box goes.
             If X1 = X2 And If(Y1 = Y2, 1, 0) = BinaryResources.GetInt(1) Then
-                leaderlenght = acadaptat.MeasureString(giatri, sysFont).Width
+                leaderlenght = g.MeasureString(giatri, sysFont).Width
                 If Rangle >= BinaryResources.GetInt(1) Then
                     W = x - leaderlenght - xtemp2 / BinaryResources.GetDouble(11)
                     H = y - Height / BinaryResources.GetDouble(11)
@@ -425,17 +425,17 @@ Partial Friend Module GraphDrawing2
                 W = x
 
                 If Math.Sin(angle) > BinaryResources.GetDouble(8) Then
-                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + acadaptat.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
+                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + g.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
                 Else
-                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + acadaptat.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
+                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + g.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
                 End If
 
-                H = y - (acadaptat.MeasureString(giatri, sysFont).Width / BinaryResources.GetFloat(2)) * Math.Sin(angle)
-                RotateString(acadaptat, giatri, angle * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), W, H, sysFont)
+                H = y - (g.MeasureString(giatri, sysFont).Width / BinaryResources.GetFloat(2)) * Math.Sin(angle)
+                RotateString(g, giatri, angle * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), W, H, sysFont)
 
             Else
 
-                acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(W), CSng(H), CSng(w1), CSng(h1))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
+                g.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(W), CSng(H), CSng(w1), CSng(h1))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
             End If
             End Using
             ' This is reached only if nothing above threw; after a failed draw the caller's pen
@@ -451,7 +451,7 @@ Partial Friend Module GraphDrawing2
     ''' <summary>
     ''' Same as the overload above, plus lc, which changes the offsets of the rotated text.
     ''' </summary>
-    Public Sub DrawDimension(ByRef acadaptat As System.Drawing.Graphics,
+    Public Sub DrawDimension(ByRef g As System.Drawing.Graphics,
                       ByVal X1 As Double, ByVal Y1 As Double,
                       ByVal X2 As Double, ByVal Y2 As Double,
                        ByVal xtemp2 As Integer, ByVal Rangle As Integer, ByVal giatri As String, ByVal dimTextColor As System.Drawing.Color,
@@ -512,21 +512,21 @@ Partial Friend Module GraphDrawing2
             p9.X = x100
             p9.Y = y100
 
-            acadaptat.DrawLine(blackPen, p0, p1)
-            acadaptat.DrawLine(blackPen, p0, p2)
-            acadaptat.DrawLine(blackPen, p0, p4)
-            acadaptat.DrawLine(blackPen, p0, p3)
-            acadaptat.DrawLine(blackPen, p0, p5)
-            acadaptat.DrawLine(blackPen, p1, p6)
-            acadaptat.DrawLine(blackPen, p1, p8)
-            acadaptat.DrawLine(blackPen, p1, p7)
-            acadaptat.DrawLine(blackPen, p1, p9)
+            g.DrawLine(blackPen, p0, p1)
+            g.DrawLine(blackPen, p0, p2)
+            g.DrawLine(blackPen, p0, p4)
+            g.DrawLine(blackPen, p0, p3)
+            g.DrawLine(blackPen, p0, p5)
+            g.DrawLine(blackPen, p1, p6)
+            g.DrawLine(blackPen, p1, p8)
+            g.DrawLine(blackPen, p1, p7)
+            g.DrawLine(blackPen, p1, p9)
 
             Dim start As System.Drawing.PointF = New System.Drawing.PointF()
             Dim last As System.Drawing.PointF = New System.Drawing.PointF()
 
-            Dim leaderlenght = BinaryResources.GetDouble(17) * acadaptat.MeasureString(giatri, sysFont).Width
-            Dim Height As Double = acadaptat.MeasureString(giatri, sysFont).Height
+            Dim leaderlenght = BinaryResources.GetDouble(17) * g.MeasureString(giatri, sysFont).Width
+            Dim Height As Double = g.MeasureString(giatri, sysFont).Height
 
             Dim W, H, w1, h1 As Double
 
@@ -534,7 +534,7 @@ Partial Friend Module GraphDrawing2
             x = (x11 + x22) / BinaryResources.GetDouble(11)
             y = (y11 + y22) / BinaryResources.GetDouble(11)
             If X1 = X2 And If(Y1 = Y2, 1, 0) = BinaryResources.GetInt(1) Then
-                leaderlenght = acadaptat.MeasureString(giatri, sysFont).Width
+                leaderlenght = g.MeasureString(giatri, sysFont).Width
                 If Rangle >= BinaryResources.GetInt(1) Then
                     W = x - leaderlenght - xtemp2 / BinaryResources.GetDouble(11)
                     H = y - Height / BinaryResources.GetDouble(11)
@@ -613,17 +613,17 @@ Partial Friend Module GraphDrawing2
                     ilc = -1
                 End If
                 If Math.Sin(angle) > BinaryResources.GetDouble(8) Then
-                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + acadaptat.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
+                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + g.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
                 Else
-                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + acadaptat.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
+                    W += (xtemp2) / BinaryResources.GetDouble(11) * Math.Sin(angle) + g.MeasureString(giatri, sysFont).Height * Math.Sin(angle)
                 End If
 
-                H = y - ilc * acadaptat.MeasureString(giatri, sysFont).Width / BinaryResources.GetFloat(2) * Math.Sin(angle) + ilc * acadaptat.MeasureString(giatri, sysFont).Height * Math.Cos(angle)
-                RotateString(acadaptat, giatri, angle * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), W, H, sysFont)
+                H = y - ilc * g.MeasureString(giatri, sysFont).Width / BinaryResources.GetFloat(2) * Math.Sin(angle) + ilc * g.MeasureString(giatri, sysFont).Height * Math.Cos(angle)
+                RotateString(g, giatri, angle * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), W, H, sysFont)
 
             Else
 
-                acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(W), CSng(H), CSng(w1), CSng(h1))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
+                g.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(W), CSng(H), CSng(w1), CSng(h1))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
             End If
             End Using
             ' As in the overload above, this reset changes the caller's pen and is skipped when
@@ -641,7 +641,7 @@ Partial Friend Module GraphDrawing2
     ''' follows. Both cosine and sine terms are subtracted here, so the same currentangle is
     ''' mirrored left to right compared with DrawLeaderTo.
     ''' </summary>
-    Public Sub DrawHalfLeader(ByRef acadaptat As System.Drawing.Graphics,
+    Public Sub DrawHalfLeader(ByRef g As System.Drawing.Graphics,
                          ByVal X As Double, ByVal Y As Double,
                          alpha As Double, currentangle As Double,
                          linelenght As Double, scale1 As Double,
@@ -699,19 +699,19 @@ Partial Friend Module GraphDrawing2
 
             ' Exactly one barb is drawn: p0 to p3 for True, p0 to p5 for False.
             If _ltr = True Then
-                acadaptat.DrawLine(blackPen, p0, p3)
+                g.DrawLine(blackPen, p0, p3)
             End If
             If _ltr = False Then
-                acadaptat.DrawLine(blackPen, p0, p5)
+                g.DrawLine(blackPen, p0, p5)
 
             End If
 
 
-            acadaptat.DrawLine(blackPen, p0, p1)
+            g.DrawLine(blackPen, p0, p1)
 
 
-            Dim leaderlenght = BinaryResources.GetDouble(17) * acadaptat.MeasureString(giatri, sysFont).Width
-            Dim Height As Double = acadaptat.MeasureString(giatri, sysFont).Height
+            Dim leaderlenght = BinaryResources.GetDouble(17) * g.MeasureString(giatri, sysFont).Width
+            Dim Height As Double = g.MeasureString(giatri, sysFont).Height
             ' The slope is only taken when the x coordinates differ exactly, so this division is
             ' never by zero.
             If x1 <> x6 Then
@@ -771,7 +771,7 @@ Partial Friend Module GraphDrawing2
             ' the empty Catch drops the label, while the shaft and barb stay drawn.
             Using linearBrush = New System.Drawing.Drawing2D.LinearGradientBrush(start, last, blackPen.Color, blackPen.Color)
 
-            acadaptat.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(x5), CSng(y5), CSng(x7), CSng(y7))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
+            g.DrawString(giatri, sysFont, linearBrush, New System.Drawing.RectangleF(CSng(x5), CSng(y5), CSng(x7), CSng(y7))) 'x5 ngang,y5 dọc, x7 dài ngang,y7 dài dọc
             End Using
 
         Catch

@@ -35,15 +35,15 @@ Public Class GraphicsHelicalSolidSquare
     Public Overrides Sub Draw()
 
         Dim scale As Single = 2.0 * Math.Min(width, height) / DforScale
-        Dim TraWhistorigrafico = height / 2 / scale - DforScale / 2
+        Dim offset = height / 2 / scale - DforScale / 2
         If Dgrout > 0 Then
             drawFillCircle(penCenterline, Brushes.LightGray, Dgrout, scale, 0, 0)
 
             drawHorizontalDimensions(penCenterline,
                                 -Dgrout / 2,
                                 Dgrout / 2,
-                                DforScale / 2 + TraWhistorigrafico * 234.0,
-                                DforScale / 2 + TraWhistorigrafico * 234.0,
+                                DforScale / 2 + offset * 234.0,
+                                DforScale / 2 + offset * 234.0,
                                 Math.Round(Dgrout, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                 scale,
                                 scale)
@@ -56,8 +56,8 @@ Public Class GraphicsHelicalSolidSquare
             drawHorizontalDimensions(penCenterline,
                                 -D_Rc / 2,
                                 D_Rc / 2,
-                                DforScale / 2 + TraWhistorigrafico * 234.0,
-                                DforScale / 2 + TraWhistorigrafico * 234.0,
+                                DforScale / 2 + offset * 234.0,
+                                DforScale / 2 + offset * 234.0,
                                 Math.Round(D_Rc, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                 scale,
                                 scale)
@@ -74,8 +74,8 @@ Public Class GraphicsHelicalSolidSquare
         drawHorizontalDimensions(penCenterline,
                                     -SSwidth / 2,
                                     SSwidth / 2,
-                                    DforScale / 2 + TraWhistorigrafico * 1.0,
-                                    DforScale / 2 + TraWhistorigrafico * 1.0,
+                                    DforScale / 2 + offset * 1.0,
+                                    DforScale / 2 + offset * 1.0,
                                     Math.Round(SSwidth, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                     scale,
                                     scale)
@@ -87,8 +87,8 @@ Public Class GraphicsHelicalSolidSquare
             drawHorizontalDimensions(penCenterline,
                                 -Dex / 2,
                                 Dex / 2,
-                                DforScale / 2 + TraWhistorigrafico * 177.0,
-                                DforScale / 2 + TraWhistorigrafico * 177.0,
+                                DforScale / 2 + offset * 177.0,
+                                DforScale / 2 + offset * 177.0,
                                 Math.Round(Dex, 2) & CountryLookup.DesignSections(0).ProjectInfo.d,
                                 scale,
                                 scale)

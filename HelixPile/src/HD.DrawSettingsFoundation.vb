@@ -129,17 +129,17 @@ Partial Module LateralPileDrawing
         End Sub
 
         Public Shared Function AdjustXaxisLimsForGraphSetting(ByRef minx As Double, ByRef maxx As Double, ByRef GraphSettingsAll As List(Of GraphDrawing2.GraphSettings), ByRef GraphSetting_Xtype As List(Of Integer), ByRef rescat As Integer) As Integer
-            Dim selectedPange As Integer = -1
+            Dim selectedRange As Integer = -1
             If GraphSettingsAll Is Nothing OrElse GraphSettingsAll.Count = 0 Then Return -1
 
             For i As Integer = BinaryResources.GetInt(1) To GraphSetting_Xtype.Count - BinaryResources.GetInt(0)
                 If GraphSetting_Xtype(i) = rescat Then
-                    selectedPange = i ' there is an xscaled max min
+                    selectedRange = i ' there is an xscaled max min
                     maxx = Math.Max(maxx, GraphSettingsAll(i).Xmax)
                     minx = Math.Min(minx, GraphSettingsAll(i).Xmin)
                 End If
             Next
-            Return selectedPange
+            Return selectedRange
         End Function
         Public Shared Sub DrawLateralAnalysisResultsPileCaps(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef aps As SummaryTableBuilder.DesignSection, ByRef diax As Double, ByRef diaz As Double, ByRef rescat As Integer)
             If aps.IsCalculated Then
@@ -413,72 +413,72 @@ Partial Module LateralPileDrawing
 
 
         End Sub
-        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As MOD_PileClass.Pile, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef rchi As Integer, ByRef excludeheadmovetext_under1 As Boolean, ByRef linetoused As Integer, ByRef gcores As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef momentfullload As Integer, ByRef pilerchi As Integer, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef gridid As Integer)
+        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As MOD_PileClass.Pile, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef stage As Integer, ByRef showTransparent As Boolean, ByRef transparentLevelMax As Integer, ByRef showStressCheck As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef resultToShow As Integer, ByRef graphWidth As Integer, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults, ByRef gridid As Integer)
 
             Dim md_def As Integer = BinaryResources.GetInt(1)
-            Dim tmpwidth As Double = Math.Max(UnitConversions.PressureUnitScale, linetoused)
+            Dim tmpwidth As Double = Math.Max(UnitConversions.PressureUnitScale, transparentLevelMax)
 
             If UnitConversions.ShowTextBoxes Then 'Draw single pile gridid=Chosen Stress
                 tmpwidth = BinaryResources.GetDouble(91)
-                If Not fpile.IsActive(rchi) Then Exit Sub
+                If Not fpile.IsActive(stage) Then Exit Sub
             End If
             'Calculate Base line location of pile
             If fpile.IsHelical() Then
-                fpile.Draw(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                fpile.Draw(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), stage, leftadj, topadj, gs, LoadScale, showTransparent, tmpwidth, showStressCheck, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             Else
-                fpile.MyPile.drawNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+                fpile.MyPile.drawNH(ga, CountryLookup.NonHelicalSections(), stage, leftadj, topadj, gs, LoadScale, showTransparent, tmpwidth, showStressCheck, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
             End If
 
-            Select Case momentfullload
+            Select Case resultToShow
                 Case 0
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinDX(rchi, resMin, resMax, apileres.StressPoints(rchi))
+                    ReturnMaxMinDX(stage, resMin, resMax, apileres.StressPoints(stage))
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
-                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                        drawingmult = (BinaryResources.GetInt(1) - graphWidth) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(9)
                     End If
-                    Draw_Pile_LateralDisplacements(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).FillBrush, md_def, gridid)
+                    Draw_Pile_LateralDisplacements(ga, stage, apileres.StressPoints(stage), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).FillBrush, md_def, gridid)
                 Case 1
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinMoment(rchi, resMin, resMax, apileres.StressPoints(rchi), UnitConversions.ForceRecalc, gridid)
+                    ReturnMaxMinMoment(stage, resMin, resMax, apileres.StressPoints(stage), UnitConversions.ForceRecalc, gridid)
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
-                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                        drawingmult = (BinaryResources.GetInt(1) - graphWidth) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_Moments(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, md_def, gridid)
+                    Draw_Pile_Moments(ga, stage, apileres.StressPoints(stage), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).FillBrush, md_def, gridid)
                 Case 2
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinShear(rchi, resMin, resMax, apileres.StressPoints(rchi), gridid)
+                    ReturnMaxMinShear(stage, resMin, resMax, apileres.StressPoints(stage), gridid)
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
-                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                        drawingmult = (BinaryResources.GetInt(1) - graphWidth) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_Shears(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, md_def, gridid)
+                    Draw_Pile_Shears(ga, stage, apileres.StressPoints(stage), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).FillBrush, md_def, gridid)
                 Case 3
                     Dim resMin As Double, resMax As Double
-                    ReturnMaxMinHreact(rchi, resMin, resMax, apileres.StressPoints(rchi), gridid)
+                    ReturnMaxMinHreact(stage, resMin, resMax, apileres.StressPoints(stage), gridid)
                     Dim drawingmult As Double
                     If resMax - resMin <> BinaryResources.GetDouble(8) Then
-                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                        drawingmult = (BinaryResources.GetInt(1) - graphWidth) / (resMax - resMin)
                     Else
                         drawingmult = BinaryResources.GetDouble(3)
                     End If
-                    Draw_Pile_LateralSoilReactions(ga, rchi, apileres.StressPoints(rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).FillBrush, md_def, gridid)
+                    Draw_Pile_LateralSoilReactions(ga, stage, apileres.StressPoints(stage), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).FillBrush, md_def, gridid)
 
             End Select
             If UnitConversions.IsCalibrated Then 'draw dimensions
                 If fpile.IsHelical() Then
-                    fpile.MyPile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                    fpile.MyPile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), stage, leftadj, topadj, gs, LoadScale, showTransparent, tmpwidth, showStressCheck, ac, afont)
                 Else
-                    fpile.MyPile.drawdimensionsNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                    fpile.MyPile.drawdimensionsNH(ga, CountryLookup.NonHelicalSections(), stage, leftadj, topadj, gs, LoadScale, showTransparent, tmpwidth, showStressCheck, ac, afont)
                 End If
-                fpile.MyPile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                fpile.MyPile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.MyPile.Index), stage, leftadj, topadj, gs, LoadScale, showTransparent, tmpwidth, showStressCheck, ac, afont)
             End If
 
 
@@ -533,23 +533,23 @@ Partial Module LateralPileDrawing
             End If
 
         End Sub
-        Public Shared Function SettlementPY_ReturnYmax(ByRef rchi As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults) As Double
+        Public Shared Function SettlementPY_ReturnYmax(ByRef stage As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim hmax As Double = BinaryResources.GetDouble(15)
             If apileres.PYcriteria IsNot Nothing Then
-                For i As Integer = BinaryResources.GetInt(1) To apileres.PYcriteria(rchi).PY.GetUpperBound(BinaryResources.GetInt(1))
-                    If apileres.PYcriteria(rchi).PY IsNot Nothing Then hmax = Math.Max(hmax, apileres.PYcriteria(rchi).PY(i).y(BinaryResources.GetInt(0)))
+                For i As Integer = BinaryResources.GetInt(1) To apileres.PYcriteria(stage).PY.GetUpperBound(BinaryResources.GetInt(1))
+                    If apileres.PYcriteria(stage).PY IsNot Nothing Then hmax = Math.Max(hmax, apileres.PYcriteria(stage).PY(i).y(BinaryResources.GetInt(0)))
                 Next
             End If
 
             Return hmax
         End Function
-        Public Shared Sub GenerateDepthCapacityTable(ByRef td As String(,), ByRef oen As MOD_Helical.Helical_Pile, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults)
+        Public Shared Sub GenerateDepthCapacityTable(ByRef td As String(,), ByRef pile As MOD_Helical.Helical_Pile, ByRef apileres As MOD_HelicalPileResults.HelicalPileResults)
             td = Nothing
             Dim phiValue As Double
             If apileres.Zdepth IsNot Nothing Then
                 Dim tdcap As Integer = apileres.Zdepth.GetUpperBound(BinaryResources.GetInt(1))
                 tdcap += BinaryResources.GetInt(3)
-                If oen.IsHelical() Then
+                If pile.IsHelical() Then
                     ReDim td(BinaryResources.GetInt(17) - 1, tdcap)
                 Else
                     ReDim td(BinaryResources.GetInt(16) - 1, tdcap)
@@ -568,7 +568,7 @@ Partial Module LateralPileDrawing
                 td(BinaryResources.GetInt(2), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62067)
                 td(BinaryResources.GetInt(15), ri) = TextDecoder.Decode("", 60354)
                 td(BinaryResources.GetInt(15), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62067)
-                If oen.IsHelical() Then
+                If pile.IsHelical() Then
                     td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 63031)
                     td(BinaryResources.GetInt(16), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Packaging & TextDecoder.Decode("", 62067)
 
@@ -983,7 +983,7 @@ Partial Module LateralPileDrawing
 
         End Sub
 
-        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -999,11 +999,11 @@ Partial Module LateralPileDrawing
                 p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
                 p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 For i = BinaryResources.GetInt(1) To stepi
-                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p1, p3, p2, p4)
-                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
@@ -1021,11 +1021,11 @@ Partial Module LateralPileDrawing
 
             End Try
             If drawvalues Then
-                PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+                PlotValuesLocalMaximaMin(g, a, gs, valueMultiplier, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
             End If
         End Sub
 
-        Public Shared Sub Draw_Along_Points_Perp(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+        Public Shared Sub Draw_Along_Points_Perp(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -1041,10 +1041,10 @@ Partial Module LateralPileDrawing
                 p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 For i = BinaryResources.GetInt(1) To stepi
                     p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                     v1.AddLine(p1, p3, p2, p4)
                     c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
@@ -1061,10 +1061,10 @@ Partial Module LateralPileDrawing
 
             End Try
             If drawvalues Then
-                PlotValuesLocalMaximaMin_Perp(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+                PlotValuesLocalMaximaMin_Perp(g, a, gs, valueMultiplier, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
             End If
         End Sub
-        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean, ByVal filledIn As Boolean)
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean, ByVal filledIn As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -1085,15 +1085,15 @@ Partial Module LateralPileDrawing
                     p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 Else
                     i = BinaryResources.GetInt(0)
-                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                 End If
                 For i = BinaryResources.GetInt(1) To stepi
-                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p4 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p1, p3, p2, p4)
-                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    c2y = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
@@ -1116,10 +1116,10 @@ Partial Module LateralPileDrawing
             End Try
 
             If drawvalues Then
-                PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+                PlotValuesLocalMaximaMin(g, a, gs, valueMultiplier, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
             End If
         End Sub
-        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer
             Dim p1 As Integer, p3 As Integer
@@ -1135,22 +1135,22 @@ Partial Module LateralPileDrawing
                     'store peak positive values
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
-                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     End If
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     If rightX(i) <> BinaryResources.GetDouble(8) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
@@ -1158,25 +1158,25 @@ Partial Module LateralPileDrawing
                 Else
                     'store negative values
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     midstr = Math.Round(rightX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If leftX(i) <> rightX(i) Then
-                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
-                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(rightX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     midstr = Math.Round(leftX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
 
@@ -1190,7 +1190,7 @@ Partial Module LateralPileDrawing
 
 
 
-        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef a As MOD_HelicalPileResults.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer
             Dim p1 As Integer, p3 As Integer
@@ -1207,21 +1207,21 @@ Partial Module LateralPileDrawing
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
                             p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = BinaryResources.GetInt(1)
                     p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                     If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     End If
                     i = stepi
                     p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                     If rightX(i) <> BinaryResources.GetDouble(8) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
@@ -1230,24 +1230,24 @@ Partial Module LateralPileDrawing
                     'store negative values
                     i = BinaryResources.GetInt(1)
                     p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                     midstr = Math.Round(rightX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If leftX(i) <> rightX(i) Then
                             p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                             p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                             midstr = Math.Round(rightX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = stepi
                     p3 = topadj + (gs.Ymax - a.Z(i)) * xmult + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    p1 = leftadj + (a.X(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier - L * yMult * Math.Cos(pAngle)
                     midstr = Math.Round(leftX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
 
@@ -1296,7 +1296,7 @@ Partial Module LateralPileDrawing
             Next
         End Sub
 
-        Public Shared Sub Draw_StressRatioOnPile(ByRef g As Graphics, rchi As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
+        Public Shared Sub Draw_StressRatioOnPile(ByRef g As Graphics, stage As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
             Dim br As New SolidBrush(Color.Black)
             Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
             Dim sb As New SolidBrush(Color.Blue)
@@ -1310,20 +1310,20 @@ Partial Module LateralPileDrawing
                 ShearAngle = Math.Asin(Math.Sin(ShearAngle) * Math.Cos(GeometryHelpers.ToRadians(fpile.AnglePlan)))
                 'Draw Chunk
                 Dim dkt As Double = CountryLookup.GeneralInfo().Span
-                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
-                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).Z(dkx)
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(stage).Z.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(stage).X(dkx) - Apileres.StressPoints(stage).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(stage).X(dkx) + Apileres.StressPoints(stage).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(stage).X(dkx) + Apileres.StressPoints(stage).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(stage).X(dkx) - Apileres.StressPoints(stage).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(stage).Z(dkx)
                     PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
-                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).Z(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(stage).Z(dkx + BinaryResources.GetInt(0))
                     PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
                     If ShearAngle <> BinaryResources.GetDouble(8) Then
-                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).X(dkx), Apileres.StressPoints(rchi).Z(dkx), ShearAngle)
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(stage).X(dkx), Apileres.StressPoints(stage).Z(dkx), ShearAngle)
                     End If
                     Try
-                        stressratio = Math.Round(Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck, BinaryResources.GetInt(0))
+                        stressratio = Math.Round(Apileres.StressPoints(stage).PYpileRES(dkx).StressCheck, BinaryResources.GetInt(0))
                         sb.Color = UnitConversions.interpolatedColor(stressratio)
                     Catch ex As Exception
                         sb.Color = Color.Red
@@ -1333,14 +1333,14 @@ Partial Module LateralPileDrawing
                 Next
                 'Plot Maximum
                 If UnitConversions.ShowMeshLines Then 'Actual location
-                    Dim Maxz As Double = Apileres.StressPoints(rchi).Z(BinaryResources.GetInt(1))
+                    Dim Maxz As Double = Apileres.StressPoints(stage).Z(BinaryResources.GetInt(1))
                     Dim Maxcheck As Double = BinaryResources.GetDouble(8)
                     Dim Maxxtw As Double
-                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1))
-                        If Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck > Maxcheck Then
-                            Maxz = Apileres.StressPoints(rchi).Z(dkx)
-                            Maxxtw = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
-                            Maxcheck = Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheck
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(stage).Z.GetUpperBound(BinaryResources.GetInt(1))
+                        If Apileres.StressPoints(stage).PYpileRES(dkx).StressCheck > Maxcheck Then
+                            Maxz = Apileres.StressPoints(stage).Z(dkx)
+                            Maxxtw = Apileres.StressPoints(stage).X(dkx) + Apileres.StressPoints(stage).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxcheck = Apileres.StressPoints(stage).PYpileRES(dkx).StressCheck
                         End If
                     Next
                     Dim topadj2 As Integer = topadj + (gs.Ymax - Maxz) * xmult - BinaryResources.GetDouble(60)
@@ -1352,7 +1352,7 @@ Partial Module LateralPileDrawing
 
         End Sub
 
-        Public Shared Sub Draw_StressRatioOnPileShear(ByRef g As Graphics, rchi As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
+        Public Shared Sub Draw_StressRatioOnPileShear(ByRef g As Graphics, stage As Integer, ByRef fpile As MOD_Helical.Helical_Pile, ByRef Apileres As MOD_HelicalPileResults.HelicalPileResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
             Dim br As New SolidBrush(Color.Black)
             Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
             Dim sb As New SolidBrush(Color.Blue)
@@ -1365,20 +1365,20 @@ Partial Module LateralPileDrawing
                 Dim ShearAngle As Double = GeometryHelpers.ToRadians(PAngle)
                 'Draw Chunk
                 Dim dkt As Double = CountryLookup.GeneralInfo().Span
-                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
-                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(rchi).X(dkx) - Apileres.StressPoints(rchi).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
-                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(rchi).Z(dkx)
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(stage).Z.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(stage).X(dkx) - Apileres.StressPoints(stage).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.StressPoints(stage).X(dkx) + Apileres.StressPoints(stage).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(stage).X(dkx) + Apileres.StressPoints(stage).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.StressPoints(stage).X(dkx) - Apileres.StressPoints(stage).D_Shaft(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.StressPoints(stage).Z(dkx)
                     PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
-                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(rchi).Z(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.StressPoints(stage).Z(dkx + BinaryResources.GetInt(0))
                     PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
                     If ShearAngle <> BinaryResources.GetDouble(8) Then
-                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(rchi).X(dkx), Apileres.StressPoints(rchi).Z(dkx), ShearAngle)
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.StressPoints(stage).X(dkx), Apileres.StressPoints(stage).Z(dkx), ShearAngle)
                     End If
                     Try
-                        stressratio = Math.Round(Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV, BinaryResources.GetInt(0))
+                        stressratio = Math.Round(Apileres.StressPoints(stage).PYpileRES(dkx).StressCheckV, BinaryResources.GetInt(0))
                         sb.Color = UnitConversions.interpolatedColor(stressratio)
                     Catch ex As Exception
                         sb.Color = Color.Red
@@ -1389,14 +1389,14 @@ Partial Module LateralPileDrawing
 
                 'Plot Maximum
                 If UnitConversions.ShowMeshLines Then 'Actual location
-                    Dim Maxz As Double = Apileres.StressPoints(rchi).Z(BinaryResources.GetInt(1))
+                    Dim Maxz As Double = Apileres.StressPoints(stage).Z(BinaryResources.GetInt(1))
                     Dim Maxcheck As Double = BinaryResources.GetDouble(8)
                     Dim Maxxtw As Double
-                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(rchi).Z.GetUpperBound(BinaryResources.GetInt(1))
-                        If Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV > Maxcheck Then
-                            Maxz = Apileres.StressPoints(rchi).Z(dkx)
-                            Maxxtw = Apileres.StressPoints(rchi).X(dkx) + Apileres.StressPoints(rchi).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
-                            Maxcheck = Apileres.StressPoints(rchi).PYpileRES(dkx).StressCheckV
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.StressPoints(stage).Z.GetUpperBound(BinaryResources.GetInt(1))
+                        If Apileres.StressPoints(stage).PYpileRES(dkx).StressCheckV > Maxcheck Then
+                            Maxz = Apileres.StressPoints(stage).Z(dkx)
+                            Maxxtw = Apileres.StressPoints(stage).X(dkx) + Apileres.StressPoints(stage).D_Shaft(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxcheck = Apileres.StressPoints(stage).PYpileRES(dkx).StressCheckV
                         End If
                     Next
                     Dim topadj2 As Integer = topadj + (gs.Ymax - Maxz) * xmult - BinaryResources.GetDouble(60)
@@ -1437,7 +1437,7 @@ Partial Module LateralPileDrawing
 
         End Sub
 
-        Public Shared Sub DrawShearsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef fpile As FootingModule.FootingPile, ByRef HI As Integer, ByRef p1 As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2, ByRef AxialLoadOff As Boolean)
+        Public Shared Sub DrawShearsOnPlan(ByRef g As Graphics, stage As Integer, ByRef a As MOD_HelicalPileResults.StressPoint, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef fpile As FootingModule.FootingPile, ByRef HI As Integer, ByRef p1 As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2, ByRef AxialLoadOff As Boolean)
 
             'Use connection member input values instead
             Dim fx As Double = fpile.Element.MyPile.X
@@ -1530,7 +1530,7 @@ Partial Module LateralPileDrawing
             End If
         End Sub
 
-        Public Shared Sub DrawSpringReactionsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef px As Double, ByRef py As Double, ByRef LxSpring As Double, ByRef LySpring As Double, ByRef LzSpring As Double, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef HI As Integer, ByRef CapPen As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2)
+        Public Shared Sub DrawSpringReactionsOnPlan(ByRef g As Graphics, stage As Integer, ByRef px As Double, ByRef py As Double, ByRef LxSpring As Double, ByRef LySpring As Double, ByRef LzSpring As Double, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef HI As Integer, ByRef CapPen As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2)
             Dim fx As Double, fy As Double, fz As Double
             Dim LCAP As Double = BinaryResources.GetDouble(8) 'LCAP = is axial' not needed
             fx = LxSpring : fy = LySpring : fz = LzSpring
@@ -1595,7 +1595,7 @@ Partial Module LateralPileDrawing
         End Sub
 
 
-        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
             Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
@@ -1612,11 +1612,11 @@ Partial Module LateralPileDrawing
                 p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + L * Math.Sin(pAngle) * xmult
                 p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
                 For i = BinaryResources.GetInt(1) To stepi
-                    p4 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p2 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p4 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p1, p3, p2, p4)
-                    c2y = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    c2x = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    c2y = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     v1.AddLine(p2, p4, c2x, c2y)
                     p1 = c2x : p3 = c2y
                 Next
@@ -1634,21 +1634,21 @@ Partial Module LateralPileDrawing
 
             End Try
             If drawvalues Then
-                PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+                PlotValuesLocalMaximaMin(g, a, gs, valueMultiplier, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
             End If
         End Sub
 
         ' Draws the bending moments of a slab strip result along the strip, as the pile cap
         ' diagrams do with Draw_Along_Points.
-        Public Shared Sub Draw_SlabStripResultsMoment(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByVal cd As Integer, ByVal Lstr As String, ByVal negative_orientation As Boolean, ByVal drawvalues As Boolean)
-            Draw_Along_Points(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, a.Moments, a.Moments, cd, Lstr, negative_orientation, drawvalues)
+        Public Shared Sub Draw_SlabStripResultsMoment(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByVal cd As Integer, ByVal Lstr As String, ByVal negative_orientation As Boolean, ByVal drawvalues As Boolean)
+            Draw_Along_Points(g, a, gs, valueMultiplier, leftadj, topadj, SolidBrushParam, MyPen, L, a.Moments, a.Moments, cd, Lstr, negative_orientation, drawvalues)
         End Sub
 
         ' Draws the shear forces of a slab strip result along the strip.
-        Public Shared Sub Draw_SlabStripResultsShear(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByVal cd As Integer, ByVal Lstr As String, ByVal negative_orientation As Boolean, ByVal drawvalues As Boolean)
-            Draw_Along_Points(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, a.Shears, a.Shears, cd, Lstr, negative_orientation, drawvalues)
+        Public Shared Sub Draw_SlabStripResultsShear(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByVal cd As Integer, ByVal Lstr As String, ByVal negative_orientation As Boolean, ByVal drawvalues As Boolean)
+            Draw_Along_Points(g, a, gs, valueMultiplier, leftadj, topadj, SolidBrushParam, MyPen, L, a.Shears, a.Shears, cd, Lstr, negative_orientation, drawvalues)
         End Sub
-        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal valueMultiplier As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
             'LOCAL MAXIMA AND MINIMA
             Dim i As Integer, stepi As Integer
             Dim p1 As Integer, p3 As Integer
@@ -1664,22 +1664,22 @@ Partial Module LateralPileDrawing
                     'store peak positive values
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
-                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     End If
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     If rightX(i) <> BinaryResources.GetDouble(8) Then
                         midstr = Math.Round(rightX(i), cd) & Lstr
                         g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
@@ -1687,25 +1687,25 @@ Partial Module LateralPileDrawing
                 Else
                     'store negative values
                     i = BinaryResources.GetInt(1)
-                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     midstr = Math.Round(rightX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                     For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
                         If leftX(i) <> rightX(i) Then
-                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(leftX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
-                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                             midstr = Math.Round(rightX(i), cd) & Lstr
                             g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
                         End If
                     Next
                     i = stepi
-                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
-                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * valueMultiplier * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * valueMultiplier * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
                     midstr = Math.Round(leftX(i), cd) & Lstr
                     g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
 

@@ -567,10 +567,10 @@ Partial Module HeelBlockModule
                 If IsContinuous = False Then
                     StageResults(stage).ActiveForceLeft *= Width
                     StageResults(stage).ActiveForceRight *= Width
-                    Dim Hgive As Double
-                    Hgive = Math.Min(Spacing, Width + 2 * Height * PassiveHeffect)
-                    StageResults(stage).PassiveForceRight *= Hgive
-                    StageResults(stage).PassiveForceLeft *= Hgive
+                    Dim effectiveWidth As Double
+                    effectiveWidth = Math.Min(Spacing, Width + 2 * Height * PassiveHeffect)
+                    StageResults(stage).PassiveForceRight *= effectiveWidth
+                    StageResults(stage).PassiveForceLeft *= effectiveWidth
                 End If
 
                 StageResults(stage).DemandLeft = StageResults(stage).ActiveForceRight * SoilCodeKa

@@ -1332,8 +1332,8 @@ Module ItemLineModel
                 Dim MaxY As Double = DEM.GetMaxY
                 Dim MinY As Double = DEM.GetMinY
                 Dim tunnelWidth As Double = Math.Sqrt(BinaryResources.GetDouble(10) * (MaxX - MinX + (MaxY - MinY)) / BinaryResources.GetDouble(10))
-                Dim BonTw As Integer = CInt(BinaryResources.GetDouble(397) * tunnelWidth / DH)
-                Dim AngSt As Double = BinaryResources.GetDouble(397) / BonTw
+                Dim stepCount As Integer = CInt(BinaryResources.GetDouble(397) * tunnelWidth / DH)
+                Dim AngSt As Double = BinaryResources.GetDouble(397) / stepCount
                 mbAngles = New List(Of Double)
                 'up segment
                 Dim aSTep As Double = -AngSt
@@ -1469,11 +1469,11 @@ Module ItemLineModel
                         For stpi = 0 To iTB.MySupport.IsActive.GetUpperBound(0)
                             Dim is_enabled As Boolean = iTB.MySupport.IsActive(stpi)
                             Dim sel_stage_index As Integer = Math.Min(EXCAV_NUM + stpi, lining_support_stage_id)
-                            For stbi = 0 To rotated_bolts.Count - 1
+                            For boltIndex = 0 To rotated_bolts.Count - 1
                                 If is_enabled = True Then
-                                    rotated_bolts(stbi).SetActive(sel_stage_index, sel_stage_index)
+                                    rotated_bolts(boltIndex).SetActive(sel_stage_index, sel_stage_index)
                                 Else
-                                    rotated_bolts(stbi).SetInActive(sel_stage_index, sel_stage_index)
+                                    rotated_bolts(boltIndex).SetInActive(sel_stage_index, sel_stage_index)
                                 End If
                             Next
                         Next
@@ -1481,11 +1481,11 @@ Module ItemLineModel
                         Dim last_support_active As Boolean = iTB.MySupport.IsActive(last_support_index)
                         If (EXCAV_NUM + last_support_index + 1) < lining_support_stage_id Then
                             For stpi = EXCAV_NUM + last_support_index + 1 To lining_support_stage_id
-                                For stbi = 0 To rotated_bolts.Count - 1
+                                For boltIndex = 0 To rotated_bolts.Count - 1
                                     If last_support_active = True Then
-                                        rotated_bolts(stbi).SetActive(stpi, stpi)
+                                        rotated_bolts(boltIndex).SetActive(stpi, stpi)
                                     Else
-                                        rotated_bolts(stbi).SetInActive(stpi, stpi)
+                                        rotated_bolts(boltIndex).SetInActive(stpi, stpi)
                                     End If
                                 Next
                             Next

@@ -374,15 +374,15 @@ Partial Public Class LayerData
     End Sub
 
     Private Sub BTN_DeleteLayer_Click(sender As Object, e As EventArgs) Handles DeleteLayerButton.Click
-        Dim LTDG As Integer
+        Dim rowIndex As Integer
         Dim TotLayNum As Integer
         Dim LayerNum As Integer
-        LTDG = LayerGrid2.CurrentRow.Index
+        rowIndex = LayerGrid2.CurrentRow.Index
         LayerNum = BoringListBox.SelectedIndex + 1
         TotLayNum = LayerGrid2.Rows.Count
         Try
-            If TotLayNum > 1 And (LTDG < 0) = False And _boringList(LayerNum).Layers.Count - 1 > 1 Then
-                LayerGrid2.Rows.RemoveAt(LTDG)
+            If TotLayNum > 1 And (rowIndex < 0) = False And _boringList(LayerNum).Layers.Count - 1 > 1 Then
+                LayerGrid2.Rows.RemoveAt(rowIndex)
                 GetBoringFromDG(_boringList(LayerNum), LayerGrid2)
                 SortLayerData(_boringList(LayerNum))
                 Update_DGV2(_boringList(LayerNum))

@@ -1113,8 +1113,8 @@ Public Function PercentSteel_H(ByRef a As Double, ByRef b As SlabDesign.Rebar, B
 I = False
 H = False
 
-Dim apbt_AagB As Double = b.SteelArea / c
-d.Add_TwoParameterFractionExtended("A(" & b.Name & ")", "p," & E, b.Name, "", "", "/", E, "", CStr(Math.Round(apbt_AagB, j.Precision + 3)), j.Finish & "/" & j.Finish, Math.Round(b.SteelArea, j.Precision + 3), 1, 1, c)
+Dim steelAreaRatio As Double = b.SteelArea / c
+d.Add_TwoParameterFractionExtended("A(" & b.Name & ")", "p," & E, b.Name, "", "", "/", E, "", CStr(Math.Round(steelAreaRatio, j.Precision + 3)), j.Finish & "/" & j.Finish, Math.Round(b.SteelArea, j.Precision + 3), 1, 1, c)
 Dim PercentByAreas As Double = b.SteelArea / c / (BinaryResources.GetDouble(17) * a) * 100
 Dim Caction As String = "28.0"
 If PercentByAreas < F Then

@@ -31,7 +31,7 @@ Partial Public Class LayerData
         If CountryLookup.Project3D.CptRecords IsNot Nothing Then
             IniCPT = CptCombo.SelectedIndex - BinaryResources.GetInt(0)
         End If
-        Dim inicbrct As Integer = _boringList.Count 'current borings count
+        Dim initialBoringCount As Integer = _boringList.Count 'current borings count
         CountryLookup.Project3D.Borings.Clear()
         CountryLookup.Project3D.Borings.AddRange(_boringList)
 
@@ -54,7 +54,7 @@ Partial Public Class LayerData
         End If
 
         cpt_out = BoringListBox.SelectedIndex
-        If CountryLookup.Project3D.Borings.Count > inicbrct Then
+        If CountryLookup.Project3D.Borings.Count > initialBoringCount Then
             cpt_out += BinaryResources.GetInt(0)    'add one if one is added to the database
         End If
 

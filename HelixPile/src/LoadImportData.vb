@@ -454,15 +454,15 @@ Module LoadImportData
                                     Next
                                 End If
                                 mxs = Math.Max(mxs, nsdx)
-                                Dim NNPV As New SlabReinforcement.SlabPoint
-                                NNPV = i.Point.Clone()
+                                Dim point As New SlabReinforcement.SlabPoint
+                                point = i.Point.Clone()
                                 If XLL.UseBoundingBox Then
                                     If df Is Nothing Then
-                                        NNPV = DXYZ.Clone
+                                        point = DXYZ.Clone
                                     End If
 
                                 End If
-                                F0.SetDefault(NNPV.X, NNPV.Z, 0, 0, DDS.Walls(0), DDS.ProjectInfo.UnitSystem, mxs)
+                                F0.SetDefault(point.X, point.Z, 0, 0, DDS.Walls(0), DDS.ProjectInfo.UnitSystem, mxs)
                                 If DX > 0 And DY > 0 Then
                                     F0.BaseWidthX = DX
                                     F0.BaseWidthY = DY
@@ -743,20 +743,20 @@ Module LoadImportData
                     Dim ret As Long = SapModel.Results.JointReact(rNode.Name, SAP2000v1.eItemTypeElm.ObjectElm, NumberResults, objNames, elmNames, caseNames, stepTypes, stepNums, f1, f2, f3, m1, m2, m3)
 
                     If Not f1 Is Nothing Then
-                        Dim RNIG As New ReactionRecord
-                        RNIG.CaseName = str0
+                        Dim reaction As New ReactionRecord
+                        reaction.CaseName = str0
 
-                        RNIG.IsActive = True
-                        RNIG.FX = f1(0) * F_Cb
-                        RNIG.FY = f2(0) * F_Cb
-                        RNIG.FZ = f3(0) * F_Cb
-                        RNIG.MX = m1(0) * F_CR
-                        RNIG.MY = m2(0) * F_CR
-                        RNIG.Mzz = m3(0) * F_CR
-                        RNIG.StepNumber = CStr(stepNums(0))
-                        RNIG.StepType = stepTypes(0)
+                        reaction.IsActive = True
+                        reaction.FX = f1(0) * F_Cb
+                        reaction.FY = f2(0) * F_Cb
+                        reaction.FZ = f3(0) * F_Cb
+                        reaction.MX = m1(0) * F_CR
+                        reaction.MY = m2(0) * F_CR
+                        reaction.Mzz = m3(0) * F_CR
+                        reaction.StepNumber = CStr(stepNums(0))
+                        reaction.StepType = stepTypes(0)
 
-                        If Not RNIG.IsZERO Then rNode.RES.Add(RNIG)
+                        If Not reaction.IsZERO Then rNode.RES.Add(reaction)
                     End If
                 Next
 
@@ -1719,20 +1719,20 @@ Module LoadImportData
                             Dim RxnData As RobotOM.RobotReactionData = CType(MyRobotStructure.Results.Nodes.Reactions, RobotOM.IRobotReactionServer).ValueEx(astr, CaseOrder, 1)
                             If RxnData IsNot Nothing Then
 
-                                Dim RNIG As New ReactionRecord
-                                RNIG.CaseName = scase
+                                Dim reaction As New ReactionRecord
+                                reaction.CaseName = scase
 
-                                RNIG.IsActive = True
-                                RNIG.FX = RxnData.FX * F_Cb
-                                RNIG.FY = RxnData.FY * F_Cb
-                                RNIG.FZ = RxnData.FZ * F_Cb
-                                RNIG.MX = RxnData.MX * F_CR
-                                RNIG.MY = RxnData.MY * F_CR
-                                RNIG.Mzz = RxnData.MZ * F_CR
-                                RNIG.StepNumber = GetStrVal(179)
-                                RNIG.StepType = GetStrVal(1180)
+                                reaction.IsActive = True
+                                reaction.FX = RxnData.FX * F_Cb
+                                reaction.FY = RxnData.FY * F_Cb
+                                reaction.FZ = RxnData.FZ * F_Cb
+                                reaction.MX = RxnData.MX * F_CR
+                                reaction.MY = RxnData.MY * F_CR
+                                reaction.Mzz = RxnData.MZ * F_CR
+                                reaction.StepNumber = GetStrVal(179)
+                                reaction.StepType = GetStrVal(1180)
 
-                                If Not RNIG.IsZERO Then rNode.RES.Add(RNIG)
+                                If Not reaction.IsZERO Then rNode.RES.Add(reaction)
                             End If
                         Catch ex As Exception
                         End Try

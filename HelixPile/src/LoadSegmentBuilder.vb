@@ -29,11 +29,11 @@ Friend Class LoadSegmentBuilder
         End If
     End Sub
 
-    Public Sub AddinMesh(ByRef mm As meshGMSH, ByRef xR As Double, ByRef grfa As List(Of FEsurfaces))
+    Public Sub AddinMesh(ByRef mm As meshGMSH, ByRef xR As Double, ByRef surfaces As List(Of FEsurfaces))
         If Context.IsSurface Then
             For j As Integer = 0 To Context.Stages.Count - 1
                 Dim px As New List(Of Double), py As New List(Of Double)
-                grfa(j).getSurfaceSegment(Context.GetX(0), Context.GetX(1), px, py)
+                surfaces(j).getSurfaceSegment(Context.GetX(0), Context.GetX(1), px, py)
 
                 If Context.IsActive(j) Then
                     For i As Integer = 0 To px.Count - 2

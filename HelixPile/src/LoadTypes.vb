@@ -112,16 +112,16 @@ Friend Class NodeLoadStage
     Public Sub New(ByRef p As LineLoads.LineLoad, ByRef listofForceMult As List(Of Double))
         p.Copy(load, False)
         Dim maxMult = Math.Min(listofForceMult.Count - 1, p.IsActive.GetUpperBound(0))
-        For Omegh = 0 To load.IsActive.GetUpperBound(0)
-            Dim multIndex = Math.Min(maxMult, Omegh)
-            load.PxLoads(Omegh) *= listofForceMult(multIndex)
-            load.PzLoads(Omegh) *= listofForceMult(multIndex)
+        For stageIndex = 0 To load.IsActive.GetUpperBound(0)
+            Dim multIndex = Math.Min(maxMult, stageIndex)
+            load.PxLoads(stageIndex) *= listofForceMult(multIndex)
+            load.PzLoads(stageIndex) *= listofForceMult(multIndex)
         Next
     End Sub
     Public Sub AddinMesh(ByRef MESH As meshGMSH, ByRef ycoord As Double, ByRef fesurfaces As List(Of FEsurfaces))
-        For Omegh = 0 To load.ZPositions.GetUpperBound(0)
+        For zIndex = 0 To load.ZPositions.GetUpperBound(0)
             Dim nd1 As Integer
-            nd1 = MESH.CheckIfExistingElseNewPoint(load.XPosition, load.ZPositions(Omegh), ycoord, True)
+            nd1 = MESH.CheckIfExistingElseNewPoint(load.XPosition, load.ZPositions(zIndex), ycoord, True)
             MESH.addSoleNode(nd1)
         Next
     End Sub

@@ -231,7 +231,7 @@ Module MOD_Concrete
 #Region "Chinese Reinforcement"
 
     ''' <summary>
-    ''' Appends one bar per Mots entry, 17 in all, named GB- plus the diameter in mm, all Standard
+    ''' Appends one bar per barDiameters entry, 17 in all, named GB- plus the diameter in mm, all Standard
     ''' 5.
     ''' </summary>
     Public Sub SetUpChineseRebars(ByRef R() As Rebar, MyU As Integer)
@@ -239,7 +239,7 @@ Module MOD_Concrete
         Dim n As Integer
         Dim DD As Double
 
-        Dim Mots As Double() = New Double() {6.0, 6.5, 8.0, 8.2, 10.0, 12.0, 14.0, 16.0, 18.0, 20.0, 22.0, 25.0, 28.0, 32.0, 36.0, 40.0, 50.0}
+        Dim barDiameters As Double() = New Double() {6.0, 6.5, 8.0, 8.2, 10.0, 12.0, 14.0, 16.0, 18.0, 20.0, 22.0, 25.0, 28.0, 32.0, 36.0, 40.0, 50.0}
         Dim DefU As Integer
         Dim DefRoundD As Integer
         If MyU = 6 Then
@@ -250,14 +250,14 @@ Module MOD_Concrete
             DefRoundD = 3
         End If
 
-        Dim NEWnumChineseBars As Integer = Mots.GetUpperBound(0)
+        Dim NEWnumChineseBars As Integer = barDiameters.GetUpperBound(0)
         Dim NewUS As Integer = R.GetUpperBound(0)
         ' GetUpperBound is one less than the count, hence the extra 1.
         ReDim Preserve R(NewUS + NEWnumChineseBars + 1)
 
         For i = 0 To NEWnumChineseBars
             n = NewUS + i + 1
-            DD = Mots(i)
+            DD = barDiameters(i)
             R(n).Name = "GB-" & Math.Round(DD, 1)
             If MyU = 1 Then
                 R(n).Diameter = DD / 25.4
@@ -277,14 +277,14 @@ Module MOD_Concrete
 
 #Region "Threaded Bars"
     ''' <summary>
-    ''' Appends 19 threaded bars. The first 11 Mots entries are named GEWI+, the next 5 WR and the
+    ''' Appends 19 threaded bars. The first 11 barDiameters entries are named GEWI+, the next 5 WR and the
     ''' last 3 E, all Standard 5.
     ''' </summary>
     Public Sub SetUpUsThreadbars(ByRef R() As Rebar, ByRef MyU As Integer)
         Dim i As Integer
         Dim n As Integer
         Dim DD As Double
-        Dim Mots As Double() = New Double() {18, 22, 25, 28, 30, 35, 43, 50, 57.5, 63.5, 75, _
+        Dim barDiameters As Double() = New Double() {18, 22, 25, 28, 30, 35, 43, 50, 57.5, 63.5, 75, _
                                               26.5, 32, 36, 40, 47, 57, 65, 75}
 
         Dim DefU As Integer
@@ -297,13 +297,13 @@ Module MOD_Concrete
             DefRoundD = 3
         End If
 
-        Dim NEWnumChineseBars As Integer = Mots.GetUpperBound(0)
+        Dim NEWnumChineseBars As Integer = barDiameters.GetUpperBound(0)
         Dim NewUS As Integer = R.GetUpperBound(0)
         ReDim Preserve R(NewUS + NEWnumChineseBars + 1)
 
         For i = 0 To NEWnumChineseBars
             n = NewUS + i + 1
-            DD = Mots(i)
+            DD = barDiameters(i)
             If i < 11 Then
                 R(n).Name = "GEWI+" & Math.Round(DD, 1) & "mm"
             ElseIf i < 16 Then

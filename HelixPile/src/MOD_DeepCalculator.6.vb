@@ -7,7 +7,7 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub SetRightSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallAnalysis.WallSolver, ByRef MySoils As List(Of EarthPressure.SoilLayer2), ByRef MyST As List(Of StageListHelpers.StageSettings), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As SummaryTableBuilder.DesignSection, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nLayers As Integer
-            Dim KayRI As Integer
+            Dim layerIndex As Integer
             Dim nn As Integer
             Dim ii As Integer
             Dim n1 As Double
@@ -23,7 +23,7 @@ Partial Module MOD_DeepCalculator
             ' then only to springs this stage made undrained.
             If DS.SuProfileTags.Count > 0 Then UseSuProfile = True
             nLayers = MyB.Nlayers()
-            KayRI = 1
+            layerIndex = 1
             ' Only the single layer case is wrapped in Try and reports errors in a message box.
             ' Exceptions in the multi-layer passes reach the caller.
             Select Case nLayers
@@ -33,47 +33,47 @@ Partial Module MOD_DeepCalculator
                         ' Nd is the last node index, so the loop is inclusive.
                         For ii = 0 To nn
                             Dim IsUndrained As Boolean
-                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
+                            MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
                             MyW.PassiveSpringsA(ii).LayerIndex(MyN) = 1
                             MyW.PassiveSpringsB(ii).LayerIndex(MyN) = 1
                             ' Soils that are not type 1 always start drained for this stage.
-                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType <> 1 Then
+                            If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType <> 1 Then
                                 MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = False
                                 MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = False
                             Else
-                                MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
-                                MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained
+                                MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained
                             End If
                             n1 = 1.0#
                             n2 = 1.0#
                             Fac3 = 1.0#
-                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
+                            strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).Cohesion / Fac2
                             ' Stage codes apply only when the stage uses a code, the soil takes
                             ' part in variation, and multiple codes are off. With multiple codes
                             ' on, the user code's first case is used whether or not SoilCode_Use
                             ' is set.
-                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                                 n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                                 n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                                 Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
                                 ' Factored friction angle in radians, atan(tan(FR)/F_Fr). For
                                 ' example, FR = 30 and F_Fr = 1.25 give tan 30 = 0.577, then
                                 ' 0.462, then about 24.8 degrees.
-                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
-                            ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
+                            ElseIf MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                                 n2 = UserSoilCode1.Cases(0).F_Su
                                 n1 = UserSoilCode1.Cases(0).F_C
                                 Fac3 = UserSoilCode1.Cases(0).F_Fr
-                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                             Else
-                                strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180
-                                strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
+                                strAngle = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).Cohesion / Fac2
                             End If
                             ' Only type 1 soils get this spring type and the undrained mode
                             ' choice. Every other type has its cohesion divided by n1 and keeps
                             ' its drained friction angle.
-                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
+                            If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 1 Then
                                 MyW.PassiveSpringsA(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                                 MyW.PassiveSpringsB(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                                 Select Case MyST(MyN).UndrainedAnalysis
@@ -85,14 +85,14 @@ Partial Module MOD_DeepCalculator
                                         ' factor. For example, Su = 50, ConvC = 1 and n2 = 1.4
                                         ' give 35.7. The friction angle is zeroed so only this
                                         ' strength acts.
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
+                                        strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                         IsUndrained = True
                                     Case Is = 2
                                         ' Mode 2 makes undrained only those type 1 soils flagged
                                         ' IsUndrained. Other type 1 soils keep the drained angle
                                         ' and cohesion computed above.
-                                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
-                                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
+                                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
+                                            strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                             strAngle = 0.0#
                                             IsUndrained = True
                                         End If
@@ -100,90 +100,90 @@ Partial Module MOD_DeepCalculator
                                         ' Mode 3 keeps a friction angle, using FRu reduced by the
                                         ' Su factor n2 rather than F_Fr, alongside the factored
                                         ' Su.
-                                        strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
+                                        strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
+                                        strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
                                 End Select
                             Else
                                 strLength /= n1
                             End If
                             ' Type 5 soils with a rock strength model pass their angle and
                             ' strength through the Hoek-Brown conversion before they are stored.
-                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
-                                If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
+                            If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 5 Then
+                                If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).RockStrengthModel > 0 Then
                                     ' Runs after the code factors are set, so the rock conversion
                                     ' receives the factored n2, the current angle and strength,
                                     ' and this stage's vertical stress SvR(ii, MyN).
-                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
+                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(layerIndex).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
                                 End If
                             End If
-                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
                             MyW.PassiveSpringsB(ii).Fr(MyN) = strAngle
                             MyW.PassiveSpringsB(ii).c(MyN) = strLength
                             MyW.PassiveSpringsA(ii).Fr(MyN) = strAngle
                             MyW.PassiveSpringsA(ii).c(MyN) = strLength
-                            MyW.PassiveSpringsA(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                            MyW.PassiveSpringsB(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                            MyW.PassiveSpringsA(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
-                            MyW.PassiveSpringsA(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
+                            MyW.PassiveSpringsA(ii).Bond(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                            MyW.PassiveSpringsB(ii).Bond(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                            MyW.PassiveSpringsA(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UnitWeightTotal / Fac2
+                            MyW.PassiveSpringsA(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UnitWeightDry / Fac2
                             ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
-                            MyW.PassiveSpringsA(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
+                            MyW.PassiveSpringsA(ii).e50(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).e50 / 100.00#
                             ' The subgrade modulus takes the strength conversion and the square of
                             ' ConvLD. For example, ConvC = 2 and ConvLD = 3 scale kReese by 18.
-                            MyW.PassiveSpringsA(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
+                            MyW.PassiveSpringsA(ii).k(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).kReese / Fac2 * Fac4
                             ' OCR is written to index 0, not to stage MyN, so each stage
                             ' overwrites the same slot.
-                            MyW.PassiveSpringsA(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                            MyW.PassiveSpringsA(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
+                            MyW.PassiveSpringsA(ii).OCR(0) = MyB.Layers(layerIndex).OCR
+                            MyW.PassiveSpringsA(ii).Ko(MyN) = MyB.Layers(layerIndex).Ko
                             ' The Su profile adjustment is called with the spring, its soil and
                             ' layer, the node elevation and the Su factor n2, after the spring's
                             ' strength has been written.
                             If UseSuProfile = True Then
                                 If IsUndrained = True Then
-                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsA(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsA(ii), MySoils(MyB.Layers(layerIndex).SoilTypeIndex), MyB.Layers(layerIndex).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                                 End If
                             End If
-                            MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
+                            MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
                             ' SpRJ copies these values from SpRI, so they must stay after the SpRI
                             ' assignments above.
                             MyW.PassiveSpringsB(ii).gT(MyN) = MyW.PassiveSpringsA(ii).gT(MyN)
                             MyW.PassiveSpringsB(ii).gD(MyN) = MyW.PassiveSpringsA(ii).gD(MyN)
                             MyW.PassiveSpringsB(ii).e50(MyN) = MyW.PassiveSpringsA(ii).e50(MyN)
                             MyW.PassiveSpringsB(ii).k(MyN) = MyW.PassiveSpringsA(ii).k(MyN)
-                            MyW.PassiveSpringsB(ii).OCR(0) = MyB.Layers(KayRI).OCR
+                            MyW.PassiveSpringsB(ii).OCR(0) = MyB.Layers(layerIndex).OCR
                             MyW.PassiveSpringsB(ii).Ko(MyN) = MyW.PassiveSpringsA(ii).Ko(MyN)
-                            MyW.PassiveSpringsA(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                            MyW.PassiveSpringsB(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                            MyW.PressureAu(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
-                            MyW.PressureAv(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
-                            MyW.PassiveSpringsA(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
-                            MyW.PassiveSpringsB(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsA(ii).Kx(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
+                            MyW.PassiveSpringsB(ii).Kx(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
+                            MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
+                            MyW.PressureAu(ii) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).PoissonRatio
+                            MyW.PressureAv(ii) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).PoissonRatio
+                            MyW.PassiveSpringsA(ii).fDM7 = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
+                            MyW.PassiveSpringsB(ii).fDM7 = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
                         Next
                     Catch ex As Exception
                         MsgBox(ex.ToString, , lstr(5281))
                     End Try
                 Case Is > 1
-                    KayRI = 1
+                    layerIndex = 1
                     nn = MyW.NodeCount()
                     For ii = 0 To nn
                         Dim IsUndrained As Boolean
                         ' The J spring pass uses a strict upper bound, so a node lying exactly at
-                        ' the top elevation of the next layer is given to that lower layer. KayRI
+                        ' the top elevation of the next layer is given to that lower layer. layerIndex
                         ' moves down at most one layer per node, which assumes RES.EL falls as ii
                         ' rises.
-                        If KayRI + 1 <= nLayers Then
-                            If MyW.RES.EL(ii) < MyB.Layers(KayRI).EL And MyW.RES.EL(ii) > MyB.Layers(KayRI + 1).EL Then KayRI = KayRI
-                            If MyW.RES.EL(ii) <= MyB.Layers(KayRI + 1).EL Then KayRI = 1 + KayRI
+                        If layerIndex + 1 <= nLayers Then
+                            If MyW.RES.EL(ii) < MyB.Layers(layerIndex).EL And MyW.RES.EL(ii) > MyB.Layers(layerIndex + 1).EL Then layerIndex = layerIndex
+                            If MyW.RES.EL(ii) <= MyB.Layers(layerIndex + 1).EL Then layerIndex = 1 + layerIndex
                         End If
                         ' Clamps the layer pointer so MyLayers is never read past the last layer
                         ' at depths below the boring.
-                        KayRI = Math.Min(KayRI, nLayers)
-                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
-                            MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                        layerIndex = Math.Min(layerIndex, nLayers)
+                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 1 Then
+                            MyW.PassiveSpringsB(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained
                         End If
 
-                        MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.PassiveSpringsB(ii).LayerIndex(MyN) = KayRI
+                        MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
+                        MyW.PassiveSpringsB(ii).LayerIndex(MyN) = layerIndex
                         n1 = 1.0#
                         n2 = 1.0#
                         Fac3 = 1.0#
@@ -191,152 +191,152 @@ Partial Module MOD_DeepCalculator
                         ' yet applied. It is divided out once, further down, according to soil
                         ' type. When no code applies, n1 stays 1 and that division changes
                         ' nothing.
-                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
-                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                        strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).Cohesion / Fac2
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
-                        ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
+                        ElseIf MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.Cases(0).F_Su
                             n1 = UserSoilCode1.Cases(0).F_C
                             Fac3 = UserSoilCode1.Cases(0).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                         Else
-                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180
-                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
+                            strAngle = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).Cohesion / Fac2
                         End If
 
-                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
+                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 1 Then
                             MyW.PassiveSpringsB(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
                                 Case Is = 1
                                     strAngle = 0.0#
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
+                                    strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
                                     IsUndrained = True
                                 Case Is = 2
-                                    If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
+                                    If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
+                                        strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
                                         strAngle = 0.0#
                                         IsUndrained = True
                                     End If
                                 Case Is = 3
 
-                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
+                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
+                                    strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
 
                             End Select
                         Else
                             strLength /= n1
                         End If
-                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
-                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
-                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
+                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 5 Then
+                            If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).RockStrengthModel > 0 Then
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(layerIndex).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
                             End If
                         End If
                         MyW.PassiveSpringsB(ii).Fr(MyN) = strAngle
                         MyW.PassiveSpringsB(ii).c(MyN) = strLength
-                        MyW.PassiveSpringsB(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                        MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.PassiveSpringsB(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
-                        MyW.PassiveSpringsB(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
-                        MyW.PassiveSpringsB(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
-                        MyW.PassiveSpringsB(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
-                        MyW.PassiveSpringsB(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                        MyW.PassiveSpringsB(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.PassiveSpringsB(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
-                        MyW.PassiveSpringsB(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                        MyW.PressureAv(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                        MyW.PassiveSpringsB(ii).Bond(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                        MyW.PassiveSpringsB(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
+                        MyW.PassiveSpringsB(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UnitWeightTotal / Fac2
+                        MyW.PassiveSpringsB(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UnitWeightDry / Fac2
+                        MyW.PassiveSpringsB(ii).e50(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).e50 / 100.00#
+                        MyW.PassiveSpringsB(ii).k(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).kReese / Fac2 * Fac4
+                        MyW.PassiveSpringsB(ii).OCR(0) = MyB.Layers(layerIndex).OCR
+                        MyW.PassiveSpringsB(ii).Ko(MyN) = MyB.Layers(layerIndex).Ko
+                        MyW.PassiveSpringsB(ii).fDM7 = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsB(ii).Kx(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PressureAv(ii) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).PoissonRatio
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsB(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsB(ii), MySoils(MyB.Layers(layerIndex).SoilTypeIndex), MyB.Layers(layerIndex).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next
-                    KayRI = 1
+                    layerIndex = 1
                     nn = MyW.NodeCount()
                     For ii = 0 To nn
                         Dim IsUndrained As Boolean
-                        If KayRI + 1 <= nLayers Then
-                            If MyW.RES.EL(ii) < MyB.Layers(KayRI).EL And MyW.RES.EL(ii) >= MyB.Layers(KayRI + 1).EL Then KayRI = KayRI
-                            If MyW.RES.EL(ii) < MyB.Layers(KayRI + 1).EL Then KayRI = 1 + KayRI
+                        If layerIndex + 1 <= nLayers Then
+                            If MyW.RES.EL(ii) < MyB.Layers(layerIndex).EL And MyW.RES.EL(ii) >= MyB.Layers(layerIndex + 1).EL Then layerIndex = layerIndex
+                            If MyW.RES.EL(ii) < MyB.Layers(layerIndex + 1).EL Then layerIndex = 1 + layerIndex
                         End If
-                        KayRI = Math.Min(KayRI, nLayers)
-                        MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.PassiveSpringsA(ii).LayerIndex(MyN) = KayRI
-                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType <> 1 Then
+                        layerIndex = Math.Min(layerIndex, nLayers)
+                        MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
+                        MyW.PassiveSpringsA(ii).LayerIndex(MyN) = layerIndex
+                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType <> 1 Then
                             MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = False
                         Else
-                            MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained
+                            MyW.PassiveSpringsA(ii).InitialUndrained(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained
                         End If
 
                         n1 = 1.0#
                         n2 = 1.0#
                         Fac3 = 1.0#
-                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
-                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                        strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).Cohesion / Fac2
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
                             n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Su
                             n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_C
                             Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).Cases(MyST(MyN).SoilCode_Case).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
-                        ElseIf MySoils(MyB.Layers(KayRI).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
+                        ElseIf MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.Cases(0).F_Su
                             n1 = UserSoilCode1.Cases(0).F_C
                             Fac3 = UserSoilCode1.Cases(0).F_Fr
-                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180.0#) / Fac3)
                         Else
-                            strAngle = MySoils(MyB.Layers(KayRI).SoilTypeIndex).FrictionAngle * Math.PI / 180
-                            strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).Cohesion / Fac2
+                            strAngle = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                            strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).Cohesion / Fac2
                         End If
 
-                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 1 Then
+                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 1 Then
                             MyW.PassiveSpringsA(ii).SoilType(MyN) = MODsoils.SoilType.CLAY
                             Select Case MyST(MyN).UndrainedAnalysis
                                 Case Is = 0 ' strength of soil or rock
                                     strLength /= n1
                                 Case Is = 1
                                     strAngle = 0.0#
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
+                                    strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                     IsUndrained = True
                                 Case Is = 2
-                                    If MySoils(MyB.Layers(KayRI).SoilTypeIndex).IsUndrained Then
-                                        strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
+                                    If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
+                                        strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (Fac2 * n2)
                                         strAngle = 0.0#
                                         IsUndrained = True
                                     End If
                                 Case Is = 3
 
-                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(KayRI).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
-                                    strLength = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
+                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.Layers(layerIndex).SoilTypeIndex).FRu * Math.PI / 180.0#) / n2)
+                                    strLength = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (n2 * Fac2)
 
                             End Select
                         Else
                             strLength /= n1
                         End If
-                        If MySoils(MyB.Layers(KayRI).SoilTypeIndex).SoilType = 5 Then
-                            If MySoils(MyB.Layers(KayRI).SoilTypeIndex).RockStrengthModel > 0 Then
-                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
+                        If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).SoilType = 5 Then
+                            If MySoils(MyB.Layers(layerIndex).SoilTypeIndex).RockStrengthModel > 0 Then
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.Layers(layerIndex).SoilTypeIndex), MyW.ResultsRa(ii, MyN), n2, strAngle, strLength)
                             End If
                         End If
 
                         MyW.PassiveSpringsA(ii).Fr(MyN) = strAngle
                         MyW.PassiveSpringsA(ii).c(MyN) = strLength
-                        MyW.PassiveSpringsA(ii).Bond(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).BondConcreteWalls
-                        MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(KayRI).SoilTypeIndex
-                        MyW.PassiveSpringsA(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightTotal / Fac2
-                        MyW.PassiveSpringsA(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).UnitWeightDry / Fac2
-                        MyW.PassiveSpringsA(ii).e50(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).e50 / 100.00#
-                        MyW.PassiveSpringsA(ii).k(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).kReese / Fac2 * Fac4
-                        MyW.PassiveSpringsA(ii).OCR(0) = MyB.Layers(KayRI).OCR
-                        MyW.PassiveSpringsA(ii).Ko(MyN) = MyB.Layers(KayRI).Ko
-                        MyW.PassiveSpringsA(ii).fDM7 = MySoils(MyB.Layers(KayRI).SoilTypeIndex).InterfaceFriction
-                        MyW.PassiveSpringsA(ii).Kx(MyN) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).ShearStiffnessZ
-                        MyW.PressureAu(ii) = MySoils(MyB.Layers(KayRI).SoilTypeIndex).PoissonRatio
+                        MyW.PassiveSpringsA(ii).Bond(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                        MyW.PassiveSpringsA(ii).SoilIndex(MyN) = MyB.Layers(layerIndex).SoilTypeIndex
+                        MyW.PassiveSpringsA(ii).UnitWeightTotal(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UnitWeightTotal / Fac2
+                        MyW.PassiveSpringsA(ii).UnitWeightDry(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).UnitWeightDry / Fac2
+                        MyW.PassiveSpringsA(ii).e50(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).e50 / 100.00#
+                        MyW.PassiveSpringsA(ii).k(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).kReese / Fac2 * Fac4
+                        MyW.PassiveSpringsA(ii).OCR(0) = MyB.Layers(layerIndex).OCR
+                        MyW.PassiveSpringsA(ii).Ko(MyN) = MyB.Layers(layerIndex).Ko
+                        MyW.PassiveSpringsA(ii).fDM7 = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
+                        MyW.PassiveSpringsA(ii).Kx(MyN) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
+                        MyW.PressureAu(ii) = MySoils(MyB.Layers(layerIndex).SoilTypeIndex).PoissonRatio
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsA(ii), MySoils(MyB.Layers(KayRI).SoilTypeIndex), MyB.Layers(KayRI).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.PassiveSpringsA(ii), MySoils(MyB.Layers(layerIndex).SoilTypeIndex), MyB.Layers(layerIndex).SoilTypeIndex, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next

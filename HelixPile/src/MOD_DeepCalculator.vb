@@ -163,26 +163,26 @@ Partial Module MOD_DeepCalculator
             Dim i As Integer
             Dim iwall As Integer
             iwall = MyST.LeftSurface.GetUpperBound(0)
-            Dim ELsurface1, ELsur2ace2 As Double
+            Dim ELsurface1, ELsurface2 As Double
             iExc = 0
             ELsurface1 = ModMain.Y_Surface(MyW.RES.x, MyST)
-            ELsur2ace2 = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
+            ELsurface2 = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
             ' When the lower surface is at or above the toe, EL(nd) itself meets the test, so this
             ' loop always returns.
-            If ELsurface1 >= ELsur2ace2 Then
-                If ELsur2ace2 < MyW.RES.EL(MyW.NodeCount) Then
+            If ELsurface1 >= ELsurface2 Then
+                If ELsurface2 < MyW.RES.EL(MyW.NodeCount) Then
                     iExc = MyW.NodeCount
                     Return iExc
                 Else
                     For i = 0 To MyW.NodeCount
-                        If MyW.RES.EL(i) <= ELsur2ace2 Then
+                        If MyW.RES.EL(i) <= ELsurface2 Then
                             iExc = i
                             Return iExc
                         End If
                     Next i
                 End If
             End If
-            If ELsurface1 < ELsur2ace2 Then
+            If ELsurface1 < ELsurface2 Then
                 If ELsurface1 < MyW.RES.EL(MyW.NodeCount) Then
                     iExc = MyW.NodeCount
                 Else

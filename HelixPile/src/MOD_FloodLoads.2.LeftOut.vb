@@ -703,8 +703,7 @@ Module MOD_FloodLoads
                     ' W and Ke are filled through ByRef parameters, already converted to project
                     ' units.
                     SetTypicalMinimumDebrisProperties(Wdebris, Ke, o.DebrisASCETYPE, myI, MyXML)
-                    Dim tempLoad As Double = DebrisImpactDetailedEQ(V, Wdebris, Cr, Cs, Ke, myI, MyXML)
-                    Return tempLoad
+                    Return DebrisImpactDetailedEQ(V, Wdebris, Cr, Cs, Ke, myI, MyXML)
                 Case 3
                     MyXML.Add_SimpleText("Debris specified for ASCE 7-22 user load:")
                     Dim V As Double = GetFloodVelocityMax(o, df, myI, MyXML)
@@ -716,8 +715,7 @@ Module MOD_FloodLoads
                     MyXML.Add_SimpleEqual("C", "s", Math.Round(Cs, 3), " debris velocity stagnation coefficient")
                     MyXML.Add_SimpleEqual("w", "debris", Math.Round(Wdebris, myI.RoundF), myI.UnitF & " user defined")
                     MyXML.Add_SimpleEqual("k", "e.debris", Math.Round(Ke, myI.RoundF + 1), myI.UnitF & "/" & myI.UnitL & " user defined")
-                    Dim tempLoad As Double = DebrisImpactDetailedEQ(V, Wdebris, Cr, Cs, Ke, myI, MyXML)
-                    Return tempLoad
+                    Return DebrisImpactDetailedEQ(V, Wdebris, Cr, Cs, Ke, myI, MyXML)
 
             End Select
             Return 0.0

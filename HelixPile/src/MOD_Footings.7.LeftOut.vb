@@ -643,11 +643,11 @@ Partial Module MOD_Footings
         Public Function writeFootingPilesXMLString() As String
             Dim sMemberPilesXMLString As New System.Text.StringBuilder
             Try
-                Dim sWxor As New System.Xml.XmlWriterSettings
-                sWxor.Indent = True
-                sWxor.IndentChars = vbTab
-                sWxor.Encoding = New System.Text.UTF8Encoding
-                Dim sW As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(sMemberPilesXMLString, sWxor)
+                Dim xmlSettings As New System.Xml.XmlWriterSettings
+                xmlSettings.Indent = True
+                xmlSettings.IndentChars = vbTab
+                xmlSettings.Encoding = New System.Text.UTF8Encoding
+                Dim sW As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(sMemberPilesXMLString, xmlSettings)
                 sW.WriteStartElement("FootingPiles")
                 sW.WriteAttributeString("Version", CStr(ModMain.MyVersion))
                 For I As Integer = 0 To Me.Piles.Count - 1

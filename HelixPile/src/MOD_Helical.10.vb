@@ -227,10 +227,10 @@ Partial Module MOD_Helical
 
                                     End If
 
-                                    Dim FINNodesCappef As List(Of SlabReinforcement.SlabPoint) = PFconfig.GenerateDrawNodesPileNH(Nodes, X, Z, PilePlan, AngleCon, LS, MyI, ToRadians(AnglePlan))
+                                    Dim finNodes As List(Of SlabReinforcement.SlabPoint) = PFconfig.GenerateDrawNodesPileNH(Nodes, X, Z, PilePlan, AngleCon, LS, MyI, ToRadians(AnglePlan))
 
-                                    If FINNodesCappef.Count > 1 Then
-                                        Dim GP1 As GraphicsPath = MOD_PileClass.Pile.GenerateGraphicsPathFromNode3D(FINNodesCappef, Xo, Yo, MyG)
+                                    If finNodes.Count > 1 Then
+                                        Dim GP1 As GraphicsPath = MOD_PileClass.Pile.GenerateGraphicsPathFromNode3D(finNodes, Xo, Yo, MyG)
                                         g.FillPath(FinBr, GP1)
                                         g.DrawPath(FinPen, GP1)
                                         'add profile of NODE HEADER

@@ -196,9 +196,9 @@ Public Class HoekBrownConverter
     End Function
 
     Public Shared Function ReturnShearStrengthIteration(ByRef sci As Double, ByRef sneff As Double, ByRef a As Double, ByRef mb As Double, ByRef s As Double, ByRef TOL As Double) As Double
-        Dim siginued As Double
-        siginued = return_s3(sci, sneff, a, mb, s, TOL)
-        Return return_tFromS3(sci, a, mb, s, siginued)
+        Dim sigma3 As Double
+        sigma3 = return_s3(sci, sneff, a, mb, s, TOL)
+        Return return_tFromS3(sci, a, mb, s, sigma3)
     End Function
 
     ''' <summary>

@@ -45,14 +45,14 @@ Partial Module MOD_PileClass
         Public Sub ReturnMaxMinMomentXX(ByRef MyMmin As Double, ByRef MyMmax As Double, ByRef S() As MOD_HelicalPileResults.StressPoint)
             MyMmin = 0
             MyMmax = 0
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMinlocal As Double, MyMaxlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ' The callee fills its minimum first, so MyMaxlocal receives the point's minimum
-                ' and MyMaminmlocal its maximum. The two lines below rely on that order.
-                ReturnMaxMinMomentXXbase(i, MyMaxlocal, MyMaminmlocal, S(i), False)
-                MyMmin = Math.Min(MyMaxlocal, MyMmin)
+                ' The callee fills its minimum first, so MyMinlocal receives the point's minimum
+                ' and MyMaxlocal its maximum. The two lines below rely on that order.
+                ReturnMaxMinMomentXXbase(i, MyMinlocal, MyMaxlocal, S(i), False)
+                MyMmin = Math.Min(MyMinlocal, MyMmin)
 
-                MyMmax = Math.Max(MyMaminmlocal, MyMmax)
+                MyMmax = Math.Max(MyMaxlocal, MyMmax)
             Next
 
         End Sub
@@ -108,14 +108,13 @@ Partial Module MOD_PileClass
 
             MyMmin = 0
             MyMmax = 0
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMinlocal As Double, MyMaxlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ' As in the XX case, the first out value is the point's minimum, even though the
-                ' variable receiving it is named MyMaxlocal.
-                ReturnMaxMinMomentYY(i, MyMaxlocal, MyMaminmlocal, S(i), False)
-                MyMmin = Math.Min(MyMaxlocal, MyMmin)
+                ' As in the XX case, the first out value is the point's minimum.
+                ReturnMaxMinMomentYY(i, MyMinlocal, MyMaxlocal, S(i), False)
+                MyMmin = Math.Min(MyMinlocal, MyMmin)
 
-                MyMmax = Math.Max(MyMaminmlocal, MyMmax)
+                MyMmax = Math.Max(MyMaxlocal, MyMmax)
             Next
         End Sub
 
@@ -158,13 +157,12 @@ Partial Module MOD_PileClass
         Public Sub ReturnMaxMinShearXX(ByRef MyMmin As Double, ByRef MyMmax As Double, ByRef S() As MOD_HelicalPileResults.StressPoint, ByVal OptIncludeShearCap As Boolean)
             MyMmin = 0
             MyMmax = 0
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMinlocal As Double, MyMaxlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ' The first out value is the point's minimum. The local names are swapped relative
-                ' to the callee's parameters.
-                ReturnMaxMinShear(i, MyMaxlocal, MyMaminmlocal, S(i), OptIncludeShearCap)
-                MyMmin = Math.Min(MyMaxlocal, MyMmin)
-                MyMmax = Math.Max(MyMaminmlocal, MyMmax)
+                ' The first out value is the point's minimum.
+                ReturnMaxMinShear(i, MyMinlocal, MyMaxlocal, S(i), OptIncludeShearCap)
+                MyMmin = Math.Min(MyMinlocal, MyMmin)
+                MyMmax = Math.Max(MyMaxlocal, MyMmax)
             Next
         End Sub
         ''' <summary>
@@ -209,13 +207,13 @@ Partial Module MOD_PileClass
         Public Sub ReturnMaxMinShearYY(ByRef MyMmin As Double, ByRef MyMmax As Double, ByRef S() As MOD_HelicalPileResults.StressPoint)
             MyMmin = 0
             MyMmax = 0
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMinlocal As Double, MyMaxlocal As Double
             For i = 0 To S.GetUpperBound(0)
                 ' The four-argument overload is the per-point version. The first out value is the
                 ' point's minimum.
-                ReturnMaxMinShearYY(i, MyMaxlocal, MyMaminmlocal, S(i))
-                MyMmin = Math.Min(MyMaxlocal, MyMmin)
-                MyMmax = Math.Max(MyMaminmlocal, MyMmax)
+                ReturnMaxMinShearYY(i, MyMinlocal, MyMaxlocal, S(i))
+                MyMmin = Math.Min(MyMinlocal, MyMmin)
+                MyMmax = Math.Max(MyMaxlocal, MyMmax)
             Next
         End Sub
         Public Sub ReturnMaxMinShearYY(ByRef MyN As Integer, ByRef MyVmin As Double, ByRef MyVmax As Double, ByRef S As MOD_HelicalPileResults.StressPoint)
@@ -289,13 +287,13 @@ Partial Module MOD_PileClass
             If S Is Nothing Then
                 Exit Sub
             End If
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMaxlocal As Double, MyMinlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ' Here the minimum is received into MyMaminmlocal and the maximum into MyMaxlocal,
+                ' Here the minimum is received into MyMinlocal and the maximum into MyMaxlocal,
                 ' matching the callee's parameter order.
-                ReturnMaxMinDX(i, MyMaminmlocal, MyMaxlocal, S(i))
+                ReturnMaxMinDX(i, MyMinlocal, MyMaxlocal, S(i))
                 MyDXmax = Math.Max(MyMaxlocal, MyDXmax)
-                MyDXmin = Math.Min(MyMaminmlocal, MyDXmin)
+                MyDXmin = Math.Min(MyMinlocal, MyDXmin)
             Next
 
         End Sub
@@ -322,11 +320,11 @@ Partial Module MOD_PileClass
             If S Is Nothing Then
                 Exit Sub
             End If
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMaxlocal As Double, MyMinlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ReturnMaxMinDy(i, MyMaminmlocal, MyMaxlocal, S(i))
+                ReturnMaxMinDy(i, MyMinlocal, MyMaxlocal, S(i))
                 MyDymax = Math.Max(MyMaxlocal, MyDymax)
-                MyDymin = Math.Min(MyMaminmlocal, MyDymin)
+                MyDymin = Math.Min(MyMinlocal, MyDymin)
             Next
 
         End Sub
@@ -368,11 +366,11 @@ Partial Module MOD_PileClass
             If S Is Nothing Then
                 Exit Sub
             End If
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMaxlocal As Double, MyMinlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ReturnMaxMinRY(i, MyMaminmlocal, MyMaxlocal, S(i))
+                ReturnMaxMinRY(i, MyMinlocal, MyMaxlocal, S(i))
                 MyDXmax = Math.Max(MyMaxlocal, MyDXmax)
-                MyDXmin = Math.Min(MyMaminmlocal, MyDXmin)
+                MyDXmin = Math.Min(MyMinlocal, MyDXmin)
             Next
         End Sub
         Public Sub ReturnMaxMinRX(ByRef MyN As Integer, ByRef MyDXmin As Double, ByRef MyDXmax As Double, ByRef S As MOD_HelicalPileResults.StressPoint)
@@ -405,11 +403,11 @@ Partial Module MOD_PileClass
             If S Is Nothing Then
                 Exit Sub
             End If
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMaxlocal As Double, MyMinlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ReturnMaxMinRX(i, MyMaminmlocal, MyMaxlocal, S(i))
+                ReturnMaxMinRX(i, MyMinlocal, MyMaxlocal, S(i))
                 MyDXmax = Math.Max(MyMaxlocal, MyDXmax)
-                MyDXmin = Math.Min(MyMaminmlocal, MyDXmin)
+                MyDXmin = Math.Min(MyMinlocal, MyDXmin)
             Next
         End Sub
 
@@ -463,11 +461,11 @@ Partial Module MOD_PileClass
             If S Is Nothing Then
                 Exit Sub
             End If
-            Dim i As Integer, MyMaxlocal As Double, MyMaminmlocal As Double
+            Dim i As Integer, MyMaxlocal As Double, MyMinlocal As Double
             For i = 0 To S.GetUpperBound(0)
-                ReturnMaxMinP(i, MyMaminmlocal, MyMaxlocal, S(i), False)
+                ReturnMaxMinP(i, MyMinlocal, MyMaxlocal, S(i), False)
                 MyDymax = Math.Max(MyMaxlocal, MyDymax)
-                MyDymin = Math.Min(MyMaminmlocal, MyDymin)
+                MyDymin = Math.Min(MyMinlocal, MyDymin)
             Next
         End Sub
         ''' <summary>

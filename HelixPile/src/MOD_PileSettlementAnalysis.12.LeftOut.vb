@@ -271,7 +271,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim j As Integer
             Dim iL1 As Integer
             Dim L1 As Integer
-            Dim ripi As Single
+            Dim positionRatio As Single
 
             L1 = HP.Li.Count
             For iL1 = 1 To L1
@@ -283,9 +283,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' Position within the section, from 0 to 1, held as Single. It is used only by
             ' sections where IsTampered is set.
-            ripi = (y - HP.Li(j).Li) / HP.Li(j).dL
+            positionRatio = (y - HP.Li(j).Li) / HP.Li(j).dL
             If HP.Li(j).IsTampered Then
-                Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getPerimeter(ripi, HP.Li(j).PreviousSection, True) * ProjectInfo.ConvDX
+                Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getPerimeter(positionRatio, HP.Li(j).PreviousSection, True) * ProjectInfo.ConvDX
             Else
                 ' The perimeter is scaled by ConvDX in both branches, so callers get it in project
                 ' units.

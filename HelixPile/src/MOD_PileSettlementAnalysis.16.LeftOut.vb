@@ -522,8 +522,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' Fins are looked up only when the anchor has them and the caller asks for them.
             ' Otherwise every point gets D_FINS = 0 and square widths equal to D_Shaft.
             If H.HasFins And OptConsiderFINS Then
-                Dim iNAGRANG As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
-                MyFIN = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG)
+                Dim finConfigIndex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.ConfigTag)
+                MyFIN = MOD_3D_Project.Project3D.PileFinConfigs(finConfigIndex)
             End If
 
             If MyFIN Is Nothing Then

@@ -107,7 +107,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If RES.IsActive(MyN) = True AndAlso HA(MyN).LateralAssume.IgnoreLateralAnalysisSinglepiles = False Then
 
                     'Downdrag HELPER (Downdrag.vb)
-                    Dim selected_yned As Integer = -1
+                    Dim iNeutralZone As Integer = -1
                     ' Stays Nothing when downdrag is off, and is passed on as Nothing to the
                     ' lateral runs.
                     Dim DOWNDRAG_LoadCase As SummaryTableBuilder.LoadCalculator
@@ -120,7 +120,7 @@ Partial Module MOD_PileSettlementAnalysis
                         DOWNDRAG_LoadCase = MOD_DownDrag.DownDragAnalysis.GenerateDownDragLoads(HA(MyN).DownDragSettings,
                                                                                                 RES.StressPoints(MyN),
                                                                                                 flag_positive_forces,
-                                                                                                selected_yned,
+                                                                                                iNeutralZone,
                                                                                                 RES,
                                                                                                 MyN,
                                                                                                 Me,
@@ -151,14 +151,14 @@ Partial Module MOD_PileSettlementAnalysis
                         If HA(MyN).LateralAssume.AnalysisType = 1 Then
                             FileUtilities.DefaultLog.WriteMSG("6.2 Perform push over lateral pile analysis.")
                             ULStype = 1
-                            PerformLateralAnalysisOneStage(MyN, ULStype, False, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, selected_yned, False, Mywaveloads, P3, flag_positive_forces)
+                            PerformLateralAnalysisOneStage(MyN, ULStype, False, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, iNeutralZone, False, Mywaveloads, P3, flag_positive_forces)
                             FileUtilities.DefaultLog.WriteMSG("6.3 Perform lateral pile analysis with given loads")
                             ULStype = 0
-                            PerformLateralAnalysisOneStage(MyN, ULStype, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
+                            PerformLateralAnalysisOneStage(MyN, ULStype, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, iNeutralZone, True, Mywaveloads, P3, flag_positive_forces)
                         Else
                             FileUtilities.DefaultLog.WriteMSG("6.3 Perform lateral pile analysis with given loads")
                             ' For other types the analysis type itself is passed as ULStype.
-                            PerformLateralAnalysisOneStage(MyN, HA(MyN).LateralAssume.AnalysisType, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
+                            PerformLateralAnalysisOneStage(MyN, HA(MyN).LateralAssume.AnalysisType, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.Cases(0).F_RES, DOWNDRAG_LoadCase, iNeutralZone, True, Mywaveloads, P3, flag_positive_forces)
                         End If
                         ' Restores the analysis type read before the lateral runs, so the stage
                         ' keeps its setting for the next run even if those runs change it.
@@ -314,7 +314,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If RES.IsActive(MyN) = True AndAlso HA(MyN).LateralAssume.IgnoreLateralAnalysisSinglepiles = False Then
 
                     'Downdrag HELPER (Downdrag.vb)
-                    Dim selected_yned As Integer = -1
+                    Dim iNeutralZone As Integer = -1
                     Dim DOWNDRAG_LoadCase As SummaryTableBuilder.LoadCalculator = Nothing
 
                     If HA(MyN).DownDragSettings.ANALYSIS_TYPE > 0 Then
@@ -323,7 +323,7 @@ Partial Module MOD_PileSettlementAnalysis
                         DOWNDRAG_LoadCase = MOD_DownDrag.DownDragAnalysis.GenerateDownDragLoads(HA(MyN).DownDragSettings,
                                                                                                 RES.StressPoints(MyN),
                                                                                                 flag_PositiveOnly,
-                                                                                                selected_yned,
+                                                                                                iNeutralZone,
                                                                                                 RES,
                                                                                                 MyN,
                                                                                                 Me, DS, SP, HA(MyN), MyAxLoads, MyTrapLoads, MYCODE, P3)
