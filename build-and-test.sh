@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
-# Builds the three parts (and the stand-ins under stubs/ that 001 references), then runs every test project under Mono.
+# Builds the three parts (and the stand-ins under stubs/ that HelixPile references), then runs every test project under Mono
+# one test class at a time (some HelixPile tests set the shared project data).
 # Usage: bash build-and-test.sh     (needs the .NET SDK and mono-complete; see README.md)
 set -euo pipefail
 cd "$(dirname "$0")"
@@ -26,7 +27,7 @@ for p in "${tests[@]}"; do
   name=$(basename "$p"); name=${name%.*}
   dll="$(dirname "$p")/bin/Release/net48/$name.dll"
   echo "== test $dll"
-  out=$(mono "$runner" "$dll" -noappdomain 2>&1) || status=1
+  out=$(mono "$runner" "$dll" -noappdomain -parallel none 2>&1) || status=1
   echo "$out"
   line=$(echo "$out" | grep -E "^\s*$name\s+Total:" | tail -1)
   total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
