@@ -250,7 +250,7 @@ Partial Module FootingModule
         End If
         Dim eg As String = "Are you sure you want to Optimize Rebars for this Pile?" & vbNewLine & "Current reinforcement will be lost."
         Dim ui = MsgBox(eg, MsgBoxStyle.YesNo Or MsgBoxStyle.Information, UnitConversions.AppTitle & " - Warning")
-        If ui = 6 Then
+        If ui = MsgBoxResult.Yes Then
             Dim Performed As Boolean
             Dim FootingNew As Footing
             Dim tmpList As New List(Of Integer)

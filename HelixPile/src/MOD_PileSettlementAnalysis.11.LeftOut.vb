@@ -489,8 +489,8 @@ Partial Module MOD_PileSettlementAnalysis
                 BetaRes = 180 - BetaRes
             End If
 
-            beta_S = beta_S * 0.017453292519943295   '(1 / (180 / pi))           '# beta is always positive - '*P vert = P hor / tan(beta_s)
-            BetaRes = BetaRes * 0.017453292519943295 '(1 / (180 / pi)) 
+            beta_S = beta_S * (Math.PI / 180)   '# beta is always positive - '*P vert = P hor / tan(beta_s)
+            BetaRes = BetaRes * (Math.PI / 180)
 
 
             'from pile intersect

@@ -209,7 +209,7 @@ Partial Public Class SoilData
             msg = msg & "Do you want to continue?"
         End If
         Dim k = MsgBox(msg, MsgBoxStyle.YesNo, ttl)
-        If k = 6 Then
+        If k = MsgBoxResult.Yes Then
             Call MOD_DesignSection.ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Try
                 Call Global.HelixPile.EarthPressure.ResetSoilsToRankine(_layers)
