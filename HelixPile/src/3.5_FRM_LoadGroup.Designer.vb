@@ -134,7 +134,7 @@ Partial Public Class FRM_LoadGroup
         '
         'BTNOk
         '
-        Me.BTNOk.BackColor = System.Drawing.Color.FromArgb(318, 319, 320)
+        Me.BTNOk.BackColor = System.Drawing.Color.FromArgb(BinaryResources.GetInt(318), BinaryResources.GetInt(319), BinaryResources.GetInt(320))
         Me.BTNOk.Dock = System.Windows.Forms.DockStyle.Right
         Me.BTNOk.Location = New System.Drawing.Point(4593, 0)
         Me.BTNOk.Name = "BTNOk"
@@ -154,7 +154,7 @@ Partial Public Class FRM_LoadGroup
         '
         'BTNCancel
         '
-        Me.BTNCancel.BackColor = System.Drawing.Color.FromArgb(318, 319, 320)
+        Me.BTNCancel.BackColor = System.Drawing.Color.FromArgb(BinaryResources.GetInt(318), BinaryResources.GetInt(319), BinaryResources.GetInt(320))
         Me.BTNCancel.Dock = System.Windows.Forms.DockStyle.Right
         Me.BTNCancel.Location = New System.Drawing.Point(2096, 0)
         Me.BTNCancel.Name = "BTNCancel"
@@ -319,7 +319,7 @@ Partial Public Class FRM_LoadGroup
         Me.GRP_LoadAllStages.Controls.Add(Me.LBL_FzUnit)
         Me.GRP_LoadAllStages.Controls.Add(Me.TXT_FZ)
         Me.GRP_LoadAllStages.Dock = System.Windows.Forms.DockStyle.Top
-        Me.GRP_LoadAllStages.ForeColor = System.Drawing.Color.FromArgb(67, 321, 322)
+        Me.GRP_LoadAllStages.ForeColor = System.Drawing.Color.FromArgb(BinaryResources.GetInt(67), BinaryResources.GetInt(321), BinaryResources.GetInt(322))
         Me.GRP_LoadAllStages.Location = New System.Drawing.Point(3, 54)
         Me.GRP_LoadAllStages.Name = "GRP_LoadAllStages"
         Me.GRP_LoadAllStages.Size = New System.Drawing.Size(5160, 312)
@@ -491,7 +491,7 @@ Partial Public Class FRM_LoadGroup
         '
         'BTN_editTimeHistory
         '
-        Me.BTN_editTimeHistory.BackColor = System.Drawing.Color.FromArgb(318, 319, 320)
+        Me.BTN_editTimeHistory.BackColor = System.Drawing.Color.FromArgb(BinaryResources.GetInt(318), BinaryResources.GetInt(319), BinaryResources.GetInt(320))
         Me.BTN_editTimeHistory.Location = New System.Drawing.Point(838, 173)
         Me.BTN_editTimeHistory.Name = "BTN_editTimeHistory"
         Me.BTN_editTimeHistory.Size = New System.Drawing.Size(39, 67)
@@ -544,7 +544,7 @@ Partial Public Class FRM_LoadGroup
         Me.GRP_LoadLabel.Controls.Add(Me.PNL_Location)
         Me.GRP_LoadLabel.Controls.Add(Me.TXT_name)
         Me.GRP_LoadLabel.Dock = System.Windows.Forms.DockStyle.Top
-        Me.GRP_LoadLabel.ForeColor = System.Drawing.Color.FromArgb(67, 321, 322)
+        Me.GRP_LoadLabel.ForeColor = System.Drawing.Color.FromArgb(BinaryResources.GetInt(67), BinaryResources.GetInt(321), BinaryResources.GetInt(322))
         Me.GRP_LoadLabel.Location = New System.Drawing.Point(3, 27)
         Me.GRP_LoadLabel.Name = "GRP_LoadLabel"
         Me.GRP_LoadLabel.Size = New System.Drawing.Size(4610, 396)
@@ -632,7 +632,7 @@ Partial Public Class FRM_LoadGroup
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(4!, 11!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackColor = System.Drawing.Color.FromArgb(318, 319, 320)
+        Me.BackColor = System.Drawing.Color.FromArgb(BinaryResources.GetInt(318), BinaryResources.GetInt(319), BinaryResources.GetInt(320))
         Me.ClientSize = New System.Drawing.Size(5159, 2273)
         Me.Controls.Add(Me.GRP_LoadData)
         Me.Controls.Add(Me.GRP_LoadList)

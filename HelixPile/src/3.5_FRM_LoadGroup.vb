@@ -305,7 +305,7 @@ Partial Public Class FRM_LoadGroup
             Dim NAME1 As String = sender.Text
             Dim NAME2 As String
             For i = 1 To N
-                NAME2 = LST.Items.Item(i - 1)
+                NAME2 = MyLOADGROUP.MyLoads(i - 1).Name
 
                 If StrComp(NAME1.ToUpper, NAME2.ToUpper, CompareMethod.Text) = 0 And NN <> i - 1 Then
                     Throw New Exception("tne selected name is exist in the select section")

@@ -226,20 +226,20 @@ Public Class AbutmentDeckConnection
 
     Public Sub exportFragility(ByVal analysisID As Object)
         For i = 0 To TopNodes.Count - 1
-            PrintLine(1, TextDecoder.Decode("file", 59137) & analysisID & TextDecoder.Decode("file", 60032) & TopNodes & TextDecoder.Decode("file", 58800) & TopNodes(i).id & TextDecoder.Decode("file", 60764) & BottomNodes(i).id & TextDecoder.Decode("file", 57713))
+            PrintLine(1, TextDecoder.Decode("file", 59137) & analysisID & TextDecoder.Decode("file", 60032) & TopNodes(i).id & TextDecoder.Decode("file", 58800) & TopNodes(i).id & TextDecoder.Decode("file", 60764) & BottomNodes(i).id & TextDecoder.Decode("file", 57713))
         Next
     End Sub
 
 
     Public Sub exportFragilityFilesOpen(ByVal analysisID As Object, ByVal abutid As Object)
         For i = 0 To TopNodes.Count - 1
-            PrintLine(1, TextDecoder.Decode("file", 61217) & analysisID & TextDecoder.Decode("file", 59786) & TopNodes & TextDecoder.Decode("file", 63588) & dir & TextDecoder.Decode("file", 57711))
+            PrintLine(1, TextDecoder.Decode("file", 61217) & analysisID & TextDecoder.Decode("file", 59786) & TopNodes(i).id & TextDecoder.Decode("file", 63588) & dir & TextDecoder.Decode("file", 57711))
         Next
     End Sub
 
     Public Sub exportFragilityFiles(ByVal analysisID As Object, ByVal abutid As Object)
         For i = 0 To TopNodes.Count - 1
-            PrintLine(1, TextDecoder.Decode("file", 59342) & analysisID & TextDecoder.Decode("file", 62365) & TopNodes)
+            PrintLine(1, TextDecoder.Decode("file", 59342) & analysisID & TextDecoder.Decode("file", 62365) & TopNodes(i).id)
         Next
     End Sub
 

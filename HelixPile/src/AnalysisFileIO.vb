@@ -64,15 +64,15 @@ Module AnalysisFileIO
             Dim thisApplication As Object
             thisApplication = GetObject("winmgmts:")
             If Environment.Is64BitOperatingSystem Then
-                For Each proc As Process In thisApplication.ExecQuery("Select * from Win32_Process")
-                    If InStr(UCase(proc.ProcessName), processName) = 1 Then
+                For Each proc As Object In thisApplication.ExecQuery("Select * from Win32_Process")
+                    If InStr(UCase(proc.Name), processName) = 1 Then
                         isOpen = True
                         Exit For
                     End If
                 Next
             Else
-                For Each proc As Process In thisApplication.ExecQuery("Select * from Win32_Process")
-                    If InStr(UCase(proc.ProcessName), processName) = 1 Then
+                For Each proc As Object In thisApplication.ExecQuery("Select * from Win32_Process")
+                    If InStr(UCase(proc.Name), processName) = 1 Then
                         isOpen = True
                         Exit For
                     End If

@@ -258,7 +258,7 @@ Partial Public Class FRM_LoadAlongPile
         Try
             Dim tmp2$ = sender.Text
             For i = 1 To tmp4
-                tmp3 = ListLoads.Items(i - 1)
+                tmp3 = L_edit.MyLoads(i - 1).Name
                 If StrComp(tmp2.ToUpper(), tmp3.ToUpper()) = 0 And tmp1 <> i - 1 Then Throw New System.Exception("Name Already Used")
             Next
         Catch ex As Exception
