@@ -75,14 +75,14 @@ Partial Module AlignmentModule
             For m = 0 To ControllersThatAreCloseToEndPointAligment.Count - 1
                 EndControllerOptions.Add(ModelService.StationSettings.StationOptions(ControllersThatAreCloseToEndPointAligment(m)(0)))
             Next
-            EndControllerIndexRef = ControllersThatAreCloseToEndPointAligment(0)(0)
-            StartControllerIndexRef = ControllersThatAreCloseToStartPointAligment(0)(0)
+            If ControllersThatAreCloseToEndPointAligment.Count > 0 Then EndControllerIndexRef = ControllersThatAreCloseToEndPointAligment(0)(0)
+            If ControllersThatAreCloseToStartPointAligment.Count > 0 Then StartControllerIndexRef = ControllersThatAreCloseToStartPointAligment(0)(0)
 
 
 
 
-            StartController = StartControllerOptions(0)
-            EndController = EndControllerOptions(0)
+            If StartControllerOptions.Count > 0 Then StartController = StartControllerOptions(0)
+            If EndControllerOptions.Count > 0 Then EndController = EndControllerOptions(0)
 
             Dim StartControllerIndex = -1
             For m = 0 To NewAligment.Points.Count - 1
@@ -232,12 +232,12 @@ Partial Module AlignmentModule
                 Dim MaxRadiusBetweenNearControllers As Double = ModelService.StationSettings.MaxDistanceBetweenStations
 
 
-                Dim IndexesOfControllers As List(Of Integer) = GenerateStationsForGivenLine2(ModelService, ControllersThatAreCloseToStartController, ControllersThatAreCloseToStartPointAligment(StartControllerIndexListID)(0), ControllersThatAreCloseToEndPointAligment(EndControllerIndexListID)(0), MinWidthBetweenControllers, MaxRadiusBetweenNearControllers)
+                Dim IndexesOfControllers As List(Of Integer) = GenerateStationsForGivenLine2(ModelService, ControllersThatAreCloseToStartController, StartControllerIndexRef, EndControllerIndexRef, MinWidthBetweenControllers, MaxRadiusBetweenNearControllers)
 
                 If IndexesOfControllers.Count = 0 Then
                     Dim MinWidthBetweenControllers2 As Double = MinWidthBetweenControllers / BinaryResources.GetDouble(11)
                     Dim MaxRadiusBetweenNearControllers2 As Double = BinaryResources.GetDouble(11) * MaxRadiusBetweenNearControllers
-                    IndexesOfControllers = GenerateStationsForGivenLine2(ModelService, ControllersThatAreCloseToStartController, ControllersThatAreCloseToStartPointAligment(StartControllerIndexListID)(0), ControllersThatAreCloseToEndPointAligment(EndControllerIndexListID)(0), MinWidthBetweenControllers2, MaxRadiusBetweenNearControllers2)
+                    IndexesOfControllers = GenerateStationsForGivenLine2(ModelService, ControllersThatAreCloseToStartController, StartControllerIndexRef, EndControllerIndexRef, MinWidthBetweenControllers2, MaxRadiusBetweenNearControllers2)
                 End If
 
                 Dim StationList As New List(Of StationPlanning.StationCandidate)

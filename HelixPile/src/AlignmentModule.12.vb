@@ -180,8 +180,8 @@ Partial Module AlignmentModule
                         Dim swapRow As New List(Of Double)
                         swapRow.Add(myV2(i)(0))
                         swapRow.Add(myV2(i)(1))
-                        swapRow.Add(myV2(i)(3)) ' angle i
                         swapRow.Add(myV2(i)(2)) ' index i
+                        swapRow.Add(myV2(i)(3)) ' angle i
                         myV2(i) = myV2(j)
                         myV2(j) = swapRow
 
@@ -190,7 +190,7 @@ Partial Module AlignmentModule
             Next
 
             For i = 0 To myV2.Count - 1
-                wx.StationSettings.StationOptions(CInt(myV2(i)(0))).Segments(CInt(myV2(i)(3))).MyColor = Color.Olive
+                wx.StationSettings.StationOptions(CInt(myV2(i)(0))).Segments(CInt(myV2(i)(2))).MyColor = Color.Olive
             Next
 
             Dim myoriginal As Double = 1500.0
@@ -205,7 +205,7 @@ Partial Module AlignmentModule
             Dim myStationsOption1 As New List(Of Integer)
             Dim myStationsOption2 As New List(Of Integer)
 
-            If myV4.Count > 0 Then
+            If myV4.Count > 0 And myV3.Count > 0 Then
                 While True ' crete new aligment
 
                     Dim testStation As Integer = CInt(myV4(mystat1)(0))
@@ -299,10 +299,10 @@ Partial Module AlignmentModule
                     For i = 0 To mygenerated.Count - 1
                         If mygenerated(i) > -1 Then
                             Dim mynewstation As New StationPlanning.StationCandidate
-                            mynewstation.Segments.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Segments(CInt(myV2(mygenerated(i))(3))).Clone)
-                            mynewstation.RoadRefs.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).RoadRefs(CInt(myV2(mygenerated(i))(3))))
-                            mynewstation.Nodes.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Nodes(CInt(myV2(mygenerated(i))(3))).Clone)
-                            mynewstation.Obstacles.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Obstacles(CInt(myV2(mygenerated(i))(3))).Clone)
+                            mynewstation.Segments.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Segments(CInt(myV2(mygenerated(i))(2))).Clone)
+                            mynewstation.RoadRefs.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).RoadRefs(CInt(myV2(mygenerated(i))(2))))
+                            mynewstation.Nodes.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Nodes(CInt(myV2(mygenerated(i))(2))).Clone)
+                            mynewstation.Obstacles.Add(wx.StationSettings.StationOptions(CInt(myV2(mygenerated(i))(0))).Obstacles(CInt(myV2(mygenerated(i))(2))).Clone)
                             mynewstations.Add(mynewstation)
                         End If
                     Next

@@ -451,6 +451,7 @@ Partial Module AlignmentModule
                     breakpoints.Add(newpotentialbranches(u))
                 End If
             Next
+            Return breakpoints
         End Function
 
         ''' <summary>

@@ -150,7 +150,7 @@ Partial Module AlignmentModule
                     returnmatchProfile1(0).StartValue = returnmatchProfile2(0).StartValue Then
 
                     Dim vp As VerticalAlignments.VerticalAlignment = Me.VerticalProfiles(returnmatchProfile1(0).ItemId)
-                    vp.Lines.Clear()
+                    vp.Lines.RemoveAt(returnmatchProfile1(0).StartValue)
 
                     For I = 0 To NodeList.Count - 2 Step 1
 
@@ -161,7 +161,7 @@ Partial Module AlignmentModule
                         VDEF.StartPoint.POS = NodeList(I).Clone
                         VDEF.EndPoint.Station = StationPoints1(I + 1)
                         VDEF.EndPoint.POS = NodeList(I + 1).Clone
-                        vp.Lines.Add(VDEF)
+                        vp.Lines.Insert(returnmatchProfile1(0).StartValue + I, VDEF)
                     Next
 
 

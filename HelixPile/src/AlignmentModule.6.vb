@@ -88,7 +88,7 @@ Partial Module AlignmentModule
                         TUNNEL_SECTION_TAG = xmlnode.InnerText
                     Case "CONSTRUCTION_MODE"
                         CONSTRUCTION_TYPE = xmlnode.InnerText
-                    Case "TUNNEL_SECTION_TAG"
+                    Case TextDecoder.Decode("", 60132)
                         WALL_SECTION_TAG = xmlnode.InnerText
                     Case "ELS_BASE"
                         EL_BASE = xmlnode.InnerText
