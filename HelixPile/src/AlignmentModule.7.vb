@@ -190,13 +190,13 @@ Partial Module AlignmentModule
             Dim ptar() As Point
             Dim ptaro() As Point
             Dim cyanPen As New Pen(Color.Cyan, 2)
-            If Me.Sensors.Count <> Profile.Points.Count - 1 Then
+            If Me.Sensors.Count <> Profile.Points.Count Then
                 If Sensors.Count < Profile.Points.Count Then
-                    For i = Me.Sensors.Count - 1 To Profile.Points.Count - 1
+                    For i = Me.Sensors.Count To Profile.Points.Count - 1
                         Sensors.Add(New PathDetection.PathShape)
                     Next
                 Else
-                    For i = Me.Sensors.Count - 1 To Profile.Points.Count - 1 Step -1
+                    For i = Me.Sensors.Count - 1 To Profile.Points.Count Step -1
                         Sensors.RemoveAt(i)
                     Next
                 End If

@@ -342,7 +342,7 @@ Partial Module AlignmentModule
 
             Next
 
-            Return ret
+            Return retr
         End Function
         ''' <summary>
         ''' set1 and set2 are paired by position: the stations in set2(j) go with the chain in

@@ -380,9 +380,9 @@ Partial Module AlignmentModule
                         ' endIndexes, startIndexes and withinTolerance each gain exactly one entry
                         ' per alignment, so index j in all three refers to alignments(j).
                         If endDistance <= endTolerance Then
-                            withinTolerance.Add(CBool(BinaryResources.GetInt(1)))
-                        Else
                             withinTolerance.Add(CBool(BinaryResources.GetInt(0)))
+                        Else
+                            withinTolerance.Add(CBool(BinaryResources.GetInt(1)))
                         End If
                     Next
                     For j As Integer = BinaryResources.GetInt(1) To endIndexes.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
@@ -466,9 +466,9 @@ Partial Module AlignmentModule
                             End If
                         Next
                         If endDistance <= endTolerance Then
-                            withinTolerance.Add(CBool(BinaryResources.GetInt(1)))
-                        Else
                             withinTolerance.Add(CBool(BinaryResources.GetInt(0)))
+                        Else
+                            withinTolerance.Add(CBool(BinaryResources.GetInt(1)))
                         End If
                     Next
                     For j As Integer = BinaryResources.GetInt(1) To endIndexes.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)

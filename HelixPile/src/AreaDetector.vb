@@ -180,7 +180,7 @@ Module AreaDetector
                 '----------------------------
                 For Each ch As System.Xml.XmlNode In doc1.SelectNodes("ProjectArea")
                     Select Case ch.LocalName
-                        Case "Area"
+                        Case "ProjectArea"
                             For Each prch As System.Xml.XmlNode In ch.ChildNodes
                                 Select Case prch.LocalName
                                     Case "ProjectArea"
@@ -344,9 +344,9 @@ Module AreaDetector
                 Select Case ch.LocalName
                     Case "Ονομασια"
                         Me.Name = ch.InnerText
-                    Case "Τυπος"
+                    Case "ΤΥΠΟΣ"
                         Me.Type = ch.InnerText
-                    Case "Κλειστη"
+                    Case "ΚΛΕΙΣΤΗ"
                         Me.IsOpen = ch.InnerText
                     Case "ΚΟΜΒΟΣ"
                         Dim np As New HelixPile.sNodeCl

@@ -447,6 +447,7 @@ Module AreaLoads
             For Each sl In Me.Stages
                 sl.ModifyUnits(u, DoRound)
             Next
+            Me.Surface.ModifyUnits(u, DoRound)
         End Sub
 
         Public Sub AdjustForNumberOfStages(ByRef TargetNumOfStages As Integer)
