@@ -14,7 +14,7 @@ Partial Module AnchorModule
         Public Sub ReadXML(ByRef xmlNodeList As Xml.XmlNodeList)
             For Each xmlNode As Xml.XmlNode In xmlNodeList
                 Select Case xmlNode.LocalName
-                    Case gh.WallName
+                    Case "Name"
                         Name = xmlNode.InnerText
                     Case gh.Type
                         Type = xmlNode.InnerText
@@ -34,12 +34,12 @@ Partial Module AnchorModule
                         IncludeCohesion = xmlNode.InnerText
                     Case gh.AdhesionF
                         AdhesionF = xmlNode.InnerText
-                    Case gh.ProfileID
+                    Case "Index"
                         Index = xmlNode.InnerText
-                    Case gh.Type
-                        Type = xmlNode.InnerText
-                    Case gh.Lfree
-                        Lfree = xmlNode.InnerText
+                    Case "A"
+                        Area = xmlNode.InnerText
+                    Case "C"
+                        Coefficient = xmlNode.InnerText
                     Case gh.b_Geo
                         GeoFactor = xmlNode.InnerText
                     Case gh.X

@@ -58,7 +58,7 @@ Partial Module AnchorModule
                 End If
             Next
             If OrderedListOfActiveReinforcement.Count > 1 Then '' bubble sort
-                For j = 0 To OrderedListOfActiveReinforcement.Count - 3
+                For j = 0 To OrderedListOfActiveReinforcement.Count - 2
                     For k = j + 1 To OrderedListOfActiveReinforcement.Count - 1
                         If OrderedListOfZ.Item(j) > OrderedListOfZ.Item(k) Then
                             GeometryHelpers.SwapValues(OrderedListOfZ.Item(j), OrderedListOfZ.Item(k))

@@ -119,7 +119,7 @@ Partial Module AnchorModule
         Public Function CalculateSTR_OneStage_OneSoilReinf(ByRef stage As Integer, ByRef reinf As SoilReinforcement, ByRef section As SummaryTableBuilder.DesignSection, ByRef codes As SoilCodeDefaults.SoilCodeSet, ByRef project As CountryLookup.ProjectModel) As Double
 
             Dim b_Geo As Double = Return_b_Geo(reinf, section, project)
-            Dim PHI As Double = Return_PHI_STR(section, codes, stage, project)
+            Dim PHI As Double = reinf.Return_PHI_STR(section, codes, stage, project)
             Dim ResSTR As Double
 
             Dim Rf_C As Double

@@ -195,6 +195,8 @@ Partial Module AnchorModule
                   If Me.XValues(0) >= Me.XValues(ixIntersection) Then
                      If side <= 0 Then
                         result = Math.Min(yAtX, E2 + Me.YValues(0) - yAtX)
+                     Else
+                        result = Math.Min(yAtX, E2 + Me.YValues(0) - yAtX)
                      End If
                   Else
                      result = Math.Min(yAtX, E2 + Me.YValues(0) - yAtX)

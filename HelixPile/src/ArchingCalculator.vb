@@ -589,7 +589,7 @@ Partial Module ArchingCalculator
             End If
             ReDim AxyReduce(Larch.GetUpperBound(0))
             AkReduce = BinaryResources.GetDouble(3)
-            If y.Walls(k).Stages(i).cx = True Then AkReduce = y.Walls(k).Stages(i).FS_BasalStability
+            If y.Walls(Math.Max(k, 0)).Stages(i).cx = True Then AkReduce = y.Walls(Math.Max(k, 0)).Stages(i).FS_BasalStability
             If jstage <= 0 Then
                 Dim Cu As Double = r.AtRestV(iTopArchingY, i)
                 S = r.ActiveSpringsA(iBottArchingY).Porosity(i)
