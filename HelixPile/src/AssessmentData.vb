@@ -888,7 +888,7 @@ Module AssessmentData
 
             Dim cat As DamageActionLevel = Me.ReturnHorizontalDisplacementLimitFromValue(Math.Sqrt((xHD ^ BinaryResources.GetDouble(11)) + (AxialAssymetry ^ BinaryResources.GetDouble(11))))
 
-            Dim TotalCat As DamageActionLevel = Me.ReturnHorizontalDisplacementLimitFromValue(Math.Sqrt((xHD ^ BinaryResources.GetDouble(11)) +
+            Dim TotalCat As DamageActionLevel = Me.ReturnTotalDisplacementLimitFromValue(Math.Sqrt((xHD ^ BinaryResources.GetDouble(11)) +
                                                              (AxialAssymetry ^ BinaryResources.GetDouble(11)) +
                                                              (zS ^ BinaryResources.GetDouble(11))))
             If Not CatSettle Is Nothing Then
@@ -1524,7 +1524,6 @@ Module AssessmentData
         Sub New(ByVal active As Boolean,
                 ByVal kind As Integer)
             Me.IsActive = active
-            Me.IsActive = False
             Me.TYPE = kind
         End Sub
 

@@ -21,7 +21,7 @@ Partial Module BasalFootingCalculator
 
         For n = BinaryResources.GetInt(1) To xsList.Count - BinaryResources.GetInt(0)
 
-            xsList(n).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+            ie = xsList(n).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
             bt = Math.Max(bt, Math.Abs(xsList(n).LeftSurface(ie).Y - xsList(n).RightSurface(BinaryResources.GetInt(1)).Y))
 
         Next

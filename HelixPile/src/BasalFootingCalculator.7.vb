@@ -71,7 +71,7 @@ Partial Friend Module BasalFootingCalculator
             End If
             If (basal.SoilZones.Count = 0) Then
                 For s As Integer = 0 To wz_irf
-                    pmx = dm.WallBottomActive - (s * n_h)
+                    pmx = Tmp_layers(s)
                     b_un(s) = pmx
                     Dim TmpBasal_OC1 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(gwt, mit.RES.x, pmx, dm, bore, wall, FOS, sap, False, basal, False, False, False, pST.Slabs, pST, 0)
                     b(s) = TmpBasal_OC1.Cohesion
@@ -87,7 +87,7 @@ Partial Friend Module BasalFootingCalculator
             Else
                 b_oc = New EarthPressure.SoilLayer2(False)
                 For s As Integer = 0 To wz_irf
-                    pmx = dm.WallBottomActive - (s * n_h)
+                    pmx = Tmp_layers(s)
                     b_un(s) = pmx
                     Dim TmpBasal_OC1 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(gwt, mit.RES.x, pmx, dm, bore, wall, FOS, sap, False, basal, False, False, False, pST.Slabs, pST, 0)
                     Dim TmpBasal_OC2 As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(gwt, dm.RightSurface(0).X, pmx, dm, bore, wall, FOS, sap, False, basal, False, False, False, pST.Slabs, pST, 0)
