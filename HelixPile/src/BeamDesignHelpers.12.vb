@@ -137,7 +137,7 @@ Partial Module BeamDesignHelpers
         Public Shared Sub AddWaleSupport(ByRef w As List(Of WalerSupport))
             w.Add(New WalerSupport)
             Dim i = w.Count - 1
-            w(i - 1).Copy(w(i))
+            If i > 0 Then w(i - 1).Copy(w(i))
             w(i).Name = "LEVEL " & i
         End Sub
 

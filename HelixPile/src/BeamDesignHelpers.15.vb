@@ -98,7 +98,7 @@ Partial Module BeamDesignHelpers
                             .N_stirrup_legs = Math.Max(.N_stirrup_legs, Int(.FlangeWidth / .ShearSpacingVertical))
                         End With
 
-                        CLS.OptimizeConcreteSection(BF_c.SL, False,
+                        ErrorBool = Not CLS.OptimizeConcreteSection(BF_c.SL, False,
                                                      SlabDesign.MaterialCodes(MatCode.ConcCodeIndex), MatCode.ConcCodeIndex, False,
                                                      MatCode.ProjectInfo, Length, False,
                                                      ULT_fs, Ult_items,

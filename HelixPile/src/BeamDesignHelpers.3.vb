@@ -400,8 +400,10 @@ Partial Module BeamDesignHelpers
                         b.BottomLoad(i) = a.BottomLoad(i)
                         b.Compression(i) = a.Compression(i)
                         b.Load(i) = a.Load(i)
+                        b.Pressure(i) = a.Pressure(i)
 
                         b.Radius(i) = a.Radius(i)
+                        b.Bearing(i) = a.Bearing(i)
                         b.AxialCapacity(i) = a.AxialCapacity(i)
                         b.DesignRatioV(i) = a.DesignRatioV(i)
                         b.StressCheck(i) = a.StressCheck(i)
