@@ -143,7 +143,7 @@ Partial Module BeamDrawing
                     Try
                         'Axial Force
                         StageResults.AxialForceMax(i) = Math.Max(StageResults.AxialForce(N, i), StageResults.AxialForceMax(i))
-                        StageResults.AxialForceMin(i) = Math.Max(StageResults.AxialForce(N, i), StageResults.AxialForceMin(i))
+                        StageResults.AxialForceMin(i) = Math.Min(StageResults.AxialForce(N, i), StageResults.AxialForceMin(i))
 
                         If StageResults.ActiveFlags(i) Then
                             StageResults.ElementLoads(i) = Math.Max(StageResults.ElementLoads(i), StageResults.ResultMatrixH(N, i))
@@ -169,7 +169,7 @@ Partial Module BeamDrawing
                 Next
 cont_i_loop:
                 StageResults.Pmax = Math.Max(StageResults.Pmax, StageResults.AxialForceMax(i))
-                StageResults.MaxAxial = Math.Max(StageResults.MaxAxial, StageResults.AxialForceMin(i))
+                StageResults.MaxAxial = Math.Min(StageResults.MaxAxial, StageResults.AxialForceMin(i))
                 If StageResults.ActiveFlags(i) Then
                     StageResults.GlobalSpringMomentI = Math.Max(StageResults.ElementLoads(i), StageResults.GlobalSpringMomentI)
                     StageResults.GlobalSpringMomentJ = Math.Max(StageResults.NodalLimitsL(i), StageResults.GlobalSpringMomentJ)

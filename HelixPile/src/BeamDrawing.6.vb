@@ -326,7 +326,7 @@ Partial Module BeamDrawing
                             Next
 
                             'WallSection is Necessary Here
-                            CopyWallSection(Wall(kWALLLOC), CurrentWallSection, True, True, True)
+                            CopyWallSection(Wall(WallProperty(k)), CurrentWallSection, True, True, True)
                             PassWallMat(CurrentWallSection, MySeismicData.Steel, MySeismicData.Concrete, MySeismicData.RebarSteel, MySeismicData.SupplementaryMaterials)
 
                             'Main update routines ------------------------------------------------------------------------------------------------

@@ -179,6 +179,7 @@ Partial Module BeamDrawing
                         Table_Input(satirindex, j) = RequiredReinforcementRatioText
 
                     End If
+                    satirindex = satirindex + BinaryResources.GetInt(0)
                 End If
             Next
 

@@ -48,7 +48,7 @@ Partial Module BeamDrawing
                     Exit For  'Primary Element adjacent to current bar exists
                 End If
             Next
-            Do While BoundingIndex < 0 OrElse Walls(Me.WallProperty(BoundingIndex)).WallType = eWall.SCBF
+            Do While BoundingIndex < 0 OrElse (BoundingIndex < Me.IsActive.GetUpperBound(0) AndAlso Walls(Me.WallProperty(BoundingIndex)).WallType = eWall.SCBF)
                 BoundingIndex = BoundingIndex + 1
             Loop
             Dim El_2, El_1 As Double

@@ -194,8 +194,8 @@ Partial Module BeamDrawing
                 End If
             End If
             If stageCount >= BinaryResources.GetInt(0) Then
-                For j As Integer = BinaryResources.GetInt(0) To section.GetNumberOfWalls() Step BinaryResources.GetInt(0)
-                    For i As Integer = BinaryResources.GetInt(1) To stageCount Step BinaryResources.GetInt(0)
+                For j As Integer = BinaryResources.GetInt(1) To section.GetNumberOfWalls() Step BinaryResources.GetInt(0)
+                    For i As Integer = If(j = BinaryResources.GetInt(1), BinaryResources.GetInt(0), BinaryResources.GetInt(1)) To stageCount Step BinaryResources.GetInt(0)
                         section.Walls(j).Stages(i).MultCode.Clear()
                         section.Walls(j).Stages(i).MultCode = StageListHelpers.SoilCodeEntry.CloneList(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode)
                     Next

@@ -55,9 +55,9 @@ Partial Module SoilSpringSetup
             End If
 
             If NS >= 1 Then
-                For MyWall As Integer = 1 To U_Ult.GetNumberOfWalls
+                For MyWall As Integer = 0 To U_Ult.GetNumberOfWalls
 
-                    For SNo = 0 To NS
+                    For SNo = If(MyWall = 0, 1, 0) To NS
                         U_Ult.Walls(MyWall).Stages(SNo).MultCode.Clear()
                         U_Ult.Walls(MyWall).Stages(SNo).MultCode = StageListHelpers.SoilCodeEntry.CloneList(U_Ult.Walls(0).Stages(0).MultCode)
                     Next
