@@ -208,7 +208,7 @@ Partial Friend Module BeamDesignHelpers
             nBeams = 1
 
             If WalerSectionType = 0 Then
-                If S2k(Index).Type = 1 AndAlso S2k(Index).BM.Type <> BinaryResources.GetInt(2) AndAlso S2k(Index).UseMultipleBeams = True Then nBeams = S2k(Index).nBeams
+                If S2k(Index).Type = 0 AndAlso S2k(Index).BM.Type <> BinaryResources.GetInt(2) AndAlso S2k(Index).UseMultipleBeams = True Then nBeams = S2k(Index).nBeams
             End If
             Me.nBeams = nBeams
             If Not cBIOS Is Nothing Then cBIOS.WriteMSG("Nbeams = " & Me.nBeams)

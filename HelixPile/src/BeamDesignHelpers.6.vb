@@ -101,8 +101,8 @@ Partial Module BeamDesignHelpers
           W = Beam.SL.Area * Mycivil4.Concrete(Beam.ConcMatIndex).UnitWeight * CurProject.Span ^ 2
           Beam.SL.Weight = W
         Case 0
-          If Beam.Type = 1 Then
-            If Beam.Type <> BinaryResources.GetInt(2) Then
+          If Beam.Type = 0 Then
+            If Beam.BM.Type <> BinaryResources.GetInt(2) Then
               If Beam.UseMultipleBeams = True Then nBeams = Beam.nBeams
             ElseIf Beam.UseMultipleBeams = True Then
               nBeams = Math.Min(Beam.nBeams, 3)

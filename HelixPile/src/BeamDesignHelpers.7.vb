@@ -267,8 +267,8 @@ Partial Module BeamDesignHelpers
                     StressCheck(idx) = arrBeamGeomProperties(indexD).StressCheck
                     StressCheckV(idx) = Math.Max(arrBeamGeomProperties(indexB).Moment, arrBeamGeomProperties(indexC).Moment)
 
-                    Me.AxialCapacity(idx) = arrBeamGeomProperties(indexD).Pcap / factors(idx)
-                    Me.Curvature(idx) = arrBeamGeomProperties(indexD).SlendernessRatio / factors(idx)
+                    Me.AxialCapacity(idx) = arrBeamGeomProperties(indexD).Pcap
+                    Me.Curvature(idx) = arrBeamGeomProperties(indexD).SlendernessRatio
                     Me.BottomLoad(idx) = arrBeamGeomProperties(indexD).Stiffness / factors(idx)
                     Dim sngM1 As Double = 999
                     Dim sngM2 As Double = 999

@@ -223,12 +223,12 @@ Partial Module BeamDesignHelpers
         Public Function ReturnMaxSTR(ByRef stageID As Integer, ByRef HasEnv As Boolean, ByRef HasGlobalEnv As Boolean) As Double
             If HasGlobalEnv Then
                 ReturnMaxSTR = Math.Max(GlobalStressShear, GlobalStressCheck)
-                ReturnMaxSTR = Math.Max(GlobalStressShear, ReturnMaxSTR)
+                ReturnMaxSTR = Math.Max(GlobalStressMoment, ReturnMaxSTR)
                 Exit Function
             End If
             If HasEnv Then
                 ReturnMaxSTR = Math.Max(AxialForce2, Bending)
-                ReturnMaxSTR = Math.Max(AxialForce2, ReturnMaxSTR)
+                ReturnMaxSTR = Math.Max(MaxStressMoment, ReturnMaxSTR)
                 Exit Function
             End If
             ReturnMaxSTR = Math.Max(StressCheckM(stageID), StressCheck(stageID))
@@ -324,7 +324,7 @@ Partial Module BeamDesignHelpers
                     If IsActive(ii) Then
                         Me.MaxStressMoment = Math.Max(Me.MaxStressMoment, StressCheckM(ii))
                         Me.Bending = Math.Max(Me.Bending, StressCheck(ii))
-                        Me.Bending = Math.Max(Me.MaxStressMoment, StressCheck(ii))
+                        Me.Bending = Math.Max(Me.Bending, StressCheck(ii))
                         Me.AxialForce2 = Math.Max(Me.AxialForce2, StressCheckV(ii))
                         dTempn = Math.Max(StressCheck(ii), StressCheckM(ii))
                         dTempn = Math.Max(dTempn, StressCheckV(ii))

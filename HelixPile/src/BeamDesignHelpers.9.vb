@@ -60,7 +60,7 @@ Partial Module BeamDesignHelpers
                                     resultsTable(BinaryResources.GetInt(20), j) = CStr(Math.Round(Me.StressCheck(c), BinaryResources.GetInt(2)))
                                     resultsTable(BinaryResources.GetInt(21), j) = CStr(Math.Round(Me.AxialCapacity(c), pConnect.Flags))
                                     resultsTable(BinaryResources.GetInt(22), j) = CStr(Math.Round(Me.Curvature(c), pConnect.Flags))
-                                    resultsTable(BinaryResources.GetInt(23), j) = CStr(Math.Round(Me.Curvature(c), pConnect.Flags))
+                                    resultsTable(BinaryResources.GetInt(23), j) = CStr(Math.Round(Me.BottomLoad(c), pConnect.Flags))
                                 Else
                                     resultsTable(BinaryResources.GetInt(0), j) = TextDecoder.Decode("", 58636)
                                     resultsTable(BinaryResources.GetInt(3), j) = TextDecoder.Decode("", 58636)
@@ -196,7 +196,7 @@ Partial Module BeamDesignHelpers
                             resultsTable(BinaryResources.GetInt(20), j) = CStr(Math.Round(Me.StressCheck(c), BinaryResources.GetInt(2)))
                             resultsTable(BinaryResources.GetInt(21), j) = CStr(Math.Round(Me.AxialCapacity(c), pConnect.Flags))
                             resultsTable(BinaryResources.GetInt(22), j) = CStr(Math.Round(Me.Curvature(c), pConnect.Flags))
-                            resultsTable(BinaryResources.GetInt(23), j) = CStr(Math.Round(Me.Curvature(c), pConnect.Flags))
+                            resultsTable(BinaryResources.GetInt(23), j) = CStr(Math.Round(Me.BottomLoad(c), pConnect.Flags))
                         Else
                             resultsTable(BinaryResources.GetInt(0), j) = TextDecoder.Decode("", 58636)
                             resultsTable(BinaryResources.GetInt(3), j) = TextDecoder.Decode("", 58636)
