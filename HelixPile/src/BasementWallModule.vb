@@ -328,7 +328,10 @@ Module BasementWallModule
 
                 For Each V1 In v.SlabConnections
 
-                    OutLIST.Add(v)
+                    If V1.ItemName = TAG Then
+                        OutLIST.Add(v)
+                        Exit For
+                    End If
                 Next
             Next
             Return OutLIST

@@ -120,10 +120,10 @@ Public Class Beam2D
                 Glb(6, 1) = Glb(6, 1) - tempLocalLoad(6, 1)
             End If
         Next
-        Po(2, 1) = Po(2, 1) - Glb(2, 1)
-        Po(3, 1) = Po(3, 1) - Glb(3, 1)
-        Po(5, 1) = Po(5, 1) - -Glb(5, 1)
-        Po(6, 1) = Po(6, 1) - -Glb(6, 1)
+        Po(2, 1) = -Glb(2, 1)
+        Po(3, 1) = -Glb(3, 1)
+        Po(5, 1) = Glb(5, 1)
+        Po(6, 1) = Glb(6, 1)
 
         If theta <> 0 Then
             GlbOut = MatrixOperations.multiplyMatrix(MatrixOperations.TransposeMatrix(getLocalT), Glb)
@@ -157,13 +157,13 @@ Public Class Beam2D
             If x < tempx1 Then
                 output(2, 1) = output(2, 1)
                 output(3, 1) = output(3, 1)
-            ElseIf x >= tempx1 And x <= tempx2 Then
-                Dim tempInterpX As Single = tempw1 + (tempw2 - tempw1) * (x - tempx1)
-                output(2, 1) = output(2, 1) + tempw1 * (x - tempx1)
+            ElseIf x >= tempx1 And x <= tempx2 And tempx1 <> tempx2 Then
+                Dim tempInterpX As Single = tempw1 + (tempw2 - tempw1) * (x - tempx1) / (tempx2 - tempx1)
+                output(2, 1) = output(2, 1) + tempw1 * (x - tempx1) + (tempInterpX - tempw1) * (x - tempx1) / 2
                 output(3, 1) = output(3, 1) + tempw1 * (x - tempx1) * (x - tempx1) / 2 + (tempInterpX - tempw1) * (x - tempx1) / 2 * (x - tempx1) / 3
             ElseIf x > tempx2 Then
                 output(2, 1) = output(2, 1) + tempw1 * (tempx2 - tempx1) + (tempw2 - tempw1) * (tempx2 - tempx1) / 2
-                output(3, 1) = output(3, 1) + tempw1 * (tempx2 - tempx1) * ((tempx2 - tempx1) / 2 + (x - tempx2)) + (tempw2 - tempw1) * (tempx2 - tempx1) / 2 * ((x - tempx1) / 3 + (x - tempx2))
+                output(3, 1) = output(3, 1) + tempw1 * (tempx2 - tempx1) * ((tempx2 - tempx1) / 2 + (x - tempx2)) + (tempw2 - tempw1) * (tempx2 - tempx1) / 2 * ((tempx2 - tempx1) / 3 + (x - tempx2))
             End If
         Next
         Return output
@@ -191,13 +191,13 @@ Public Class Beam2D
             If x < tempx1 Then
                 output(2, 1) = output(2, 1)
                 output(3, 1) = output(3, 1)
-            ElseIf x >= tempx1 And x <= tempx2 Then
-                Dim tempInterpX As Single = tempw1 + (tempw2 - tempw1) * (x - tempx1)
-                output(2, 1) = output(2, 1) + tempw1 * (x - tempx1)
+            ElseIf x >= tempx1 And x <= tempx2 And tempx1 <> tempx2 Then
+                Dim tempInterpX As Single = tempw1 + (tempw2 - tempw1) * (x - tempx1) / (tempx2 - tempx1)
+                output(2, 1) = output(2, 1) + tempw1 * (x - tempx1) + (tempInterpX - tempw1) * (x - tempx1) / 2
                 output(3, 1) = output(3, 1) + tempw1 * (x - tempx1) * (x - tempx1) / 2 + (tempInterpX - tempw1) * (x - tempx1) / 2 * (x - tempx1) / 3
             ElseIf x > tempx2 Then
                 output(2, 1) = output(2, 1) + tempw1 * (tempx2 - tempx1) + (tempw2 - tempw1) * (tempx2 - tempx1) / 2
-                output(3, 1) = output(3, 1) + tempw1 * (tempx2 - tempx1) * ((tempx2 - tempx1) / 2 + (x - tempx2)) + (tempw2 - tempw1) * (tempx2 - tempx1) / 2 * ((x - tempx1) / 3 + (x - tempx2))
+                output(3, 1) = output(3, 1) + tempw1 * (tempx2 - tempx1) * ((tempx2 - tempx1) / 2 + (x - tempx2)) + (tempw2 - tempw1) * (tempx2 - tempx1) / 2 * ((tempx2 - tempx1) / 3 + (x - tempx2))
             End If
         Next
         Return output
@@ -223,12 +223,12 @@ Public Class Beam2D
         Dim i, j, m, k As Integer
         For j = 1 To 6
             For k = 1 To 6
-                If j < 3 Then
+                If j <= 3 Then
                     m = StartNode * 3 + j
                 Else
                     m = EndNode * 3 + j - 3
                 End If
-                If k < 3 Then
+                If k <= 3 Then
                     i = StartNode * 3 + k
                 Else
                     i = EndNode * 3 + k - 3
@@ -275,10 +275,10 @@ Public Class Beam2D
         If warning.Count > 0 Then
             MsgBox("Warning: NAN value appeared while calculating equilavent nodal load!", MsgBoxStyle.OkOnly, UnitConversions.AppTitle & " defines error ")
         End If
-        Po(2, 1) = Po(2, 1) - Glb(2, 1)
-        Po(3, 1) = Po(3, 1) - Glb(3, 1)
-        Po(5, 1) = Po(5, 1) - -Glb(5, 1)
-        Po(6, 1) = Po(6, 1) - -Glb(6, 1)
+        Po(2, 1) = -Glb(2, 1)
+        Po(3, 1) = -Glb(3, 1)
+        Po(5, 1) = Glb(5, 1)
+        Po(6, 1) = Glb(6, 1)
 
         If theta <> 0 Then
             Glbo = MatrixOperations.multiplyMatrix(MatrixOperations.TransposeMatrix(getLocalT), Glb)
@@ -287,7 +287,7 @@ Public Class Beam2D
         End If
         Dim j As Integer
         For LoadItem = 1 To 6
-            If LoadItem > 3 Then
+            If LoadItem <= 3 Then
                 j = StartNode * 3 + LoadItem
             Else
                 j = EndNode * 3 + LoadItem - 3

@@ -98,10 +98,10 @@ Public Class Beam2DRi
                 ReactionV(6, 1) -= lf(6, 1)
             End If
         Next
-        Po(2, 1) -= ReactionV(2, 1)
-        Po(3, 1) -= ReactionV(3, 1)
-        Po(5, 1) -= -ReactionV(5, 1)
-        Po(6, 1) -= -ReactionV(6, 1)
+        Po(2, 1) = -ReactionV(2, 1)
+        Po(3, 1) = -ReactionV(3, 1)
+        Po(5, 1) = ReactionV(5, 1)
+        Po(6, 1) = ReactionV(6, 1)
 
         If (Not theta = 0) Then
             ReactionVg = MatrixOperations.multiplyMatrix(MatrixOperations.TransposeMatrix(getLocalT), ReactionV)
@@ -135,12 +135,12 @@ Public Class Beam2DRi
                     nqm(2, 1) = nqm(2, 1)
                     nqm(3, 1) = nqm(3, 1)
                 ElseIf ((x >= x1) And (x <= x2)) Then
-                    Dim w As Single = w1 + (w2 - w1) * (x - x1)
-                    nqm(2, 1) = nqm(2, 1) + w1 * (x - x1)
+                    Dim w As Single = w1 + (w2 - w1) * (x - x1) / (x2 - x1)
+                    nqm(2, 1) = nqm(2, 1) + w1 * (x - x1) + (w - w1) * (x - x1) / 2
                     nqm(3, 1) = nqm(3, 1) + w1 * (x - x1) * (x - x1) / 2 + (w - w1) * (x - x1) / 2 * (x - x1) / 3
                 ElseIf (x > x2) Then
                     nqm(2, 1) = nqm(2, 1) + w1 * (x2 - x1) + (w2 - w1) * (x2 - x1) / 2
-                    nqm(3, 1) = nqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x - x1) / 3 + (x - x2))
+                    nqm(3, 1) = nqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x2 - x1) / 3 + (x - x2))
                 End If
             End If
         Next
@@ -169,12 +169,12 @@ Public Class Beam2DRi
                     nqm(2, 1) = nqm(2, 1)
                     nqm(3, 1) = nqm(3, 1)
                 ElseIf ((x >= x1) And (x <= x2)) Then
-                    Dim w As Single = w1 + (w2 - w1) * (x - x1)
-                    nqm(2, 1) = nqm(2, 1) + w1 * (x - x1)
+                    Dim w As Single = w1 + (w2 - w1) * (x - x1) / (x2 - x1)
+                    nqm(2, 1) = nqm(2, 1) + w1 * (x - x1) + (w - w1) * (x - x1) / 2
                     nqm(3, 1) = nqm(3, 1) + w1 * (x - x1) * (x - x1) / 2 + (w - w1) * (x - x1) / 2 * (x - x1) / 3
                 ElseIf (x > x2) Then
                     nqm(2, 1) = nqm(2, 1) + w1 * (x2 - x1) + (w2 - w1) * (x2 - x1) / 2
-                    nqm(3, 1) = nqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x - x1) / 3 + (x - x2))
+                    nqm(3, 1) = nqm(3, 1) + w1 * (x2 - x1) * ((x2 - x1) / 2 + (x - x2)) + (w2 - w1) * (x2 - x1) / 2 * ((x2 - x1) / 3 + (x - x2))
                 End If
             End If
         Next
@@ -228,10 +228,10 @@ Public Class Beam2DRi
                 ReactionV(6, 1) -= lf(6, 1)
             End If
         Next
-        Po(2, 1) -= ReactionV(2, 1)
-        Po(3, 1) -= ReactionV(3, 1)
-        Po(5, 1) -= -ReactionV(5, 1)
-        Po(6, 1) -= -ReactionV(6, 1)
+        Po(2, 1) = -ReactionV(2, 1)
+        Po(3, 1) = -ReactionV(3, 1)
+        Po(5, 1) = ReactionV(5, 1)
+        Po(6, 1) = ReactionV(6, 1)
         If (Not theta = 0) Then
             ReactionVg = MatrixOperations.multiplyMatrix(MatrixOperations.TransposeMatrix(getLocalT), ReactionV)
         Else
