@@ -73,9 +73,10 @@ Partial Friend Class BeamElement
         If interpolate Then
             Dim sP = Beam
 
-            Dim DD0 = scale * (sP.D - CountryLookup.NonHelicalSections(sectionIndex)) + CountryLookup.NonHelicalSections(sectionIndex)
-            Dim DD1 = scale * (-CountryLookup.NonHelicalSections(sectionIndex) + sP.tP) + CountryLookup.NonHelicalSections(sectionIndex)
-            Dim DD2 = scale * (-CountryLookup.NonHelicalSections(sectionIndex) + Depth) + CountryLookup.NonHelicalSections(sectionIndex)
+            Dim DD0 = scale * (sP.D - CountryLookup.NonHelicalSections(sectionIndex).getD) + CountryLookup.NonHelicalSections(sectionIndex).getD
+            Dim DD1 = scale * (-CountryLookup.NonHelicalSections(sectionIndex).getTp + sP.tP) + CountryLookup.NonHelicalSections(sectionIndex).getTp
+            Dim DD2 = scale * (-CountryLookup.NonHelicalSections(sectionIndex).Depth + Depth) + CountryLookup.NonHelicalSections(sectionIndex).Depth
+            If Not HasConcreteSection Then DD2 = 0
 
 
             Dim vol As Single = Math.PI * DD0 ^ 2 / 4 - Math.PI * (DD0 - DD1 * 2) ^ 2 / 4

@@ -99,6 +99,7 @@ Partial Friend Class BeamElement
 
             Areaconc = (Math.PI * (A0 ^ 2) / 4 - Math.PI * ((A0 - k * 2) ^ 2) / 4)
             Awc = (r * (-CountryLookup.NonHelicalSections(g).D + Depth)) + CountryLookup.NonHelicalSections(g).D ' è il diametro del cls
+            If Not HasConcreteSection Then Awc = 0
 
 
             If bearing Then

@@ -17,9 +17,9 @@ Class BearingConnectionForm
 
         Dim k As Integer
         For k = 0 To AppState.bearingList.bearings.Count - 1
-            SingleBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).str)
-            LeftBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).str)
-            RightBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).str)
+            SingleBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).Name)
+            LeftBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).Name)
+            RightBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).Name)
         Next
         'Erst wenn die bearings eingetragen sind, kann der Item Index in das Dialogfenster übertragen werden
         isLoading = True
@@ -61,7 +61,7 @@ Class BearingConnectionForm
         Me.SingleBearingCombo.Items.Clear()
 
         For k = 0 To AppState.bearingList.bearings.Count - 1
-            SingleBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).tostr)
+            SingleBearingCombo.Items.Add(AppState.bearingList.bearings.Item(k).Name)
         Next
         Me.SingleBearingCombo.SelectedIndex = 0
     End Sub
@@ -160,7 +160,7 @@ Class BearingConnectionForm
                 pileData.PrimaryConnection.SpacingY = SyTextBox.Text
                 pileData.PrimaryConnection.GridCountX = NxTextBox.Text
                 pileData.PrimaryConnection.GridCountY = NyTextBox.Text
-                originalPile.PrimaryConnection.bearid = SingleBearingCombo.SelectedIndex
+                pileData.PrimaryConnection.bearid = SingleBearingCombo.SelectedIndex
 
             End If
 
@@ -177,7 +177,7 @@ Class BearingConnectionForm
                 pileData.LeftConnection.SpacingY = LeftSyTextBox.Text
                 pileData.LeftConnection.GridCountX = LeftNxTextBox.Text
                 pileData.LeftConnection.GridCountY = LeftNyTextBox.Text
-                originalPile.LeftConnection.bearid = LeftBearingCombo.SelectedIndex
+                pileData.LeftConnection.bearid = LeftBearingCombo.SelectedIndex
             End If
 
             If RightMonolithicCheckBox.Checked = True Then
@@ -190,7 +190,7 @@ Class BearingConnectionForm
                 pileData.RightConnection.SpacingY = RightSyTextBox.Text
                 pileData.RightConnection.GridCountX = RightNxTextBox.Text
                 pileData.RightConnection.GridCountY = RightNyTextBox.Text
-                originalPile.RightConnection.bearid = RightBearingCombo.SelectedIndex
+                pileData.RightConnection.bearid = RightBearingCombo.SelectedIndex
             End If
 
         End If
@@ -344,7 +344,7 @@ Class BearingConnectionForm
         loadBearingConnectiontoModel(tempCopy)
     End Sub
 
-    Private Sub CBX_bearingsright_SelectedIndexChanged(sender As Object, e As EventArgs) Handles RightBearingCombo.Validated
+    Private Sub CBX_bearingsright_SelectedIndexChanged(sender As Object, e As EventArgs) Handles RightBearingCombo.Validated, SingleBearingCombo.Validated
         loadBearingConnectiontoModel(tempCopy)
     End Sub
 

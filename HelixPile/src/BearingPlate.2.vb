@@ -68,7 +68,7 @@ Partial Module SlopeStability2
                     bs(k) = New BearingPlate(c)
 
                     bs(k).Width = B0 + Factor * Btop0
-                    bs(k).Btop = bs(Factor).Width
+                    bs(k).Btop = bs(k).Width
                     bs(k).ShapeType = BinaryResources.GetInt(1)
                     bs(k).Thickness = t1 + i * HPlusOffset
                     bs(k).Name = TextDecoder.Decode("", 60525) & bs(k).Width & TextDecoder.Decode("", 57803) & bs(k).Width & TextDecoder.Decode("", 57803) & bs(k).Thickness

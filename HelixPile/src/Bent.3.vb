@@ -253,7 +253,7 @@ Partial Public Class Bent
 
     Public Sub exportDisplacementRecorders(analysisID)
 
-        PrintLine(1, "recorder Element -file Results/Bent_" & analysisID & "_DispsFor_" & Me.id & ".txt -precision 16 -time -dT 0.01 -node " & Nodes(0).id & " " & Nodes(Nodes.Count - 1).id & " -dof 1 2 3 4 5 6 disp")
+        PrintLine(1, "recorder Node -file Results/Bent_" & analysisID & "_DispsFor_" & Me.id & ".txt -precision 16 -time -dT 0.01 -nodeRange " & Nodes(0).id & " " & Nodes(Nodes.Count - 1).id & " -dof 1 2 3 4 5 6 disp")
 
         If MonolithicConnection = False Then
             'also export the disp of the top
@@ -271,7 +271,7 @@ Partial Public Class Bent
         While Not Reader.EndOfStream
             Dim line As String = Reader.ReadLine
 
-            n = line.Split({",", vbTab}, StringSplitOptions.RemoveEmptyEntries)
+            n = line.Split({",", vbTab, " "}, StringSplitOptions.RemoveEmptyEntries)
 
             i += 1
             If i - 1 = timestep Then
