@@ -378,12 +378,12 @@ Friend Class BridgeModel
         Return model
     End Function
     ''' <summary>
-    ''' The deck is taken from modelFrom only when this model already has one. Piers and
+    ''' The deck is copied from modelFrom when modelFrom has one. Piers and
     ''' abutments are copied through copyMe, and pier entries that are Nothing are skipped.
     ''' </summary>
     Public Sub copyFromExisting(ByVal modelFrom As BridgeModel)
         'us it only for undoing
-        If Not IsNothing(Me.Deck) Then
+        If Not IsNothing(modelFrom.Deck) Then
             Me.Deck = CType(modelFrom.Deck.copyMe(), Deck)
         End If
 

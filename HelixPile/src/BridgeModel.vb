@@ -281,8 +281,8 @@ Friend Class BridgeModel
         Return dummy
     End Function
     Public Sub copyFromExisting(source As BridgeModel)
-        If Not IsNothing(Deck) Then
-            Deck = source.Deck
+        If Not IsNothing(source.Deck) Then
+            Deck = DirectCast(source.Deck.copyMe, Deck)
         End If
         PierComponents.Clear()
         For C = 0 To source.PierComponents.Count - 1

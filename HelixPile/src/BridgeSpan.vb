@@ -146,7 +146,7 @@ Public Class BridgeSpan
 
     End Sub
     Public Sub exportDisplacementRecorders(analysisID)
-        PrintLine(1, "recorder Node -file " & analysisID & "_" & id & "_Node_Disp.csv -time -region " & Nodes(0).id & "" & Nodes(Nodes.Count - 1).id & " -dof 1 2 3 4 5 6 disp")
+        PrintLine(1, "recorder Node -file " & analysisID & "_" & id & "_Node_Disp.csv -time -nodeRange " & Nodes(0).id & " " & Nodes(Nodes.Count - 1).id & " -dof 1 2 3 4 5 6 disp")
     End Sub
     Public Sub exportModalRecorders(modeid)
 

@@ -266,7 +266,7 @@ Partial Module BuildingModel
             WaterRight = FlowBoundaryHelpers.Water_UatXYZ(Stage, Options, Stages, Stages, XRight, BaseZ, Wall.Y, Method, Design.ProjectInfo, Design)
             WaterLeft = FlowBoundaryHelpers.Water_UatXYZ(Stage, Options, Stages, Stages, XLeft, BaseZ, Wall.Y, Method, Design.ProjectInfo, Design)
             StressRight = SurfaceCalculations.SVE(Stage, XRight, BaseZ, SurfaceRight, WaterRight, Borehole, True, Method, Soils, Design, False, Design.UseCustomLineMode, SoilCodeDefaults.Columns(0), False, LS)
-            StressLeft = SurfaceCalculations.SVE(Stage, XRight, BaseZ, SurfaceLeft, WaterLeft, Borehole, True, Method, Soils, Design, False, Design.UseCustomLineMode, SoilCodeDefaults.Columns(0), False, LS)
+            StressLeft = SurfaceCalculations.SVE(Stage, XLeft, BaseZ, SurfaceLeft, WaterLeft, Borehole, True, Method, Soils, Design, False, Design.UseCustomLineMode, SoilCodeDefaults.Columns(0), False, LS)
             ReliefLoad = BinaryResources.GetDouble(17) * (StressRight + StressLeft) * Ywidth * Xwidth
             ReliefFooting = New FootingModule.Footing(False)
             ReliefFooting.Shape = 0

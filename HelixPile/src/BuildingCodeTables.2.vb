@@ -103,7 +103,7 @@ Partial Module BuildingCodeTables
             iTem2.MaterialType.Add(BinaryResources.GetInt(20))
 
             iTem2.HasFyLimit = CBool(BinaryResources.GetInt(1))
-            iTem2.CapacityFactor = Math.Round(BinaryResources.GetDouble(489))
+            iTem2.CapacityFactor = Math.Round(BinaryResources.GetDouble(489), BinaryResources.GetInt(2))
 
             iTem2.HasSecondFyLimit = CBool(BinaryResources.GetInt(1))
             iTem2.MinCoefficient = BinaryResources.GetDouble(8)

@@ -90,7 +90,7 @@ Partial Module BuildingCodeTables
             Codes_Item.RequiredCategory = BinaryResources.GetInt(1)
             Codes_Item.MaterialType.Add(BinaryResources.GetInt(20))
             Codes_Item.HasFyLimit = CBool(BinaryResources.GetInt(1))
-            Codes_Item.CapacityFactor = Math.Round(BinaryResources.GetDouble(489))
+            Codes_Item.CapacityFactor = Math.Round(BinaryResources.GetDouble(489), BinaryResources.GetInt(2))
             Codes_Item.HasSecondFyLimit = CBool(BinaryResources.GetInt(1))
             Codes_Item.MinCoefficient = BinaryResources.GetDouble(8)
             Entries.Add(Codes_Item)

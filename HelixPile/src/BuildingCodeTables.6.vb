@@ -104,7 +104,7 @@ Partial Friend Module BuildingCodeTables
             Code_Code_x4.MaterialType.Add(BinaryResources.GetInt(20))
             Code_Code_x4.HasFyLimit = BinaryResources.GetInt(1) <> 0
 
-            Code_Code_x4.CapacityFactor = Math.Round(BinaryResources.GetDouble(489))
+            Code_Code_x4.CapacityFactor = Math.Round(BinaryResources.GetDouble(489), BinaryResources.GetInt(2))
             Code_Code_x4.HasSecondFyLimit = BinaryResources.GetInt(1) <> 0
             Code_Code_x4.MinCoefficient = BinaryResources.GetDouble(8)
 

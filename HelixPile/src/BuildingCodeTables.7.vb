@@ -157,7 +157,7 @@ Partial Module BuildingCodeTables
             sitem.RequiredCategory = BinaryResources.GetInt(1)
             sitem.MaterialType.Add(BinaryResources.GetInt(20))
             sitem.HasFyLimit = BinaryResources.GetInt(1) <> 0
-            sitem.CapacityFactor = Math.Round(BinaryResources.GetDouble(489))
+            sitem.CapacityFactor = Math.Round(BinaryResources.GetDouble(489), BinaryResources.GetInt(2))
             sitem.HasSecondFyLimit = BinaryResources.GetInt(1) <> 0
             sitem.MinCoefficient = BinaryResources.GetDouble(8)
             Me.Entries.Add(sitem)

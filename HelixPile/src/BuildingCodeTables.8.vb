@@ -205,7 +205,7 @@ Partial Module BuildingCodeTables
             IsApplicable = BinaryResources.GetInt(0) <> 0
 
 
-            If Me.RequiredCategory <> 0 Then
+            If Me.RequiredCategory <> 0 AndAlso Me.RequiredCategory <> NotSet Then
                 If installMethod <> Me.RequiredCategory Then
 
                     IsApplicable = BinaryResources.GetInt(1) <> 0
