@@ -102,6 +102,10 @@ Partial Public Class Bent
             Dim pT As Integer = 0
             Dim pC As Integer = 0
 
+            Call Me.PierTopStStrain.InitializeMe()
+            Call Me.PierTopConStrain.InitializeMe()
+            Call Me.PierBottomStStrain.InitializeMe()
+            Call Me.PierBottomConStrain.InitializeMe()
 
             While Not Reader.EndOfStream
                 ReDim TopStresses(2)
@@ -110,10 +114,6 @@ Partial Public Class Bent
                 ReDim BottomStrains(2)
                 currentline = Reader.ReadLine().Split({" ", vbTab}, StringSplitOptions.RemoveEmptyEntries)
 
-                Call Me.PierTopStStrain.InitializeMe()
-                Call Me.PierTopConStrain.InitializeMe()
-                Call Me.PierBottomStStrain.InitializeMe()
-                Call Me.PierBottomConStrain.InitializeMe()
                 'Retrieval of the results concerning the Steel Fibers First
                 For nS As Integer = 0 To StCons.Count - 1
                     TopStresses(nS) = currentline(numberOfStesses * 0 + nS * 2)

@@ -64,11 +64,11 @@ Module BoltCatalog
                     Tension = BinaryResources.GetDouble(247)
                 End If
 
-                T = Me.FTensionBoltLRFD(Me.ASTM_Type, BinaryResources.GetDouble(8), Tension, Processor, Project) * Me.Ast * UnitConversions.MaterialTable(Project.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea
+                T = Me.FTensionBoltLRFD(Me.ASTM_Type, BinaryResources.GetDouble(8), Tension, Processor, Project) * Me.Ast * UnitConversions.MaterialTable(Math.Max(Project.UnitSystem - 1, 0)).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea
 
                 Processor.Add_SimpleEqual("", "BOLT:", "" & Math.Round(T, 2), "")
                 Dim _F As Double
-                _F = UnitConversions.MaterialTable(0).PoissonRatio / UnitConversions.MaterialTable(Project.UnitSystem - 1).PoissonRatio
+                _F = UnitConversions.MaterialTable(0).PoissonRatio / UnitConversions.MaterialTable(Math.Max(Project.UnitSystem - 1, 0)).PoissonRatio
 
                 T *= _F  'pasamos a unidades originales
                 Processor.Add_SimpleEqual("", "BOLT:", Math.Round(T, Project.Style), Project.Material)

@@ -335,7 +335,7 @@ Partial Friend Module BoreholeChartHelpers
 
         Public Shared Sub WriteTemplatesToXML(ByRef w As System.Xml.XmlWriter, ByRef ID As String, ByRef wintemp As List(Of BoreholeTemplate))
             w.WriteStartElement(ELEMENT_TEMPLATES)
-            w.WriteStartAttribute(ELEMENT_COUNT, ID)
+            w.WriteAttributeString(ELEMENT_COUNT, ID)
             For Each t As BoreholeTemplate In wintemp
                 t.WriteToXML(w, ID)
             Next

@@ -19,9 +19,9 @@ Partial Module BoreholeChartHelpers
                         Dim a As Integer = t.InnerText
                         MyFont = New Font(MyFont.FontFamily, a)
                     Case "HeaderFont"
-                        FontFromXML(MyFont, t.ChildNodes)
-                    Case "myFont"
                         FontFromXML(HeaderFont, t.ChildNodes)
+                    Case "myFont"
+                        FontFromXML(MyFont, t.ChildNodes)
                     Case "HeaderSize"
                         Dim wq As Integer = t.InnerText
                         HeaderFont = New Font(HeaderFont.FontFamily, wq)
@@ -44,7 +44,7 @@ Partial Module BoreholeChartHelpers
                     Case "SubItemType"
                         Dim itemValue As Integer = t.InnerText
                         SubItemType.Add(itemValue)
-                    Case "AxisSetting"
+                    Case "BoreholeColumnAxisSetting"
                         Dim axisSetting As New BoreholeColumnAxisSetting
                         axisSetting.ReadFromXml(t.ChildNodes)
                         AxisSettings.Add(axisSetting)

@@ -219,7 +219,7 @@ Partial Module BoreholeChartHelpers
                                 Case 10
                                     Return Math.Round(range.Dry_Density_After, GeneralInfo.Style + 1).ToString
                                 Case 11
-                                    Return Math.Round(range.SaturationInitial, 2).ToString
+                                    Return Math.Round(range.SaturationFinal, 2).ToString
                                 Case 12
                                     If range.Po Is Nothing Then Continue For
                                     Return Math.Round(CDbl(range.Po), GeneralInfo.Style).ToString

@@ -7,8 +7,8 @@ Imports System.Math
 Partial Friend Module BoreholeChartHelpers
 
     Public Sub FontToXML(ByRef MyFont As Font, ByRef Writer As XmlWriter, ByRef MyTag As String)
-        Writer.WriteStartElement("Font")
-        Writer.WriteStartAttribute("Type", MyTag)
+        Writer.WriteStartElement(MyTag)
+        Writer.WriteAttributeString("Type", MyTag)
         Writer.WriteElementString("Name", MyFont.Name)
         Writer.WriteElementString("Size", MyFont.Size)
         Writer.WriteElementString("Style", MyFont.Style)
@@ -29,7 +29,7 @@ Partial Friend Module BoreholeChartHelpers
     End Sub
     Public Sub FontToXML(ByRef MyFont As Font, ByRef Writer As XmlWriter, ByRef MyTag As String, ByRef MyType As String)
         Writer.WriteStartElement(MyTag)
-        Writer.WriteStartAttribute("Type", MyType)
+        Writer.WriteAttributeString("Type", MyType)
         Writer.WriteElementString("Name", MyFont.Name)
         Writer.WriteElementString("Size", MyFont.Size)
         Writer.WriteElementString("Style", MyFont.Style)
