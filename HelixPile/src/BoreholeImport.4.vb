@@ -731,7 +731,8 @@ ApplyRockState:
                         End If
                     End With
 
-                Case TextDecoder.Decode("", 57969), sl.SoilType = 0
+                Case TextDecoder.Decode("", 57969)
+                    sl.SoilType = 0
                     sl.Model = 0
                     sl.FrictionAngle = BinaryResources.GetDouble(2875)
                     sl.ConstantVolumeFrictionAngle = BinaryResources.GetDouble(450)
