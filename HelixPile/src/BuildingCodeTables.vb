@@ -27,7 +27,7 @@ Partial Module BuildingCodeTables
     Public Const Micropile = 7
     Public Const Caisson = 8
     Public Const Driven = 9
-    Public Const Bored = 9
+    Public Const Bored = 10
 
     ' Item type of the walers in ProjectModel.ItemDelete (its Case 5), which the waler clean-up hands it
     Public Const ab As Integer = 5

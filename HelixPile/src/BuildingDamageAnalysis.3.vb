@@ -35,7 +35,7 @@ Partial Friend Module BuildingDamageAnalysis
                         Deactivate = w.InnerText
                     Case Is = "KeepExternalWalls"
                         KeepExternalWalls = w.InnerText
-                    Case Is = "BasinMesh"
+                    Case Is = "InputMesh"
                         Call ImportSerializedMeshFromString(w.InnerText)
                     Case Is = "Walls"
                         Call Wall2.ReadListXML(w.ChildNodes, Walls)
@@ -59,13 +59,13 @@ Partial Friend Module BuildingDamageAnalysis
                         eCrit = w.InnerText
                     Case Is = "ExtWallCritMatIndex"
                         ExtWallCritMatIndex = w.InnerText
-                    Case Is = "CategoryScore"
+                    Case Is = "ScoreClassification"
                         CategoryScore.ReadXML(w.ChildNodes)
-                    Case Is = "BasicDisplacementLimits"
+                    Case Is = "Basic_Displacement_Limits"
                         BasicDisplacementLimits.ReadXML(w.ChildNodes)
-                    Case Is = "StrainActionLimits"
+                    Case Is = "StrainBasedAction"
                         StrainActionLimits.ReadXML(w.ChildNodes)
-                    Case Is = "WallDamageSummary"
+                    Case Is = "WallDamage"
                         WallDamageSummary.ReadXML(w.ChildNodes)
                     Case Is = "DamageStageCosts"
                         Call BuildingDamageCosts.CostAtStrain.ReadXMLlist(w.ChildNodes, DamageStageCosts)

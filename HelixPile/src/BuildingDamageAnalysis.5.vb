@@ -140,8 +140,8 @@ Partial Module BuildingDamageAnalysis
         Public Sub DrawOnSection(ByRef StageCount As Integer, ByRef e As Graphics, ByRef gx As GraphDrawing2.GraphSettings, ByRef ZoneFrmRowsCount As Integer, ByRef ZoneFrmColCount As Integer, ByRef ColorTable As ProjectInfoHelper.ProjectInfo2, ByRef PixelW As Double, ByRef AX As Double, ByRef Ay As Double, ByRef GAMMA As Double, GoogleIDs As Boolean)
             Dim aaNode As New NodeTools.Node(BinaryResources.GetInt(1)) With {.X = AX, .Y = Ay}
             Dim DarkWall As New Pen(Color.Orange, BinaryResources.GetFloat(2))
-            Dim DrawContents As Boolean
-            Dim DrawBuilding As Boolean
+            Dim DrawContents As Boolean = BinaryResources.GetInt(0)
+            Dim DrawBuilding As Boolean = BinaryResources.GetInt(0)
             If Me.Deactivate < BinaryResources.GetInt(1) Then
                 DrawBuilding = BinaryResources.GetInt(0)
                 DrawContents = BinaryResources.GetInt(0)
@@ -230,6 +230,8 @@ Partial Module BuildingDamageAnalysis
             Else
                 If Stage >= Me.Deactivate Then
                     IsActive = Me.KeepExternalWalls
+                Else
+                    IsActive = BinaryResources.GetInt(0)
                 End If
             End If
         End Function

@@ -155,7 +155,7 @@ Partial Module BuildingDamageAnalysis
             If FEMAnalysis.UseRightWall Then
                 Dim BLDGx As Double = Me.AveLocation.X
                 Dim BLDGY As Double = Me.AveLocation.Y
-                If FEMAnalysis.AngleFromY = 0 Then
+                If FEMAnalysis.AngleFromY <> 0 Then
                     Call GeometryHelpers.Rotate_Coordinates(BLDGx, BLDGY, FEMAnalysis.Walls(0).MyWall.X, FEMAnalysis.Walls(0).MyWall.Y, -GeometryHelpers.ToRadians(FEMAnalysis.AngleFromY))
 
                 End If
@@ -176,7 +176,7 @@ Partial Module BuildingDamageAnalysis
             Dim Ret As Integer = 1
             Dim BLDGx As Double = Me.AveLocation.X
             Dim BLDGy As Double = Me.AveLocation.Y
-            If FEMAnalysis.AngleFromY = 0 Then
+            If FEMAnalysis.AngleFromY <> 0 Then
                 Call GeometryHelpers.Rotate_Coordinates(BLDGx, BLDGy, FEMAnalysis.Walls(0).MyWall.X, FEMAnalysis.Walls(0).MyWall.Y, -GeometryHelpers.ToRadians(FEMAnalysis.AngleFromY))
 
             End If

@@ -133,6 +133,7 @@ Partial Module BuildingDamageAnalysis
 
         Public Shared Sub SetBuildingsForTopoAtGround(ByRef BuildingsList As List(Of Building), ByRef Project As CountryLookup.ProjectModel)
             Dim Proceed_To_Default As Boolean
+            If Project.TopoSurfaces Is Nothing OrElse Project.TopoSurfaces.Count = 0 Then Exit Sub
             If Not Project.TopoSurfaces Is Nothing Then
                 If Not Project.TopoSurfaces(0).TopoPoints Is Nothing Then
                     If Not Project.TopoSurfaces(0).TopoPoints.Points Is Nothing Then

@@ -401,7 +401,7 @@ TryAgain:
 #Region "IO"
         Public Shared Sub WriteListToXML(ByRef writer As XmlWriter, ByRef walls As List(Of Wall2), Optional ByRef elementName As String = "ExtrudedWalls")
             writer.WriteStartElement(elementName)
-            writer.WriteStartAttribute("", elementName)
+            writer.WriteAttributeString("id", elementName)
             Dim index As Integer = -1
             For Each s As Wall2 In walls
                 index += 1
@@ -425,7 +425,7 @@ TryAgain:
         End Sub
         Public Sub WriteToXML(ByRef w As XmlWriter, ByRef ID As String)
             w.WriteStartElement("WallElement")
-            w.WriteStartAttribute("", ID)
+            w.WriteAttributeString("id", ID)
             w.WriteElementString("Name", Me.Name)
             w.WriteElementString("BaseEL", Me.BaseEL)
             w.WriteElementString("TopEL", Me.TopEL)

@@ -26,15 +26,15 @@ Partial Module BuildingDamageAnalysis
                         BaseEL = j.InnerText
                     Case "TopEL"
                         TopEL = j.InnerText
-                    Case "N1"
+                    Case "Start"
                         XmlStore.ReadNodeFromXML(j, StartNode)
-                    Case "N2"
+                    Case "End"
                         XmlStore.ReadNodeFromXML(j, EndNode)
-                    Case "LL"
+                    Case "LiveLoad"
                         LiveLoad = j.InnerText
-                    Case "DL"
+                    Case "DeadLoad"
                         DeadLoad = j.InnerText
-                    Case "TLIST"
+                    Case "StruttedEXTENTS"
                         XmlStore.ReadIntegerListFromXML(j, TLIST)
                     Case "Footing"
                         Foot = New FootingModule.Footing(1)

@@ -454,7 +454,7 @@ Partial Friend Module BuildingDamageAnalysis
             For Each xmlNode As XmlNode In xtd
                 Dim xtdLocalName As String = xmlNode.LocalName
                 Select Case xtdLocalName
-                    Case "Buildings"
+                    Case "ProjectBuildings"
                         Call ReadXMLlist(xmlNode.ChildNodes, Buildings, loadCombos, False)
                 End Select
             Next
