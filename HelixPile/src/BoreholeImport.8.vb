@@ -75,7 +75,7 @@ Partial Friend Module BoreholeImport
                                 NewSoilPile.LogPoints(i).ConvertUnitsFromImportToLocal(BinaryResources.GetInt(1), BinaryResources.GetInt(15), BinaryResources.GetInt(1), BinaryResources.GetInt(15), DeepFNDproject.GeneralInfo)
 
 
-                                If i > BinaryResources.GetInt(1) Then NewSoilPile.LogPoints(i - BinaryResources.GetInt(0)).EndDepth = NewSoilPile.LogPoints(i).StartDepth
+                                If i > BinaryResources.GetInt(1) AndAlso NewSoilPile.LogPoints(i - BinaryResources.GetInt(0)) IsNot Nothing Then NewSoilPile.LogPoints(i - BinaryResources.GetInt(0)).EndDepth = NewSoilPile.LogPoints(i).StartDepth
 
                                 If Not CPTdata.Friction Is Nothing Then
                                     NewSoilPile.LogPoints(i).Correlations.FrictionRatio = CPTdata.Friction
@@ -107,7 +107,7 @@ Partial Friend Module BoreholeImport
                             End If
                         Next i
 
-                        If NewSoilPile.LogPoints.Count > BinaryResources.GetInt(3) Then
+                        If NewSoilPile.LogPoints.Count > BinaryResources.GetInt(3) AndAlso NewSoilPile.LogPoints(NewSoilPile.LogPoints.Count - BinaryResources.GetInt(0)) IsNot Nothing AndAlso NewSoilPile.LogPoints(NewSoilPile.LogPoints.Count - BinaryResources.GetInt(0) - BinaryResources.GetInt(0)) IsNot Nothing Then
                             Dim NumberOfTestLayers As Integer = NewSoilPile.LogPoints.Count - BinaryResources.GetInt(0)
                             Dim ReferenceInterval As Double = NewSoilPile.LogPoints(NumberOfTestLayers).StartDepth - NewSoilPile.LogPoints(NumberOfTestLayers - BinaryResources.GetInt(0)).StartDepth
                             NewSoilPile.LogPoints(NumberOfTestLayers).EndDepth = NewSoilPile.LogPoints(NumberOfTestLayers).StartDepth + ReferenceInterval

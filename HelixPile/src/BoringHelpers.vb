@@ -1033,7 +1033,7 @@ Module BoringHelpers
             If info.UnitSystem > 0 Then
                 dMinDepth = 2
             End If
-            Dim bz As Double = Me.Layers(0).EL
+            Dim bz As Double = Me.Layers(1).EL
             Dim iLastIndex As Integer = Me.Layers.Count - 1
             Dim dLastLayerElevationTD As Double = Me.Layers(iLastIndex).EL - dMinDepth
             Return bz - dLastLayerElevationTD

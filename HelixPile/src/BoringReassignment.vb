@@ -786,6 +786,7 @@ Partial Module BoringReassignment
 
                             Dim Ui_sptver As New SummaryTableBuilder.DesignSection
                             SummaryTableBuilder.Copy_DesignSection(OriginalDesignSection, Ui_sptver, True, True, True, True, True, True, True, True, True, False)
+                            Ui_sptver.BoringIndex = boringIndex
                             Ui_sptver.SPTindex = u_sptIndex
 
                             Dim sptResult As FitnessResult = TestMethod_SPT(Project, Ui_sptver, sectionIndex)
@@ -805,6 +806,7 @@ Partial Module BoringReassignment
 
                             Dim Ui_cptver As New SummaryTableBuilder.DesignSection
                             SummaryTableBuilder.Copy_DesignSection(OriginalDesignSection, Ui_cptver, True, True, True, True, True, True, True, True, True, False)
+                            Ui_cptver.BoringIndex = boringIndex
                             Ui_cptver.CPTindex = u_cptIndex
                             Ui_cptver.SPTindex = -1
                             Ui_cptver.SetLateralAnalysisModeAllStagesIgnore(True)

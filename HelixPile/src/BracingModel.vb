@@ -305,6 +305,7 @@ Module BracingModel
             Next
             If NewMainStrut.Nodes.Count > 0 Then
                 If NewMainStrut.Nodes(NewMainStrut.Nodes.Count - 1).X < Distance Then
+                    NextP = New NodeTools.Node(False)
                     NextP.Z = GetElevationAtL(Distance, 1)
                     NextP.X = Distance
                     NewMainStrut.Nodes.Add(NextP)

@@ -268,9 +268,10 @@ Partial Module MOD_ImportDingo
                     ' those use the converted values.
                     myCPT.LogPoints(i).ConvertUnitsFromImportToLocal(0, 4, 0, 4, P3.GeneralInfo)
                     ' Calculate end depth based on next point or interval
-                    If i > 0 Then
-                        ' Each sample ends where the next begins; the last one keeps EndDepth
-                        ' equal to StartDepth unless the block after the loop extends it.
+                    If i > 0 AndAlso myCPT.LogPoints(i - 1) IsNot Nothing Then
+                        ' Each sample ends where the next begins; one before a skipped point keeps
+                        ' EndDepth equal to StartDepth, and so does the last one unless the block
+                        ' after the loop extends it.
                         myCPT.LogPoints(i - 1).EndDepth = myCPT.LogPoints(i).StartDepth
                     End If
 
@@ -321,7 +322,7 @@ Partial Module MOD_ImportDingo
                 Next
 
                 ' Set the test depth based on the last sample
-                If myCPT.LogPoints.Count > 2 Then
+                If myCPT.LogPoints.Count > 2 AndAlso myCPT.LogPoints(myCPT.LogPoints.Count - 1) IsNot Nothing AndAlso myCPT.LogPoints(myCPT.LogPoints.Count - 2) IsNot Nothing Then
                     Dim lastIndex As Integer = myCPT.LogPoints.Count - 1
                     ' Calculate a reasonable end depth for the last sample
                     Dim deltaZ As Double = myCPT.LogPoints(lastIndex).StartDepth - myCPT.LogPoints(lastIndex - 1).StartDepth
