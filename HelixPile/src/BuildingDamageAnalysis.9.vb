@@ -146,7 +146,7 @@ Partial Module BuildingDamageAnalysis
             Foot.IsActive(0) = False
             Foot.CenterX = cDIV2 * (Me.StartNode.X + Me.EndNode.X)
             Foot.CenterY = cDIV2 * (Me.StartNode.Y + Me.EndNode.Y)
-            Foot.THETA = cRAD2DEG * FindAnglefromX(Me.StartNode, EndNode) / cDEG2RAD - cPIDIV2
+            Foot.THETA = cRAD2DEG * (FindAnglefromX(Me.StartNode, EndNode) - cPIDIV2)
             Foot.Pressures(0) = (Me.DeadLoad + Me.LiveLoad) * Foot.BaseWidthY
         End Sub
 

@@ -170,7 +170,7 @@ Module BuildingDamageCosts
         ''' Invited special lecture to IS-Tokyo’95, the 1st Int. Conf. on Earthquake Geotechnical Engineering
         ''' </summary>
         Public Sub SetBurlandMaier()
-            NAME = "Template_Burland1995"
+            If NAME = "" Then NAME = "template_Burland1995"
 
             ScaleFactor = BinaryResources.GetDouble(3200)
 

@@ -208,6 +208,8 @@ Partial Friend Module BuildingModel
                 B2.IsSupportedOnCol(i) = Me.IsSupportedOnCol(i)
                 B2.IsSupportedOnFooting(i) = Me.IsSupportedOnFooting(i)
                 B2.IsSupportingCol(i) = Me.IsSupportingCol(i)
+                B2.BottomPoints(i) = Me.BottomPoints(i)
+                B2.TopPoints(i) = Me.TopPoints(i)
             Next i
         End Sub
 

@@ -115,6 +115,7 @@ Partial Module BuildingModel
             If mxA >= 0 Then
                 For a = 0 To mxA
                     B2.IsActive(a) = Me.IsActive(a)
+                    B2.IsSupportedOnCol(a) = Me.IsSupportedOnCol(a)
                     B2.StartRestraints(a) = Me.StartRestraints(a)
                     B2.EndRestraints(a) = Me.EndRestraints(a)
                     For g = 0 To mxG

@@ -272,12 +272,12 @@ Partial Module BuildingModel
             ik = line.IndexOf(",", index)
             substring = line.Substring(index, ik - index)
             Me.BaseElevation = CDbl(substring)
-            index = index + substring.Length + BinaryResources.GetInt(3)
+            index = index + substring.Length + BinaryResources.GetInt(0)
             ik = line.IndexOf(",", index)
             substring = line.Substring(index, ik - index)
             Dim argb As Integer = CInt(substring)
             Me.MyColor = System.Drawing.Color.FromArgb(argb)
-            index = index + substring.Length + BinaryResources.GetInt(3)
+            index = index + substring.Length + BinaryResources.GetInt(0)
 
             MaterialRoutines.String_ToMaterial(Material, line, index, seperator, ver)
             If in1 >= BinaryResources.GetInt(1) Then
@@ -285,7 +285,7 @@ Partial Module BuildingModel
                     ik = line.IndexOf(",", index)
                     substring = line.Substring(index, ik - index)
                     Me.IsActive(i) = CBool(substring)
-                    index = index + substring.Length + BinaryResources.GetInt(3)
+                    index = index + substring.Length + BinaryResources.GetInt(0)
                 Next
             End If
             If ver >= BinaryResources.GetDouble(3208) Then

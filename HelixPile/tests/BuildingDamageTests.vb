@@ -1,7 +1,7 @@
 Namespace HelixPile.Tests
     ' A building saved to its file and read back, its activity before its deactivation stage,
-    ' the side of a wall it lies on in a rotated cross section, and setting buildings on the
-    ' ground of a project with no topo surfaces.
+    ' the side of a wall it lies on in a rotated cross section, setting buildings on the
+    ' ground of a project with no topo surfaces, and the turn of a wall's footing.
     Public Class BuildingDamageTests
         <Fact>
         Public Sub SavedBuildingReadsItsMeshAndWallsBackFromItsFile()
@@ -57,6 +57,16 @@ Namespace HelixPile.Tests
             project.TopoSurfaces = Nothing
             Global.HelixPile.BuildingDamageAnalysis.Building.SetBuildingsForTopoAtGround(list, project)
             Assert.Equal(4.0, b.BaseEL)
+        End Sub
+
+        <Fact>
+        Public Sub WallFootingTurnsWithTheWall()
+            ' A wall from (0, 0) to (1, 1), 45 degrees from X: its footing's length runs along it,
+            ' so the footing turns 45 - 90 = -45 degrees.
+            Dim w As New Global.HelixPile.BuildingDamageAnalysis.Wall2
+            w.EndNode.X = 1 : w.EndNode.Y = 1
+            w.SetFooting(New Global.HelixPile.ProjectInfoHelper.ProjectInfo2, 0)
+            Assert.Equal(-45.0, w.Foot.THETA, 9)
         End Sub
     End Class
 End Namespace
