@@ -322,6 +322,7 @@ Partial Module BuildingModel
                                 Beams(M).EndY = Floors(I, NumYCols - 1, 0).YCoords(2)
                                 Beams(M).StartZ = Floors(I, NumYCols - 1, 0).Elevation - Floors(I, NumYCols - 1, 0).Height
                             End If
+                            Beams(M).EndZ = Beams(M).StartZ
                             'ASSIGN SECTION MECHANICAL PROPERITES FROM TEMPLATE SECTION
                             Beams(M).SEC = GradeBeam
                             Select Case UnitSystBase.UnitSystem
@@ -404,8 +405,15 @@ Partial Module BuildingModel
                                 Beams(M).EndY = Floors(NumXCols - 1, J, 0).YCoords(2) - Wby
                                 Beams(M).StartZ = Floors(NumXCols - 1, J, 0).Elevation - Floors(NumXCols - 1, J, 0).Height
                             End If
+                            Beams(M).EndZ = Beams(M).StartZ
                             'ASSIGN SECTION MECHANICAL PROPERITES FROM TEMPLATE SECTION
                             Beams(M).SEC = GradeBeam
+                            Select Case UnitSystBase.UnitSystem
+                                Case 1
+                                    Beams(M).Material.g = BinaryResources.GetDouble(286)
+                                Case 2
+                                    Beams(M).Material.g = BinaryResources.GetDouble(288)
+                            End Select
                             Beams(M).IsSupportedOnFooting = 1
                             Beams(M).Sup_ColIndex1I = I
                             Beams(M).Sup_ColIndex1J = J

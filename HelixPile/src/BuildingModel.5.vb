@@ -7,13 +7,13 @@ Partial Module BuildingModel
             Dim idx As Integer = data.IndexOf("##!##", pos)
             Dim token As String = data.Substring(pos, idx - pos)
             Name = token
-            pos += token.Length + 3
+            pos += token.Length + 5
 
             idx = data.IndexOf("##!##", pos)
             token = data.Substring(pos, idx - pos)
             Dim HasShortVersion As Boolean = CType(token, Boolean)
             ShortVersion = HasShortVersion
-            pos += token.Length + 3
+            pos += token.Length + 5
 
             String_ToGeneralBuildingParameters(data, pos, separator, version)
 
@@ -25,7 +25,7 @@ Partial Module BuildingModel
                 idx = data.IndexOf("##!##", pos)
                 token = data.Substring(pos, idx - pos)
                 nFloors = CType(token, Integer)
-                pos += token.Length + 3
+                pos += token.Length + 5
 
                 If nFloors >= 1 Then
                     ReDim Preserve IsActive(nFloors + 0)
@@ -35,7 +35,7 @@ Partial Module BuildingModel
                         token = data.Substring(pos, idx - pos)
                         IsActive(i) = CType(token, Boolean)
                         Active2(i) = CType(token, Boolean)
-                        pos += token.Length + 3
+                        pos += token.Length + 5
                     Next i
 
                 Else
@@ -68,7 +68,7 @@ Partial Module BuildingModel
 
                     token = data.Substring(pos, idx - pos)
                     nXcol = CType(token, Integer)
-                    pos += token.Length + 3
+                    pos += token.Length + 5
 
                     If nFloors >= 1 And nXcol >= 1 Then
                         Foot = New FootingModule.Footing(nFloors + 0, nXcol + 0) {}
@@ -110,7 +110,7 @@ Partial Module BuildingModel
                     idx = data.IndexOf("##!##", pos)
                     token = data.Substring(pos, idx - pos)
                     nYcol = CType(token, Integer)
-                    pos += token.Length + 3
+                    pos += token.Length + 5
 
                     If nFloors >= 1 And nXcol >= 1 And nYcol >= 1 Then
                         Floors = New Floor(nFloors + 0, nXcol + 0, nYcol + 0) {}
@@ -156,7 +156,7 @@ Partial Module BuildingModel
                     idx = data.IndexOf("##!##", pos)
                     token = data.Substring(pos, idx - pos)
                     nYcol = CType(token, Integer)
-                    pos += token.Length + 3
+                    pos += token.Length + 5
 
                     If nFloors >= 1 And nXcol >= 1 And nYcol >= 1 Then
                         Columns = New Column(nFloors + 0, nXcol + 0, nYcol + 0) {}
@@ -188,7 +188,7 @@ Partial Module BuildingModel
                     idx = data.IndexOf("##!##", pos)
                     token = data.Substring(pos, idx - pos)
                     nFloors = CType(token, Integer)
-                    pos += token.Length + 3
+                    pos += token.Length + 5
 
                     ReDim Walls(nFloors + 0)
                     For i = 1 To nFloors
@@ -206,7 +206,7 @@ Partial Module BuildingModel
                     idx = data.IndexOf("##!##", pos)
                     token = data.Substring(pos, idx - pos)
                     nFloors = CType(token, Integer)
-                    pos += token.Length + 3
+                    pos += token.Length + 5
 
                     ReDim Beams(nFloors + 0)
                     For i = 1 To nFloors
@@ -385,13 +385,13 @@ Partial Module BuildingModel
             idx = data.IndexOf("##!##", pos)
             token = data.Substring(pos, idx - pos)
             IncludeReliefLoad = CType(token, Boolean)
-            pos += token.Length + 3
+            pos += token.Length + 5
 
             If version >= 293 Then
                 idx = data.IndexOf("##!##", pos)
                 token = data.Substring(pos, idx - pos)
                 THETA = CType(token, Double)
-                pos += token.Length + 3
+                pos += token.Length + 5
             End If
             'Basement Walls
             BasementWall.String_ToBuildingWall(data, pos, separator, version)

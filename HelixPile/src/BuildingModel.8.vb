@@ -109,9 +109,11 @@ Partial Module BuildingModel
                         FloorTB = CDbl(node.InnerText)
                     Case TextDecoder.Decode("", 59071)
                         FloorTBase = CDbl(node.InnerText)
+                    Case "omq"
                         ReadSectionToXML(node, ColumnSection)
                     Case TextDecoder.Decode("", 62424)
                         ColDENS = CDbl(node.InnerText)
+                    Case "b"
                         ReadSectionToXML(node, BeamSection)
                     Case TextDecoder.Decode("", 61662)
                         BeamDENS = CDbl(node.InnerText)

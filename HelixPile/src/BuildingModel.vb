@@ -106,7 +106,7 @@ Partial Module BuildingModel
 
                         Dim x_jnts As Double, y_jnts As Double
                         If Path_Segment_Intersect(tmp_Verts, x1, y1, x2, y2, x_jnts, y_jnts) Then
-                            Buildings(jarray(i)).Draw2D_AtRotatedSection(Stage, g, cb, W, H, yb, k, Col2d, xb, yb, Angle, Theta)
+                            Buildings(jarray(i)).Draw2D_AtRotatedSection(Stage, g, cb, W, H, BinaryResources.GetInt(1), BinaryResources.GetInt(1), Col2d, xb, yb, Angle, Theta)
                         End If
 
                     Catch ex As Exception
