@@ -424,7 +424,7 @@ Partial Module CalculationModule
             Dim Y As Double = L_UpperPhreaticLevel
             Dim dY As Double = -Amax
             Dim dYPositive As Boolean = dY >= BinaryResources.GetDouble(8)
-            Do While If(dYPositive, Not (Y <= RetainElev), Not (Y >= RetainElev))
+            Do While If(dYPositive, Y <= RetainElev, Y >= RetainElev)
                 If Y <= RetainElev + hWaterlevel * BinaryResources.GetDouble(83) Then
                     Exit Do
                 End If

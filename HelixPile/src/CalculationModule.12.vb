@@ -195,7 +195,7 @@ Partial Module CalculationModule
 
             If Not MyBwdata.UseRTwall Then MyBwdata.WallTopEL = MyBwdata.TOP_EL
             If MyBwdata.UseRTwall Then MyBwdata.WallTopEL = MyBwdata.TOP_EL + MyBwdata.Wall_Height - MyBwdata.Wall_BaseThick
-            MyIntialtProject = Nothing
+            MyIntialtProject = SummaryTableBuilder.DesignSection.GenerateBreakwaterFromEmbankmentTemplate(MyProjectInfo, RightEnd, LeftEnd, MyBwdata, True)
             ' is it for single stage
 
             If MsgBox("", MsgBoxStyle.DefaultButton1 + MsgBoxStyle.YesNo, UnitConversions.AppTitle & "") = MsgBoxResult.Yes Then

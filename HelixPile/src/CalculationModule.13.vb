@@ -181,7 +181,7 @@ Partial Module CalculationModule
                 Dim CurrWallIndx = SharedMainFile.DesignSections(NumDSinMainFm).Walls(Math.Max(W, 0)).MyWall.MyWallIndex
 
                 'Recheck wall type
-                If Not WallTypeCatalog.WallTypeClasses(SharedMainFile.Walls(CurrWallIndx).WallTypeClassIndex).UseReinforcement Then Exit For
+                If Not WallTypeCatalog.WallTypeClasses(SharedMainFile.Walls(CurrWallIndx).WallTypeClassIndex).UseReinforcement Then Continue For
 
                 Dim CurrWall = SharedMainFile.Walls(CurrWallIndx)
                 Dim ChangeTop = True
@@ -323,7 +323,7 @@ Partial Module CalculationModule
                 Else
                     If WhatWall < 0 Then 'ALL WALLS are Selected
                         For Each s In CurDS.Supports2
-                            If s.WallIndex = 0 Or s.WallIndexEnd = 0 Then
+                            If s.WallIndex >= 0 Or s.WallIndexEnd >= 0 Then
                                 If STypeIndntifier >= 0 Then
                                     If s.Type = STypeIndntifier Then s.Spacing = SpacNew
 

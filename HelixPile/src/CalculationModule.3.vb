@@ -391,6 +391,8 @@ Partial Module CalculationModule
             End Select
 
             dY1 = dYe
+            dX2 = dX1 - driving_side * t
+            dY2 = dY1
             Call AddNewStrutWithForm(aDC, aDS.Supports2, dX1, dY1, dX2, dY2, t, aDC.Corners(0), [iS], iWu, iW2, wD, aDS, [iS], bConstructTool)
         End Sub
 

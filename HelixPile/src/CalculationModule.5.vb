@@ -339,7 +339,7 @@ Partial Module CalculationModule
             Dim ang As Double = dif
             If Not bSimple Then ang = ang * 2.0583  'convert to actual
             aa = s.LeftSurface(0).X
-            ReDim s.LeftSurface(2)
+            ReDim s.LeftSurface(1)
             s.LeftSurface(0).X = aa
             s.LeftSurface(1).Y = Y
             s.LeftSurface(1).X = sp.MyWall(iWall).X
@@ -353,11 +353,12 @@ Partial Module CalculationModule
 
             aa = s.RightSurface(0).X
             bb = s.RightSurface(s.RightSurface.GetUpperBound(0)).X
-            'generate three points on the R wall tunnels
-            ReDim Preserve s.RightSurface(2)
+            'generate two points on the R wall tunnels
+            ReDim Preserve s.RightSurface(1)
 
             s.RightSurface(0).Y = Y
             s.RightSurface(0).X = aa
+            s.RightSurface(1).X = bb
             Dim dx As Double = Abs(bb - s.RightSurface(0).X)
             s.RightSurface(1).Y = Y + Tan(ang) * dx
             If sp.UseRightWall Then
