@@ -180,7 +180,7 @@ Partial Module CalculationModule
                         myList = GenerateOrderedSupportList(myh(myWall), mySide, supportType)
 
                         Dim storedMapIndex = -1
-                        If myList.Count > BinaryResources.GetInt(1) Then storedMapIndex = myList(correctIndex)
+                        If correctIndex >= BinaryResources.GetInt(1) AndAlso correctIndex < myList.Count Then storedMapIndex = myList(correctIndex)
                         If storedMapIndex >= BinaryResources.GetInt(1) Then
 
                             Dim mySupport As New HelixPile.FRM_ModSupport(storedMapIndex, myStage, myWall, HasChanged)

@@ -63,7 +63,7 @@ Partial Module CalculationModule
             If current_analysis_type <> new_analysis_type Then
                 For i = BinaryResources.GetInt(1) To ds.GetUpperBound(BinaryResources.GetInt(1))
                     If i <> i_no Then
-                        If ds(i).LinkToDesignSection AndAlso ds(i).LinkIndex = i_no AndAlso ds(i).GeneneralAnalysisTypeIndex = current_analysis_type Then
+                        If ds(i).LinkToDesignSection AndAlso ds(i).LinkIndex = i_no AndAlso ds(i).GeneneralAnalysisTypeIndex = new_analysis_type Then
                             new_Ds = i : Exit For
                         End If
                     End If

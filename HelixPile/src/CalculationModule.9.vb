@@ -617,6 +617,7 @@ Partial Module CalculationModule
                 If section.UseConventional = True Then
                     Dim hasWallType As Boolean
                     For i = BinaryResources.GetInt(1) To section.GetNumberOfWalls()
+                        hasWallType = False
                         For j As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages()
                             If section.Walls(i).Stages(j).DriveMethod = BinaryResources.GetInt(25) Then
                                 hasWallType = True

@@ -177,8 +177,8 @@ Partial Module CalculationModule
                 If section.UseRightWall Then section.SetLevelSurface(level, -1, BinaryResources.GetInt(0), stageIndex, stageIndex, project)
             Else
                 oldLevel = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex).Y
-                section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex).Y = level 'SurfaceLevel
                 SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface, level - oldLevel)
+                section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex).Y = level 'SurfaceLevel
                 If section.UseRightWall Then
                     ' The second wall's left surface is rebuilt to mirror the first wall's right
                     ' surface, and then its last point is clamped to the second wall.

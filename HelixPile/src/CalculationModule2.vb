@@ -30,7 +30,7 @@ Module CalculationModule2
                 Exit Function
             End If
 
-            Dim Val As Double = coefficient * Math.Sqrt(length)
+            Dim Val As Double = coefficient * Math.Sqrt(L)
 
             If projectInfo.UnitSystem <> BinaryResources.GetInt(3) Then
                 Val *= UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), projectInfo.UnitSystem)
