@@ -138,6 +138,7 @@ Partial Module Calculations
             extraLength(0) = 0
 
             For k = 1 To 26
+                If estring(k, 0) Is Nothing Then Continue For
 
                 dx = extraLength(k)
                 dy1 = 16

@@ -249,7 +249,7 @@ Finish:
                 report = TextDecoder.Decode("", 63679) & tiebacks(primaryIndex).Name & TextDecoder.Decode("", 63515)
                 report &= TextDecoder.Decode("", 60214) & CStr(Round(tiebacks(primaryIndex).Afree, BinaryResources.GetInt(2))) & model.GeneralInfo.LengthUnit & TextDecoder.Decode("", 63515)
                 report &= TextDecoder.Decode("", 61687) & CStr(count) & TextDecoder.Decode("", 63515)
-                Tieback_Amin(tiebacks(sections(critSection).Supports2(critSupport).Index), Abs(maxForce), BinaryResources.GetInt(0) <> 0, projectInfo, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, useAlpha, alpha, sections(critSection).SizeStandard, sections(s).MySupportSteelCodeULT)
+                Tieback_Amin(tiebacks(sections(critSection).Supports2(critSupport).Index), Abs(maxForce), BinaryResources.GetInt(0) <> 0, projectInfo, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, useAlpha, alpha, sections(critSection).SizeStandard, sections(critSection).MySupportSteelCodeULT)
                 report &= TextDecoder.Decode("", 62361) & CStr(Round(tiebacks(primaryIndex).Afree, BinaryResources.GetInt(2))) & model.GeneralInfo.LengthUnit & TextDecoder.Decode("", 63515)
                 newStrands = CInt(tiebacks(primaryIndex).Nstrands)
                 report &= TextDecoder.Decode("", 59713) & CStr(newStrands) & TextDecoder.Decode("", 63515)

@@ -106,7 +106,7 @@ Partial Module Calculations
                 Name = "Selected Code: " & SteelTiebackList(TiebackSelected).Name & vbNewLine
                 Name = Name & "Area: " & Math.Round(SteelTiebackList(TiebackSelected).Afree, 3) & UNITSBook.GeneralInfo.h & vbNewLine
                 Name = Name & "No. of strands: " & SelectedSupportCollector & vbNewLine
-                Dim myTieback As Tieback = SteelTiebackList(DS.Supports2(FindCollectorIndex).Index)
+                Dim myTieback As Tieback = CType(SteelTiebackList(DS.Supports2(FindCollectorIndex).Index).MemberwiseClone(), Tieback)
                 Tieback_Amin(myTieback, Math.Abs(MaxFi), True, ProjectEnvironmentInfo, True, True, Redesign, AverageDistance, DS.SizeStandard, DS.MySupportSteelCodeULT)
                 Name = Name & "-->Redesigned Area: " & Math.Round(myTieback.Afree, 3) & UNITSBook.GeneralInfo.h & vbNewLine
                 RedesignedStrands = CInt(myTieback.Nstrands)
@@ -265,7 +265,7 @@ Partial Module Calculations
 
                 If Math.Abs(MaxFi) > BinaryResources.GetDouble(8) Then
                     TUCindex = ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).WallIndex
-                    If ALLDS(CheckDsIndex).Walls(0).Stages(0).UseMultipleCodes Then
+                    If ALLDS(MaxDsIndex).Walls(0).Stages(0).UseMultipleCodes Then
                         For TUC = 0 To ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Count - 1
                             If ALLDS(MaxDsIndex).Walls(0).Stages(0).Mult_Codes(TUC) Then
                                 TempUserCode = ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).CodeIndex
@@ -273,7 +273,7 @@ Partial Module Calculations
                             End If
                         Next
                     End If
-                    ALLDS(CheckDsIndex).Return_TempUserCode(FindCollectorStage, TempUserCode, MyEnvironmentInfo)
+                    ALLDS(MaxDsIndex).Return_TempUserCode(FindCollectorStage, TempUserCode, MyEnvironmentInfo)
                     Tieback_GEO_Redesign(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex), FindCollectorStage, SteelTiebackList(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).Index), ALLDS(MaxDsIndex).Walls(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).WallIndex).Stages, MyWall, ALLDS(MaxDsIndex).Walls(TUCindex).MyWall, xCodesData, True, SharedDS_List, MyEnvironmentInfo, ALLDS(MaxDsIndex), ALLDS(MaxDsIndex).UseCustomLineMode, ALLDS(MaxDsIndex).Walls(TUCindex).Settings, ProjectEnvironmentInfo)
                     ALLfix = Math.Round(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).Lfix, 3)
                 End If

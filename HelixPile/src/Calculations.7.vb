@@ -165,7 +165,7 @@ Partial Module Calculations
 
                         uzd = UnitConversions.LayerAt_XYZ(i_sch, res.X(j), res.Z(j), SL, Options, Proj, BinaryResources.GetInt(1) <> 0)
                         If uzd >= BinaryResources.GetInt(1) Then
-                            res.SHeff(j) = res.SVeff(BinaryResources.GetInt(1)) * Options.Ko(uzd)
+                            res.SHeff(j) = res.SVeff(j) * Options.Ko(uzd)
                         Else
                             res.SHeff(j) = BinaryResources.GetDouble(8)
                         End If
